@@ -1,0 +1,1111 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.IO;
+using Microsoft.Practices.EnterpriseLibrary.Data;
+using Microsoft.Win32;
+namespace GroupAdminWildCard_DLL
+{
+    /// <summary>
+    /// Matches names from tblAppName, tblServerNames, tblUserDetails and tblHostDetails against the
+    /// patterns in tblWildcard, and adds any missing rows to the matching group junction table. The
+    /// fields below hold state for the row being processed, so a single instance should not run
+    /// GroupAdminWildcardProcess on more than one thread at a time.
+    /// </summary>
+    public class GroupAdminWildCard
+    {
+
+        #region "Global Variables"
+
+        private string strQuery = string.Empty;
+
+        private string strWildcard = string.Empty;
+
+        private string strWildcardName = string.Empty;
+
+        private string strStarPosition = string.Empty;
+
+        private string strItem = string.Empty;
+
+        private int iStarCount = 0;
+
+        private int iQuestCount = 0;
+
+        /// <summary>
+        /// Selects the matching strategy for the current pattern. 1 means the pattern has both '*'
+        /// and '?', 2 means it has only '?' or no wildcard character at all, and 3 means it has
+        /// only '*'. The value is set once per pattern row and then read for every candidate name.
+        /// </summary>
+        private int iCase = 0;
+
+        #endregion
+
+
+        #region "DebugLog"
+        /// <summary>
+        /// Appends a time-stamped line to FENROTORFlexReportDebug.log, but only when the registry
+        /// DebugLog value is a nonzero integer. Every exception is swallowed here, so logging can
+        /// never make the caller fail.
+        /// </summary>
+        private void DebugLog(String ErrorMessage)
+        {
+            try
+            {
+                bool log;
+                string tempPath = null;
+
+                log = false;
+
+                RegistryKey key = Registry.LocalMachine.OpenSubKey("SOFTWARE\\FENROTOR World\\FENROTOR FlexReport Core");
+                if (key != null)
+                {
+                    try
+                    {
+                        // The value is read as an integer first and then turned into a bool, so
+                        // "1" or any other nonzero number turns logging on and "0" turns it off. A
+                        // value that is not numeric throws, leaves logging off, and is ignored by
+                        // the empty catch.
+                        log = System.Convert.ToBoolean(System.Convert.ToInt32((key.GetValue("DebugLog", "0")).ToString()));
+                        tempPath = (key.GetValue("temp", "")).ToString();
+                    }
+                    catch
+                    {
+                    }
+                }
+                key.Close();
+
+                if (log)
+                {
+                    if (tempPath == null)
+                    {
+                        tempPath = System.IO.Path.GetTempPath();
+                    }
+                    else
+                    {
+                        // Environment variables in the registry path are expanded and the path is
+                        // made absolute. Any trailing backslashes are trimmed and exactly one is
+                        // added back, so the file name can be appended directly.
+                        tempPath = System.IO.Path.GetFullPath(System.Environment.ExpandEnvironmentVariables(tempPath)).TrimEnd('\\') + @"\";
+                    }
+
+                    using (StreamWriter sw = new StreamWriter(tempPath + "FENROTORFlexReportDebug.log", true))
+                    {
+                        sw.WriteLine(DateTime.Now.ToString() + " " + ErrorMessage);
+                    }
+                }
+            }
+            catch
+            {
+            }
+
+        }
+        #endregion
+
+        #region "GroupAdminWildcardProcess"
+
+        /// <summary>
+        /// Each tblWildcard row gives an item type, a pattern and a group. Every name of that type
+        /// is tested against the pattern, and each name that matches is added to the group unless
+        /// the membership already exists. Exceptions propagate to the caller, so the "ended" log
+        /// line is written only after a full run.
+        /// </summary>
+        public void GroupAdminWildcardProcess()
+        {
+            try
+            {
+                DebugLog("GroupAdminWildcardProcess started");
+
+                DataSet strsetTempWild = null;
+                System.Data.Common.DbCommand cmdVarQuery;
+                Database dbVarDb = DatabaseFactory.CreateDatabase();
+                DebugLog("GroupAdminWildcardProcess db created");
+
+                strQuery = "SELECT ItemType,Wildcard,ItemGroup FROM tblWildcard";
+                cmdVarQuery = dbVarDb.GetSqlStringCommand(strQuery);
+                // A CommandTimeout of 0 means no timeout in ADO.NET, so long scans and inserts are
+                // never cut off by the client.
+                cmdVarQuery.CommandTimeout = 0;
+                strsetTempWild = dbVarDb.ExecuteDataSet(cmdVarQuery);
+                DebugLog("GroupAdminWildcardProcess strQuery executed, count=" + strsetTempWild.Tables[0].Rows.Count.ToString());
+                if (strsetTempWild.Tables[0].Rows.Count > 0)
+                {
+                    foreach (DataRow drowTemp in strsetTempWild.Tables[0].Rows)
+                    {
+                        // Split form of the pattern. Runs of literal text and single "*" entries
+                        // alternate, and consecutive stars are collapsed into one entry. For
+                        // example, "ab**c?d*" becomes ["ab","*","c?d","*"] with iNoOfStar = 2.
+                        List<string> strarrayWildcard = new List<string>();
+                        string strWord = string.Empty;
+                        string strWordSecondPosition = string.Empty;
+                        strWildcard = string.Empty;
+                        bool bFetchUser = false;
+                        strWildcardName = string.Empty;
+                        // Counts the "*" entries in strarrayWildcard after collapsing. The
+                        // matching branches below pick their strategy from this count: 1, 2, or 3
+                        // and above.
+                        int iNoOfStar = 0;
+
+                        strWildcard = drowTemp["Wildcard"].ToString().Trim();
+
+                        if (!strWildcard.Equals(string.Empty))
+                        {
+                            //Implementation of a case statement,if wildcard contains both '?' and '*' then case-1.
+                            if (strWildcard.Contains("?") && strWildcard.Contains("*"))
+                            {
+                                iCase = 1;
+                                iNoOfStar = 0;
+
+                                for (int i = 0; i < strWildcard.Length; i++)
+                                {
+                                    if (strWildcard[i].Equals(Convert.ToChar("*")))
+                                    {
+                                        // A '*' is added only if the previous entry is not already
+                                        // "*". This keeps stars and words alternating, which the
+                                        // index arithmetic below depends on.
+                                        if (!(strarrayWildcard.Count > 0 && (strarrayWildcard[(strarrayWildcard.Count - 1)].Equals("*"))))
+                                        {
+                                            if (!strWord.Equals(string.Empty))
+                                            {
+                                                strarrayWildcard.Add(strWord);
+                                                strWord = string.Empty;
+                                            }
+                                            strarrayWildcard.Add(Convert.ToString(strWildcard[i]));
+                                            iNoOfStar += 1;
+                                        }
+                                        else if (!strWord.Equals(string.Empty))
+                                        {
+                                            strarrayWildcard.Add(strWord);
+                                            strWord = string.Empty;
+                                            strarrayWildcard.Add(Convert.ToString(strWildcard[i]));
+                                            iNoOfStar += 1;
+                                        }
+
+                                    }
+                                    else
+                                    {
+                                        strWord += strWildcard[i].ToString();
+                                    }
+                                    // Remembers the last character of the pattern, used for the
+                                    // trailing-token check after the loop.
+                                    strWordSecondPosition = Convert.ToString(strWildcard[i]);
+                                }
+
+                                // Flushes the literal text that follows the last star. A trailing
+                                // star produces no extra entry, so the list then ends with "*".
+                                if (!strWord.Trim().Equals(string.Empty))
+                                {
+                                    strarrayWildcard.Add(strWord);
+                                }
+                                else if (!strWordSecondPosition.Trim().Equals(string.Empty) && (!strarrayWildcard[(strarrayWildcard.Count - 1)].Equals("*")))
+                                {
+                                    strarrayWildcard.Add(strWordSecondPosition);
+                                }
+                            }//Implementation of a case statement,if wildcard contains only '?' before or after a string then case-2.
+                            else if (strWildcard.Contains("?"))
+                            {
+                                iCase = 2;
+                            }//Implementation of a case statement,if wildcard contains only '*' before or after a string then case-3.
+                            else if (strWildcard.Contains("*"))
+                            {
+                                iCase = 3;
+                                iNoOfStar = 0;
+
+                                for (int i = 0; i < strWildcard.Length; i++)
+                                {
+                                    if (strWildcard[i].Equals(Convert.ToChar("*")))
+                                    {
+                                        if (!(strarrayWildcard.Count > 0 && (strarrayWildcard[(strarrayWildcard.Count - 1)].Equals("*"))))
+                                        {
+                                            if (!strWord.Equals(string.Empty))
+                                            {
+                                                strarrayWildcard.Add(strWord);
+                                                strWord = string.Empty;
+                                            }
+                                            strarrayWildcard.Add(Convert.ToString(strWildcard[i]));
+                                            iNoOfStar += 1;
+                                        }
+                                        else if (!strWord.Equals(string.Empty))
+                                        {
+                                            strarrayWildcard.Add(strWord);
+                                            strWord = string.Empty;
+                                            strarrayWildcard.Add(Convert.ToString(strWildcard[i]));
+                                            iNoOfStar += 1;
+                                        }
+
+                                    }
+                                    else
+                                    {
+                                        strWord += strWildcard[i].ToString();
+                                    }
+                                    strWordSecondPosition = Convert.ToString(strWildcard[i]);
+                                }
+
+                                if (!strWord.Trim().Equals(string.Empty))
+                                {
+                                    strarrayWildcard.Add(strWord);
+                                }
+                                else if (!strWordSecondPosition.Trim().Equals(string.Empty) && (!strarrayWildcard[(strarrayWildcard.Count - 1)].Equals("*")))
+                                {
+                                    strarrayWildcard.Add(strWordSecondPosition);
+                                }
+
+
+                            }//if wildcard contains neither '*' nor '?' then case-2 
+                            else
+                            {
+                                iCase = 2;
+
+                            }
+
+							// Chooses the name source for the item type. For HostIPv4 and HostIPv6
+							// the address column is matched, and HostName is also fetched because
+							// memberships are stored by host name.
+							if (drowTemp["ItemType"].ToString() == "Feature")
+							{
+								strQuery = "SELECT AppName AS ItemName FROM tblAppName";
+							}
+							else if (drowTemp["ItemType"].ToString() == "Server")
+							{
+								strQuery = "SELECT ServerName AS ItemName FROM tblServerNames";
+							}
+							else if (drowTemp["ItemType"].ToString() == "User")
+							{
+								strQuery = "SELECT UserName AS ItemName FROM tblUserDetails";
+							}
+							else if (drowTemp["ItemType"].ToString() == "Host" || drowTemp["ItemType"].ToString() == "HostIPv4" || drowTemp["ItemType"].ToString() == "HostIPv6")
+							{
+								string strHostMemeber = drowTemp["ItemType"].ToString().Trim() == "Host" ? "HostName" : drowTemp["ItemType"].ToString().Trim();
+								if (drowTemp["ItemType"].ToString() == "HostIPv4" || drowTemp["ItemType"].ToString() == "HostIPv6")
+								{
+									strQuery = "SELECT " + strHostMemeber + " AS ItemName,HostName FROM tblHostDetails";
+								}
+								else
+								{
+									strQuery = "SELECT " + strHostMemeber + " AS ItemName FROM tblHostDetails";
+								}
+							}
+
+                            cmdVarQuery = dbVarDb.GetSqlStringCommand(strQuery);
+                            cmdVarQuery.CommandTimeout = 0;
+                            foreach (DataRow dr_Temp in dbVarDb.ExecuteDataSet(cmdVarQuery).Tables[0].Rows)
+                            {
+                                strItem = string.Empty;
+                                bFetchUser = false;
+                                // Names are trimmed before matching, so leading and trailing
+                                // spaces never affect a match.
+                                strItem = dr_Temp["ItemName"].ToString().Trim();
+
+                                switch (iCase)
+                                {
+                                    #region "Case-1"
+
+                                    //if wildcard contains both '*' and '?'
+                                    case 1:
+
+                                        // Only non-empty names are tested. A name that starts with
+                                        // the raw pattern text is also skipped, because IndexOf
+                                        // returns 0 for it.
+                                        if (!(strItem != string.Empty && strItem.IndexOf(strWildcard, 0, System.StringComparison.CurrentCultureIgnoreCase) != 0 && strarrayWildcard.Count > 0 && strItem.Length >= 0))
+                                        {
+
+                                        }
+                                        else
+                                        {
+                                            //case-1_1
+                                            if (iNoOfStar == 1)
+                                            {
+                                                // With one star the pattern has one of three shapes:
+                                                // "*suffix", "prefix*", or "prefix*suffix". Prefix
+                                                // and suffix are compared against the same number of
+                                                // characters at the start or end of the name. The
+                                                // check is position-wise when the part contains '?',
+                                                // and case-insensitive otherwise.
+                                                if ((strarrayWildcard[0]).Equals("*"))
+                                                {
+                                                    if (((strarrayWildcard[(strarrayWildcard.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                    {
+                                                        string strWordTemp = string.Empty;
+                                                        if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                        {
+                                                            strWordTemp = strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length);
+                                                            bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[(strarrayWildcard.Count - 1)]));
+                                                        }
+
+                                                    }
+                                                    else if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                    {
+                                                            if (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                            {
+                                                                bFetchUser = true;
+                                                            }
+                                                    }
+                                                }
+                                                else if ((strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
+                                                {
+                                                    if (((strarrayWildcard[0])).Contains(Convert.ToChar("?")))
+                                                    {
+                                                        string strWordTemp = string.Empty;
+                                                        if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                        {
+                                                            strWordTemp = strItem.Substring(0, (strarrayWildcard[0]).Length);
+                                                            bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[0]));
+                                                        }
+
+                                                    }
+                                                    else if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                    {
+                                                            if (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0)
+                                                            {
+                                                                bFetchUser = true;
+                                                            }
+                                                    }
+
+                                                }
+                                                else
+                                                {
+                                                    if (((strarrayWildcard[0])).Contains(Convert.ToChar("?")))
+                                                    {
+                                                        string strWordTemp = string.Empty;
+                                                        if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                        {
+                                                            strWordTemp = strItem.Substring(0, (strarrayWildcard[0]).Length);
+                                                            bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[0]));
+                                                        }
+
+                                                    }
+                                                    else if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                    {
+                                                            if (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0)
+                                                            {
+                                                                bFetchUser = true;
+                                                            }
+                                                    }
+
+                                                    // For "prefix*suffix", the suffix is checked only
+                                                    // after the prefix has matched. bFetchUser is reset
+                                                    // first so that only the suffix result counts.
+                                                    if (bFetchUser)
+                                                    {
+                                                        bFetchUser = false;
+                                                        if (((strarrayWildcard[(strarrayWildcard.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                        {
+                                                            string strWordTemp = string.Empty;
+                                                            if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                            {
+                                                                strWordTemp = strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length);
+                                                                bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[(strarrayWildcard.Count - 1)]));
+                                                            }
+
+                                                        }
+                                                        else if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                        {
+                                                                if (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                                {
+                                                                    bFetchUser = true;
+                                                                }
+                                                        }
+                                                    }
+
+
+                                                }
+                                            }//case-1_2
+                                            else if (iNoOfStar == 2)
+                                            {
+                                                // With two stars the list has three entries. In
+                                                // "*word*" the middle entry, index 1, may appear
+                                                // anywhere in the name. Note that string.Contains
+                                                // here is case-sensitive, while the prefix and
+                                                // suffix comparisons ignore case.
+                                                if (((strarrayWildcard[0])).Equals("*") && ((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                {
+                                                    if (((strarrayWildcard[1])).Contains(Convert.ToChar("?")))
+                                                    {
+                                                        bFetchUser = ContainStringCheckMethod(strItem, (strarrayWildcard[1]), 0);
+                                                    }
+                                                    else if (strItem.Length >= (strarrayWildcard[1]).Length)
+                                                    {
+                                                        if (strItem.Contains(strarrayWildcard[1]))
+                                                        {
+                                                            bFetchUser = true;
+                                                        }
+                                                    }
+                                                }
+                                                else if (((strarrayWildcard[0])).Equals("*") && !(strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
+                                                {
+                                                    if (((strarrayWildcard[1])).Contains(Convert.ToChar("?")))
+                                                    {
+                                                        bFetchUser = ContainStringCheckMethod(strItem, (strarrayWildcard[1]), 0);
+                                                    }
+                                                    else if (strItem.Length >= (strarrayWildcard[1]).Length)
+                                                    {
+                                                        if (strItem.Contains(strarrayWildcard[1]))
+                                                        {
+                                                            bFetchUser = true;
+                                                        }
+                                                    }
+
+                                                    if (bFetchUser)
+                                                    {
+                                                        bFetchUser = false;
+                                                        if (((strarrayWildcard[(strarrayWildcard.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                        {
+                                                            string strWordTemp = string.Empty;
+                                                            if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                            {
+                                                                strWordTemp = strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length);
+                                                                bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[(strarrayWildcard.Count - 1)]));
+                                                            }
+
+                                                        }
+                                                        else if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                        {
+                                                                if (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                                {
+                                                                    bFetchUser = true;
+                                                                }
+                                                        }
+                                                    }
+
+                                                }
+                                                else if (!(strarrayWildcard[0]).Equals("*") && (strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
+                                                {
+                                                    if (((strarrayWildcard[0])).Contains(Convert.ToChar("?")))
+                                                    {
+                                                        string strWordTemp = string.Empty;
+                                                        if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                        {
+                                                            strWordTemp = strItem.Substring(0, (strarrayWildcard[0]).Length);
+                                                            bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[0]));
+                                                        }
+
+                                                    }
+                                                    else if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                    {
+                                                            if (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0)
+                                                            {
+                                                                bFetchUser = true;
+                                                            }
+                                                    }
+
+                                                    if (bFetchUser)
+                                                    {
+                                                        bFetchUser = false;
+                                                        // For "prefix*middle*", index 2 is the middle word
+                                                        // that must occur somewhere in the name.
+                                                        if (((strarrayWildcard[2])).Contains(Convert.ToChar("?")))
+                                                        {
+                                                            bFetchUser = ContainStringCheckMethod(strItem, (strarrayWildcard[2]), 0);
+                                                        }
+                                                        else if (strItem.Length >= (strarrayWildcard[2]).Length)
+                                                        {
+                                                            if (strItem.Contains(strarrayWildcard[2]))
+                                                            {
+                                                                bFetchUser = true;
+                                                            }
+                                                        }
+                                                    }
+                                                }
+                                            }//case-1_3
+                                            else if (iNoOfStar >= 3)
+                                            {
+                                                // With three or more stars, ipos is set to the index
+                                                // of the first word still to be searched with
+                                                // Contains. Words then sit at every second index.
+                                                // For example, in ["*","a","*","b","*"] ipos is 1
+                                                // and the words tested are "a" and "b". It stays -1
+                                                // when a required prefix or suffix fails, and the
+                                                // name is then rejected.
+                                                int ipos = -1;
+                                                if (((strarrayWildcard[0])).Equals("*") && ((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                {
+                                                    ipos = 1;
+                                                }
+                                                else if (!((strarrayWildcard[0])).Equals("*") && !((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                {
+                                                    if (((strarrayWildcard[0])).Contains(Convert.ToChar("?")))
+                                                    {
+                                                        string strWordTemp = string.Empty;
+                                                        if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                        {
+                                                            strWordTemp = strItem.Substring(0, (strarrayWildcard[0]).Length);
+                                                            bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[0]));
+                                                        }
+                                                    }
+                                                    else if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                    {
+                                                            if (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0)
+                                                            {
+                                                                bFetchUser = true;
+                                                            }
+                                                    }
+
+                                                    if (bFetchUser)
+                                                    {
+                                                        ipos = -1;
+                                                        if (((strarrayWildcard[(strarrayWildcard.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                        {
+                                                            string strWordTemp = string.Empty;
+                                                            if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                            {
+                                                                strWordTemp = strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length);
+                                                                if (StringCheckMethod(strWordTemp, (strarrayWildcard[(strarrayWildcard.Count - 1)])))
+                                                                {
+                                                                    // Both ends are anchored, so the scan starts at
+                                                                    // index 2, the first inner word. The loop also
+                                                                    // re-tests the suffix entry with Contains, which the
+                                                                    // earlier check already satisfies.
+                                                                    ipos = 2;
+                                                                }
+                                                            }
+                                                        }
+                                                        else if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                        {
+                                                                if (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                                {
+                                                                    ipos = 2;
+                                                                }
+                                                        }
+                                                    }
+                                                }
+                                                else if (((strarrayWildcard[0])).Equals("*") && !((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                {
+                                                    if (((strarrayWildcard[(strarrayWildcard.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                    {
+                                                        string strWordTemp = string.Empty;
+                                                        if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                        {
+                                                            strWordTemp = strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length);
+                                                            if (StringCheckMethod(strWordTemp, (strarrayWildcard[(strarrayWildcard.Count - 1)])))
+                                                            {
+                                                                ipos = 1;
+                                                            }
+                                                        }
+                                                    }
+                                                    else if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                    {
+                                                            if (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                            {
+                                                                ipos = 1;
+                                                            }
+                                                    }
+                                                }
+                                                else if (!((strarrayWildcard[0])).Equals("*") && ((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                {
+                                                    if (((strarrayWildcard[0])).Contains(Convert.ToChar("?")))
+                                                    {
+                                                        string strWordTemp = string.Empty;
+                                                        if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                        {
+                                                            strWordTemp = strItem.Substring(0, (strarrayWildcard[0]).Length);
+                                                            if (StringCheckMethod(strWordTemp, (strarrayWildcard[0])))
+                                                            {
+                                                                ipos = 0;
+                                                            }
+                                                        }
+                                                    }
+                                                    else if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                    {
+                                                            if (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0)
+                                                            {
+                                                                ipos = 0;
+                                                            }
+                                                    }
+                                                }
+
+                                                if (ipos >= 0)
+                                                {
+                                                    // Every word only has to occur somewhere in the
+                                                    // name. Their order and overlap are not checked, so
+                                                    // "*b*a*" also matches a name like "ab".
+                                                    for (int i = ipos; i <= ((strarrayWildcard.Count - 1)); i += 2)
+                                                    {
+                                                        if (((strarrayWildcard[i]).Contains(Convert.ToChar("?"))))
+                                                        {
+                                                            bFetchUser = ContainStringCheckMethod(strItem, (strarrayWildcard[i]), 0);
+
+                                                        }
+                                                        else if (strItem.Contains(strarrayWildcard[i]))
+                                                        {
+                                                            bFetchUser = true;
+                                                        }
+                                                        else
+                                                        {
+                                                            bFetchUser = false;
+                                                            break;
+                                                        }
+
+                                                    }
+
+                                                }
+                                                else
+                                                {
+                                                    bFetchUser = false;
+                                                }
+
+
+
+                                            }
+                                        }
+                                        break;
+                                    #endregion
+
+                                    #region "Case-2"
+                                    //if wildcard contains only '?' or no wildcard character
+                                    case 2:
+
+                                        // Pattern and name must be the same length. Each '?'
+                                        // accepts any character, and every other character must be
+                                        // equal under a case-sensitive comparison. An empty name
+                                        // never matches.
+                                        if (!((!strItem.Equals(string.Empty)) && (strItem.Length >= 0)))
+                                        {
+
+                                        }
+                                        else
+                                        {
+
+                                            if ((strItem.Length).Equals(strWildcard.Length))
+                                            {
+                                                for (int i = 0; i < strItem.Length; i++)
+                                                {
+                                                    // A later '?' position sets true again only after
+                                                    // earlier positions have passed, because a mismatch
+                                                    // breaks out of the loop immediately.
+                                                    if (((strWildcard[i]).Equals(Convert.ToChar("?")) || ((strItem[i]).Equals(strWildcard[i]))))
+                                                    {
+                                                        bFetchUser = true;
+                                                    }
+                                                    else if (!((strWildcard[i]).Equals(Convert.ToChar("?"))))
+                                                    {
+                                                        bFetchUser = false;
+                                                        break;
+                                                    }
+                                                }
+                                            }
+                                        }
+                                        break;
+                                    #endregion
+
+                                    #region "Case-3"
+                                    //if wildcard contains only '*'
+                                    case 3:
+
+                                        if (!(strItem != string.Empty && strarrayWildcard.Count > 0 && strItem.Length >= 0))
+                                        {
+
+                                        }
+                                        else
+                                        {
+                                            //case-3_1
+                                            if (iNoOfStar == 1)
+                                            {
+                                                if ((strarrayWildcard[0]).Equals("*"))
+                                                {
+                                                    // Case-insensitive suffix match for "*suffix". The
+                                                    // length guard comes first so that Substring never
+                                                    // gets a negative start.
+                                                    if ((strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0))
+                                                    {
+                                                        bFetchUser = true;
+                                                    }
+
+                                                }
+                                                else if ((strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
+                                                {
+                                                    if (strItem.Length >= (strarrayWildcard[0]).Length && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0))
+                                                    {
+                                                        bFetchUser = true;
+                                                    }
+                                                }
+                                                else
+                                                {
+                                                    // For "prefix*suffix" the prefix and suffix may
+                                                    // overlap. For example, the pattern "ab*bc" matches
+                                                    // the name "abc".
+                                                    if ((strItem.Length >= (strarrayWildcard[0]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0) && string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                    {
+                                                        bFetchUser = true;
+                                                    }
+                                                }
+                                            }//case-3_2
+                                            else if (iNoOfStar == 2)
+                                            {
+                                                if ((strarrayWildcard[0]).Equals("*") && ((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                {
+                                                    if (strItem.Length >= (strarrayWildcard[1]).Length && strItem.Contains((strarrayWildcard[1])))
+                                                    {
+                                                        bFetchUser = true;
+                                                    }
+                                                }
+                                                else if ((strarrayWildcard[0]).Equals("*") && !((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                {
+
+                                                    if (((strItem.Length >= (strarrayWildcard[1]).Length) && (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && strItem.Contains((strarrayWildcard[1])) && string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0))
+                                                    {
+                                                        bFetchUser = true;
+                                                    }
+                                                }
+                                                else if (!(strarrayWildcard[0]).Equals("*") && (strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
+                                                {
+                                                    if ((strItem.Length >= (strarrayWildcard[0]).Length) && (strItem.Length >= (strarrayWildcard[2]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0) && (strItem.Contains((strarrayWildcard[2]))))
+                                                    {
+                                                        bFetchUser = true;
+                                                    }
+                                                }
+                                            }
+                                            else if (iNoOfStar >= 3)
+                                            {
+                                                int ipos = -1;
+                                                if (((strarrayWildcard[0])).Equals("*") && ((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                {
+                                                    ipos = 1;
+                                                }
+                                                else if (!((strarrayWildcard[0])).Equals("*") && !((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                {
+                                                    if ((strItem.Length >= (strarrayWildcard[0]).Length) && (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0) && string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                    {
+                                                        ipos = 2;
+                                                    }
+                                                }
+                                                else if (((strarrayWildcard[0])).Equals("*") && !((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                {
+                                                    if ((strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0))
+                                                    {
+                                                        ipos = 1;
+                                                    }
+                                                }
+                                                else if (!((strarrayWildcard[0])).Equals("*") && ((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                {
+                                                    if ((strItem.Length >= (strarrayWildcard[0]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0))
+                                                    {
+                                                        ipos = 0;
+                                                    }
+                                                }
+
+                                                if (ipos >= 0)
+                                                {
+                                                    for (int i = ipos; i <= ((strarrayWildcard.Count - 1)); i += 2)
+                                                    {
+
+                                                        // A word longer than the name is skipped rather than
+                                                        // rejected, so it leaves the current result
+                                                        // unchanged.
+                                                        if ((strItem.Length >= (strarrayWildcard[i]).Length))
+                                                        {
+                                                            if ((strItem.Contains(strarrayWildcard[i])))
+                                                            {
+                                                                bFetchUser = true;
+                                                            }
+                                                            else
+                                                            {
+                                                                bFetchUser = false;
+                                                                break;
+                                                            }
+
+                                                        }
+
+                                                    }
+
+                                                }
+                                                else
+                                                {
+                                                    bFetchUser = false;
+                                                }
+                                            }
+                                        }
+                                        break;
+                                    #endregion
+
+
+
+                                }
+
+
+                                //End Switch
+
+                                //External User DataInsertion
+                                if (bFetchUser)
+                                {
+									// This local strQuery holds the existence-count query, while
+									// this.strQuery, the field, holds the insert that runs when
+									// the count is zero. An empty local value means there is
+									// nothing to insert.
+									string strQuery = string.Empty;
+									if (drowTemp["ItemType"].ToString() == "Feature")
+									{
+										strQuery = "SELECT COUNT(AppName) FROM tblAppGroupsJunction WHERE AppName=@ItemName AND AppGroupName=@ItemGroup";
+										this.strQuery = "INSERT INTO tblAppGroupsJunction (AppName,AppGroupName) VALUES(@ItemName,@ItemGroup)";
+									}
+									else if (drowTemp["ItemType"].ToString() == "Server")
+									{
+										strQuery = "SELECT COUNT(ServerName) FROM tblServerGroupsJunction WHERE ServerName=@ItemName AND ServerGroupName=@ItemGroup";
+										this.strQuery = "INSERT INTO tblServerGroupsJunction (ServerName,ServerGroupName) VALUES(@ItemName,@ItemGroup)";
+									}
+									else if (drowTemp["ItemType"].ToString() == "User")
+									{
+										string strGroupId = "SELECT GroupId FROM tblGroups WHERE GroupName=@ItemGroup";
+										cmdVarQuery = dbVarDb.GetSqlStringCommand(strGroupId);
+										cmdVarQuery.CommandTimeout = 0;
+										dbVarDb.AddInParameter(cmdVarQuery, "@ItemGroup", DbType.String, drowTemp["ItemGroup"].ToString());
+										object objGroupId = dbVarDb.ExecuteScalar(cmdVarQuery);
+										// The group id is cast to int, which assumes the id column
+										// is an integer. A missing group, a NULL id or an id of 0
+										// means no membership is written. The id is built into the
+										// SQL text, while the names are passed as parameters.
+										if (objGroupId != null && !objGroupId.Equals(DBNull.Value) && !objGroupId.Equals(0))
+										{
+											strQuery = "SELECT COUNT(UserName) FROM tblUserNameGroup WHERE UserName=@ItemName AND GroupId=" + (int)objGroupId + "";
+											this.strQuery = "INSERT INTO tblUserNameGroup (UserName,GroupId) VALUES(@ItemName," + (int)objGroupId + ")";
+										}
+										else
+										{
+											strQuery = string.Empty;
+										}
+									}
+									else if (drowTemp["ItemType"].ToString() == "Host" || drowTemp["ItemType"].ToString() == "HostIPv4" || drowTemp["ItemType"].ToString() == "HostIPv6")
+									{
+										string strHostGroupId = "SELECT HostGroupId FROM tblHostGroups WHERE HostGroupName=@ItemGroup";
+										cmdVarQuery = dbVarDb.GetSqlStringCommand(strHostGroupId);
+										cmdVarQuery.CommandTimeout = 0;
+										dbVarDb.AddInParameter(cmdVarQuery, "@ItemGroup", DbType.String, drowTemp["ItemGroup"].ToString());
+										object objHGroupId = dbVarDb.ExecuteScalar(cmdVarQuery);
+										if (drowTemp["ItemType"].ToString() == "HostIPv4" || drowTemp["ItemType"].ToString() == "HostIPv6")
+										{
+											// IP-based host patterns store the membership by host
+											// name, so the matched address is replaced with the
+											// row's HostName. If the host name is empty, no insert
+											// is made.
+											strItem = dr_Temp["HostName"].ToString().Trim();
+										}
+										if (!String.IsNullOrEmpty(strItem))
+										{
+											if (objHGroupId != null && !objHGroupId.Equals(DBNull.Value) && !objHGroupId.Equals(0))
+											{
+												strQuery = "SELECT COUNT(HostName) FROM tblUserNameHostGroup WHERE HostName=@ItemName AND HostGroupId=" + (int)objHGroupId + "";
+												this.strQuery = "INSERT INTO tblUserNameHostGroup (HostName,HostGroupId) VALUES(@ItemName," + (int)objHGroupId + ")";
+											}
+											else
+											{
+												strQuery = string.Empty;
+											}
+										}
+										else
+										{
+											strQuery = string.Empty;
+										}
+									}
+									if (strQuery != string.Empty)
+									{
+										cmdVarQuery = dbVarDb.GetSqlStringCommand(strQuery);
+										cmdVarQuery.CommandTimeout = 0;
+										dbVarDb.AddInParameter(cmdVarQuery, "@ItemName", DbType.String, strItem);
+										// @ItemGroup is also supplied to queries that do not
+										// reference it. Both the count and the insert receive the
+										// same parameter set.
+										dbVarDb.AddInParameter(cmdVarQuery, "@ItemGroup", DbType.String, drowTemp["ItemGroup"].ToString());
+										object objCount = dbVarDb.ExecuteScalar(cmdVarQuery);
+										// The row is inserted only when the count is 0 or NULL.
+										// This keeps repeated runs idempotent for each name and
+										// group pair.
+										if (objCount.Equals(DBNull.Value) || objCount.Equals(0))
+										{
+											cmdVarQuery = dbVarDb.GetSqlStringCommand(this.strQuery);
+											cmdVarQuery.CommandTimeout = 0;
+											dbVarDb.AddInParameter(cmdVarQuery, "@ItemName", DbType.String, strItem);
+											dbVarDb.AddInParameter(cmdVarQuery, "@ItemGroup", DbType.String, drowTemp["ItemGroup"].ToString());
+											dbVarDb.ExecuteNonQuery(cmdVarQuery);
+										}
+										else
+										{
+											this.strQuery = string.Empty;
+										}
+									}
+                                }
+                            }
+                        }
+                    }
+                }
+            }
+            catch (ArgumentOutOfRangeException aorException)
+            {
+                throw aorException;
+            }
+            catch (SystemException sysException)
+            {
+                throw sysException;
+            }
+            catch (Exception ex)
+            {
+                throw ex;
+            }
+
+            DebugLog("GroupAdminWildcardProcess ended");
+
+        }
+        #endregion
+
+
+        #region "StringCheckMethod"
+        /// <summary>
+        /// Compares two strings position by position, with '?' in strArrayWord matching any
+        /// character. It expects strArrayWord to be at least as long as strWordTemp. It returns
+        /// false for an empty strWordTemp and on the first case-sensitive mismatch. For example,
+        /// ("abc","a?c") returns true.
+        /// </summary>
+        private bool StringCheckMethod(string strWordTemp, string strArrayWord)
+        {
+            bool bReturn = false;
+            //Checking the User value with the wildcard
+            for (int i = 0; i < strWordTemp.Length; i++)
+            {
+                if (!((strArrayWord[i]).Equals(Convert.ToChar("?"))))
+                {
+                    if (((strWordTemp[i]).Equals(strArrayWord[i])))
+                    {
+                        bReturn = true;
+                    }
+                    else if (!((strArrayWord[i]).Equals(Convert.ToChar("?"))))
+                    {
+                        bReturn = false;
+                        break;
+                    }
+                }
+                else if (((strArrayWord[i]).Equals(Convert.ToChar("?"))))
+                {
+                    bReturn = true;
+                }
+
+
+            }
+            return bReturn;
+        }
+        #endregion
+
+        #region "ContainStringCheckMethod"
+        /// <summary>
+        /// Tests whether strArrayWord, which may contain '?', occurs anywhere in strWordTemp at or
+        /// after iPosition. It finds the first literal character of the pattern, tries a positional
+        /// match from that point, and on failure retries one position further on. Any exception,
+        /// including an out-of-range index, results in false.
+        /// </summary>
+        private bool ContainStringCheckMethod(string strWordTemp, string strArrayWord, int iPosition)
+        {
+            try
+            {
+                bool bReturn = false;
+                //Checking the User value with the wildcard
+                int iArrayPos = 0;
+                int iTempPos = iPosition;
+
+                if (!(strWordTemp.Length >= strArrayWord.Length))
+                {
+
+                }
+                else
+                {
+                    for (iArrayPos = 0; iArrayPos < strArrayWord.Length; iArrayPos++)
+                    {
+
+                        if (!(((strArrayWord[iArrayPos]).Equals(Convert.ToChar("?")))))
+                        {
+                            for (; iTempPos < strWordTemp.Length; iTempPos++)
+                            {
+                                if ((strWordTemp[iTempPos]).Equals(strArrayWord[iArrayPos]))
+                                {
+                                    bReturn = true;
+                                    break;
+                                }
+                            }
+
+                            if (!bReturn)
+                            {
+                                break;
+                            }
+                        }
+
+                        if (bReturn)
+                        {
+                            break;
+                        }
+                    }
+
+
+                    if (bReturn)
+                    {
+                        // The remaining tail must be strictly longer than the pattern before a
+                        // match is attempted. A tail of exactly the pattern's length gives false.
+                        if (strWordTemp.Substring(iTempPos, strWordTemp.Length - iTempPos).Length > strArrayWord.Length)
+                        {
+                            bReturn = InternalStringCheckMethod(strWordTemp.Substring(iTempPos, strWordTemp.Length - iTempPos), strArrayWord);
+                            if (!bReturn)
+                            {
+                                if (iTempPos < strWordTemp.Length && ((strWordTemp.Length - iTempPos) >= strArrayWord.Length))
+                                {
+                                    // The recursion advances the start by one. Its depth therefore
+                                    // grows with the length of the name.
+                                    bReturn = ContainStringCheckMethod(strWordTemp, strArrayWord, ++iTempPos);
+                                }
+                            }
+                        }
+                        else
+                        {
+                            bReturn = false;
+                        }
+                    }
+
+
+                }
+
+                return bReturn;
+
+            }
+            catch
+            {
+                return false;
+            }
+        }
+
+        #endregion
+
+        #region "InternalStringCheckMethod"
+        /// <summary>
+        /// A prefix match of strArrayWord against strWordTemp where '?' matches any character. The
+        /// result is true only if at least one literal character matched and none differed, so a
+        /// pattern made entirely of '?' returns false.
+        /// </summary>
+        private bool InternalStringCheckMethod(string strWordTemp, string strArrayWord)
+        {
+            bool bReturn = false;
+            //Checking the User value with the wildcard
+            int iArrayPos = 0;
+            if ((strWordTemp.Length >= strArrayWord.Length))
+            {
+
+                for (iArrayPos = 0; iArrayPos < strArrayWord.Length; iArrayPos++)
+                {
+                    if (!((strArrayWord[iArrayPos]).Equals(Convert.ToChar("?"))))
+                    {
+                        if (((strWordTemp[iArrayPos]).Equals(strArrayWord[iArrayPos])))
+                        {
+                            bReturn = true;
+                        }
+                        else if (!((strArrayWord[iArrayPos]).Equals(Convert.ToChar("?"))))
+                        {
+                            bReturn = false;
+                            break;
+                        }
+                    }
+                }
+
+            }
+
+            return bReturn;
+        }
+        #endregion
+
+
+
+
+    }
+}

@@ -1,0 +1,1016 @@
+using System;
+using System.Data;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Windows.Forms;
+using System.IO;
+using System.IO.Compression;
+using Microsoft.Practices.EnterpriseLibrary.Data;
+using Microsoft.Practices.EnterpriseLibrary.Data.Sql;
+using System.Data.Common;
+using System.Data.SqlClient;
+using Microsoft.Practices.EnterpriseLibrary.Common.Configuration;
+using Microsoft.Win32;
+using DevComponents.DotNetBar;
+using DevComponents.DotNetBar.Controls;
+using Xceed.Grid;
+using System.Data.OleDb;
+using System.Data.SqlTypes;
+using Excel = Microsoft.Office.Interop.Excel;
+
+namespace Group_Administrator
+{
+	public partial class frmGroupAdmin : Office2007RibbonForm
+	{
+		private void btnSave_Click(object sender, System.EventArgs e)
+		{
+			try
+			{
+				// When the panel is disabled or the grid hidden, the click does nothing and shows
+				// no message.
+				if (grpPanelAdministrator.Enabled && gridGroupAdmin.Visible)
+				{
+					// This row-count check also covers the list tabs, so a list save does nothing
+					// and shows the no-data message when the grid is empty.
+					if (gridGroupAdmin.DataRows.Count > 0)
+					{
+						// The duplicate check runs only for single-item and wildcard views; the
+						// membership views, the list tabs and the blank item " " skip it. Because
+						// of the && short-circuit, CheckDuplicationRecord is only called when none
+						// of those names match. When it returns true the save stops here and
+						// nothing is written.
+						if ((strCurrentItem != "Feature and Group") && (strCurrentItem != "Server and Group") && (strCurrentItem != "User and Group") && (strCurrentItem != "Host and Group") && (strCurrentItem != "tabFeatureAndGroup") && (strCurrentItem != "tabServerAndGroupList") && (strCurrentItem != "tabUserAndGroupList") && (strCurrentItem != "tabHostAndGroupList") && (strCurrentItem != " ") && CheckDuplicationRecord(gridGroupAdmin.DataRows))
+						{
+							DevComponents.DotNetBar.MessageBoxEx.Show(this, "Duplicate value(s) removed.", "FENROTOR Group Admin", MessageBoxButtons.OK, MessageBoxIcon.Information);
+
+							this.gridGroupAdmin.CanSelect = true;
+							// The grid may be empty here, and a row may have no cells, so both
+							// counts are checked before the first cell is selected.
+							if (this.gridGroupAdmin.DataRows.Count > 0 && ((CellRow)this.gridGroupAdmin.DataRows[0]).Cells.Count > 0)
+								this.gridGroupAdmin.CurrentCell = ((CellRow)this.gridGroupAdmin.DataRows[0]).Cells[0];
+							return;
+						}
+
+						// A new data object is made for every save.
+						objclsGroupAdminData = new clsGroupAdminData();
+						Cursor.Current = Cursors.WaitCursor;
+
+						// CreateDatabase with no name uses the default database from the
+						// application configuration.
+						Database db = DatabaseFactory.CreateDatabase();
+						db.CreateConnection();
+						// One connection is opened for the whole save and is disposed when the
+						// switch ends, after the case's transaction has finished.
+						using (DbConnection conn = db.CreateConnection())
+						{
+							conn.Open();
+							// An item name that matches no case writes nothing, but the connection
+							// is still opened and closed.
+							switch (strCurrentItem)
+							{
+								#region "Save Feature"
+
+								case "Feature":
+									// Each view gets its own transaction on the shared connection,
+									// and Commit runs only after every row is sent. An exception
+									// on any row rolls back all rows of this save and is absorbed
+									// here, so the outer message box is not shown and the reload
+									// below still runs.
+									DbTransaction xTransFeature = conn.BeginTransaction();
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											// Rows whose name is null or only whitespace are
+											// skipped; every text value is trimmed before it is
+											// sent.
+											if ((result.Cells["Feature Name"].Value != null) && (result.Cells["Feature Name"].Value.ToString().Trim() != string.Empty))
+											{
+												// The hidden column holds the name as it was last
+												// loaded or saved, so the data call gets both the
+												// current and the previous name. For example, a row
+												// loaded as "A" and edited to "B" is sent as name
+												// "B", hidden "A". Afterwards hidden becomes "B", so
+												// a second save without a reload sends "B", "B".
+												string strHiddenValue = string.Empty;
+												string strDescription = string.Empty;
+
+												if (result.Cells["Feature Name Hidden"].Value != null)
+													strHiddenValue = result.Cells["Feature Name Hidden"].Value.ToString().Trim();
+
+												if (result.Cells["Feature Description"].Value != null)
+													strDescription = result.Cells["Feature Description"].Value.ToString().Trim();
+
+												// Convert.ToInt32 turns a null cell into 0. Text
+												// that is not a number throws, which rolls back the
+												// whole batch.
+												objclsGroupAdminData.AddUpdateAppName(db, xTransFeature, result.Cells["Feature Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strHiddenValue);
+												// The hidden cell is set to the trimmed name so it
+												// matches what was written to the database.
+												result.Cells["Feature Name Hidden"].Value = result.Cells["Feature Name"].Value.ToString().Trim();
+											}
+										}
+										xTransFeature.Commit();
+									}
+									catch
+									{ xTransFeature.Rollback(); }
+									// The reload is skipped when the sender's ToString is "Read
+									// from Options File", or when the sender is a ButtonX
+									// captioned "Delete". In every other case the view is rebuilt
+									// from the database after the save.
+									if (sender.ToString() != "Read from Options File")
+									{
+										// The sender is matched by comparing its ToString to the
+										// ButtonX type name, and then by its caption. Renaming the
+										// Delete button's text would make deletes trigger a
+										// reload.
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											btnFeature_Click(sender, null);
+										}
+									}
+									// The new-row flag is cleared after every save, whether the
+									// transaction committed or rolled back.
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Feature Group"
+
+								case "Feature Group":
+									DbTransaction xTransFeatureGroup = conn.BeginTransaction();
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if ((result.Cells["Feature Group Name"].Value != null) && (result.Cells["Feature Group Name"].Value.ToString().Trim() != string.Empty))
+											{
+												string strGpNameHiddenVal = string.Empty;
+												string strDescription = string.Empty;
+
+												if (result.Cells["Feature Group Name Hidden"].Value != null)
+													strGpNameHiddenVal = result.Cells["Feature Group Name Hidden"].Value.ToString().Trim();
+
+												if (result.Cells["Feature Group Description"].Value != null)
+													strDescription = result.Cells["Feature Group Description"].Value.ToString().Trim();
+
+												objclsGroupAdminData.AddUpdateAppGroupName(db, xTransFeatureGroup, result.Cells["Feature Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strGpNameHiddenVal);
+												result.Cells["Feature Group Name Hidden"].Value = result.Cells["Feature Group Name"].Value.ToString().Trim();
+											}
+										}
+										xTransFeatureGroup.Commit();
+									}
+									catch { xTransFeatureGroup.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											btnFeatureGroup_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Feature and Group"
+
+								case "Feature and Group":
+									// These are declared once and reassigned for every row, so a
+									// null cell never carries over the previous row's value.
+									string strFeatureGroupName = string.Empty;
+									string strHiddenValue1 = string.Empty;
+
+									DbTransaction xTransAppAndGroup = conn.BeginTransaction();
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											// Membership rows need only a non-null name; a blank
+											// name still reaches the data call. A missing group is
+											// sent as an empty string.
+											if (result.Cells["Feature Name"].Value != null)
+											{
+												if (result.Cells["Feature Group Name"].Value == null) strFeatureGroupName = string.Empty;
+												else strFeatureGroupName = result.Cells["Feature Group Name"].Value.ToString().Trim();
+
+												if (result.Cells["Feature Group Name Hidden"].Value == null) strHiddenValue1 = string.Empty;
+												else strHiddenValue1 = result.Cells["Feature Group Name Hidden"].Value.ToString().Trim();
+
+												objclsGroupAdminData.AddUpdateAppGroupsJunction(db, xTransAppAndGroup, result.Cells["Feature Name"].Value.ToString().Trim(), strFeatureGroupName, strHiddenValue1);
+
+												// "None" counts as no group. For example, a change
+												// from "G1" to "None" is sent as group "None",
+												// hidden "G1", and the hidden cell is then cleared
+												// to empty so the next save sends hidden "".
+												if ((result.Cells["Feature Group Name"].Value == null) || (result.Cells["Feature Group Name"].Value.ToString().Trim() == "None"))
+													result.Cells["Feature Group Name Hidden"].Value = string.Empty;
+												else
+													result.Cells["Feature Group Name Hidden"].Value = result.Cells["Feature Group Name"].Value.ToString().Trim();
+											}
+										}
+
+										xTransAppAndGroup.Commit();
+									}
+									catch { xTransAppAndGroup.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											// The reload keeps the same filtered or unfiltered
+											// view the user had open.
+											if (bFilteredButton)
+												btnFeatureAndGroupFiltered_Click(sender, null);
+											else
+												btnFeatureAndGroup_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Wildcard Feature"
+
+								case "Wildcard Feature":
+									DbTransaction xTransAppWildCard = conn.BeginTransaction();
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											// A wildcard row is saved only when both the pattern
+											// and the item group are non-blank; half-filled rows
+											// are skipped.
+											if ((result.Cells["Wildcard"].Value != null) && (result.Cells["Wildcard"].Value.ToString().Trim() != string.Empty) && (result.Cells["Item Group"].Value != null) && (result.Cells["Item Group"].Value.ToString().Trim() != string.Empty))
+											{
+												string strWildcardHiddenVal = string.Empty;
+												string strWildCardItemGroupName = string.Empty;
+
+												if (result.Cells["Wildcard Hidden"].Value != null)
+													strWildcardHiddenVal = result.Cells["Wildcard Hidden"].Value.ToString().Trim();
+												if (result.Cells["Item Group Hidden"].Value != null)
+													strWildCardItemGroupName = result.Cells["Item Group Hidden"].Value.ToString().Trim();
+
+												// The argument order is item group hidden before
+												// wildcard hidden. The last argument is the previous
+												// item type, which stays empty for feature, server
+												// and user wildcards.
+												objclsGroupAdminData.AddWildcardFeatureList(db, xTransAppWildCard, "Feature", result.Cells["Wildcard"].Value.ToString().Trim(), result.Cells["Item Group"].Value.ToString().Trim(), strWildCardItemGroupName, strWildcardHiddenVal, string.Empty);
+											}
+										}
+										xTransAppWildCard.Commit();
+									}
+									catch { xTransAppWildCard.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											btnWildCardFeature_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Feature and Group List"
+
+								case "tabFeatureAndGroup":
+									// Nothing is written unless both lists have a selection. Every
+									// selected feature is paired with every selected group, so 3
+									// features and 2 groups make 6 calls. The hidden value is
+									// empty because list entries have no previous group.
+									if ((lBoxFeatureName.SelectedItems.Count > 0) && (lBoxFeatureGroup.SelectedItems.Count > 0))
+									{
+										DbTransaction xTransListBox = conn.BeginTransaction();
+										try
+										{
+											foreach (string strSelectedFeatureName in lBoxFeatureName.SelectedItems)
+												foreach (string strSelectedFeatureGroup in lBoxFeatureGroup.SelectedItems)
+													objclsGroupAdminData.AddUpdateAppGroupsJunction(db, xTransListBox, strSelectedFeatureName, strSelectedFeatureGroup, string.Empty);
+											xTransListBox.Commit();
+										}
+										catch { xTransListBox.Rollback(); }
+									}
+									// The lists are rebuilt even when nothing was selected or the
+									// save rolled back.
+									FeatureAndFeatureGroupList();
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Server"
+
+								case "Server":
+									DbTransaction xTransServer = conn.BeginTransaction();
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if ((result.Cells["Server Name"].Value != null) && (result.Cells["Server Name"].Value.ToString().Trim() != string.Empty))
+											{
+												string strHiddenValue = string.Empty;
+												string strDescription = string.Empty;
+
+												if (result.Cells["Server Name Hidden"].Value != null)
+													strHiddenValue = result.Cells["Server Name Hidden"].Value.ToString().Trim();
+
+												if (result.Cells["Server Description"].Value != null)
+													strDescription = result.Cells["Server Description"].Value.ToString().Trim();
+
+												objclsGroupAdminData.AddUpdateServerName(db, xTransServer, result.Cells["Server Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strHiddenValue);
+												result.Cells["Server Name Hidden"].Value = result.Cells["Server Name"].Value.ToString().Trim();
+											}
+										}
+										xTransServer.Commit();
+									}
+									catch { xTransServer.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											btnServer_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Server Group"
+								case "Server Group":
+									DbTransaction xTransSrvGp = conn.BeginTransaction();
+
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if ((result.Cells["Server Group Name"].Value != null) && (result.Cells["Server Group Name"].Value.ToString().Trim() != string.Empty))
+											{
+												string strGpNameHiddenVal = string.Empty;
+												string strDescription = string.Empty;
+
+												if (result.Cells["Server Group Name Hidden"].Value != null)
+													strGpNameHiddenVal = result.Cells["Server Group Name Hidden"].Value.ToString().Trim();
+
+												if (result.Cells["Server Group Description"].Value != null)
+													strDescription = result.Cells["Server Group Description"].Value.ToString().Trim();
+
+												objclsGroupAdminData.AddUpdateServerGroupName(db, xTransSrvGp, result.Cells["Server Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strGpNameHiddenVal);
+												result.Cells["Server Group Name Hidden"].Value = result.Cells["Server Group Name"].Value.ToString().Trim();
+											}
+										}
+										xTransSrvGp.Commit();
+									}
+									catch { xTransSrvGp.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											btnServerGroup_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Server and Group"
+								case "Server and Group":
+									string strSrvGpName = string.Empty;
+									string strHidden = string.Empty;
+
+									DbTransaction xTransSrvAndGp = conn.BeginTransaction();
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if (result.Cells["Server Name"].Value != null)
+											{
+												if (result.Cells["Server Group Name"].Value == null) strSrvGpName = string.Empty;
+												else strSrvGpName = result.Cells["Server Group Name"].Value.ToString().Trim();
+
+												if (result.Cells["Server Group Name Hidden"].Value == null) strHidden = string.Empty;
+												else strHidden = result.Cells["Server Group Name Hidden"].Value.ToString().Trim();
+
+												objclsGroupAdminData.AddUpdateServerGroupsJunction(db, xTransSrvAndGp, result.Cells["Server Name"].Value.ToString().Trim(), strSrvGpName, strHidden);
+
+												if ((result.Cells["Server Group Name"].Value == null) || (result.Cells["Server Group Name"].Value.ToString().Trim() == "None"))
+													result.Cells["Server Group Name Hidden"].Value = string.Empty;
+												else
+													result.Cells["Server Group Name Hidden"].Value = result.Cells["Server Group Name"].Value.ToString().Trim();
+											}
+										}
+
+										xTransSrvAndGp.Commit();
+									}
+									catch { xTransSrvAndGp.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											if (bFilteredButton)
+												btnServerAndGroupFiltered_Click(sender, null);
+											else
+												btnServerAndGroup_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Wildcard Server"
+
+								case "Wildcard Server":
+									DbTransaction xTransSrvWildCard = conn.BeginTransaction();
+
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if ((result.Cells["Wildcard"].Value != null) && (result.Cells["Wildcard"].Value.ToString().Trim() != string.Empty) && (result.Cells["Item Group"].Value != null) && (result.Cells["Item Group"].Value.ToString().Trim() != string.Empty))
+											{
+												string strWctHiddenVal1 = string.Empty;
+												string strWctGroupName = string.Empty;
+
+												if (result.Cells["Wildcard Hidden"].Value != null)
+													strWctHiddenVal1 = result.Cells["Wildcard Hidden"].Value.ToString().Trim();
+
+												if (result.Cells["Item Group Hidden"].Value != null)
+													strWctGroupName = result.Cells["Item Group Hidden"].Value.ToString().Trim();
+												objclsGroupAdminData.AddWildcardFeatureList(db, xTransSrvWildCard, "Server", result.Cells["Wildcard"].Value.ToString().Trim(), result.Cells["Item Group"].Value.ToString().Trim(), strWctGroupName, strWctHiddenVal1, string.Empty);
+
+											}
+										}
+										xTransSrvWildCard.Commit();
+									}
+									catch { xTransSrvWildCard.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											btnWildCardServer_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Server and Group List"
+
+								case "tabServerAndGroupList":
+									// Same cross product as the feature lists: each selected
+									// server is paired with each selected server group.
+									if ((lBoxServerName.SelectedItems.Count > 0) && (lBoxServerGroup.SelectedItems.Count > 0))
+									{
+										DbTransaction xTransSrvListBox = conn.BeginTransaction();
+										try
+										{
+											foreach (string strSelectedServerName in lBoxServerName.SelectedItems)
+												foreach (string strSelectedServerGroup in lBoxServerGroup.SelectedItems)
+													objclsGroupAdminData.AddUpdateServerGroupsJunction(db, xTransSrvListBox, strSelectedServerName, strSelectedServerGroup, string.Empty);
+											xTransSrvListBox.Commit();
+										}
+										catch { xTransSrvListBox.Rollback(); }
+									}
+									// The lists are rebuilt whether or not anything was written.
+									ServerAndServerGroupList();
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save User"
+								case "User":
+									DbTransaction xTransUsrName = conn.BeginTransaction();
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if ((result.Cells["User Name"].Value != null) && (result.Cells["User Name"].Value.ToString().Trim() != string.Empty))
+											{
+												string strDescriptionOne = string.Empty;
+												string strDescriptionTwo = string.Empty;
+												string strDescriptionThree = string.Empty;
+												string strHiddenValue = string.Empty;
+												// Only non-blank names pass the check above, so the
+												// null test below always succeeds.
+												string strUserName = string.Empty;
+
+												if (result.Cells["User Name"].Value != null)
+													strUserName = result.Cells["User Name"].Value.ToString().Trim();
+
+												if (result.Cells["User Name Hidden"].Value != null)
+													strHiddenValue = result.Cells["User Name Hidden"].Value.ToString().Trim();
+
+												if (result.Cells["User Description1"].Value != null)
+													strDescriptionOne = result.Cells["User Description1"].Value.ToString().Trim();
+
+												if (result.Cells["User Description2"].Value != null)
+													strDescriptionTwo = result.Cells["User Description2"].Value.ToString().Trim();
+
+												if (result.Cells["User Description3"].Value != null)
+													strDescriptionThree = result.Cells["User Description3"].Value.ToString().Trim();
+
+
+												objclsGroupAdminData.AddUpdateUserName(db, xTransUsrName, strUserName, strDescriptionOne, strDescriptionTwo, strDescriptionThree, strHiddenValue);
+												result.Cells["User Name Hidden"].Value = result.Cells["User Name"].Value.ToString().Trim();
+											}
+										}
+										xTransUsrName.Commit();
+									}
+									catch { xTransUsrName.Rollback(); }
+									// Unlike the other views, User reloads only when the sender is
+									// a ButtonX not captioned "Delete". Any other sender,
+									// including the options-file reader, leaves the grid as it is.
+									if ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete"))
+									{
+										btnUser_Click(sender, null);
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save User Group"
+								case "User Group":
+									DbTransaction xTransUserGp = conn.BeginTransaction();
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if ((result.Cells["User Group Name"].Value != null) && (result.Cells["User Group Name"].Value.ToString().Trim() != string.Empty))
+											{
+												string strDescription = string.Empty;
+												string strHiddenValue = string.Empty;
+
+												if (result.Cells["User Group Name Hidden"].Value != null)
+													strHiddenValue = result.Cells["User Group Name Hidden"].Value.ToString().Trim();
+
+												if (result.Cells["User Group Description"].Value != null)
+													strDescription = result.Cells["User Group Description"].Value.ToString().Trim();
+
+												objclsGroupAdminData.AddUpdateUserGroupName(db, xTransUserGp, result.Cells["User Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strHiddenValue);
+												result.Cells["User Group Name Hidden"].Value = result.Cells["User Group Name"].Value.ToString().Trim();
+											}
+										}
+										xTransUserGp.Commit();
+									}
+									catch { xTransUserGp.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											btnUserGroup_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save User and Group"
+								case "User and Group":
+									string strUsrGpName = string.Empty;
+									string strHiddenGroupName = string.Empty;
+
+									DbTransaction xTransUsrAndGp = conn.BeginTransaction();
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if (result.Cells["User Name"].Value != null)
+											{
+												if (result.Cells["User Group Name"].Value == null) strUsrGpName = string.Empty;
+												else strUsrGpName = result.Cells["User Group Name"].Value.ToString().Trim();
+
+												if (result.Cells["User Group Name Hidden"].Value == null) strHiddenGroupName = string.Empty;
+												else strHiddenGroupName = result.Cells["User Group Name Hidden"].Value.ToString().Trim();
+
+												objclsGroupAdminData.AddUpdateUserNameGroupJunction(db, xTransUsrAndGp, result.Cells["User Name"].Value.ToString().Trim(), strUsrGpName, strHiddenGroupName);
+
+												if ((result.Cells["User Group Name"].Value == null) || (result.Cells["User Group Name"].Value.ToString().Trim() == "None"))
+													result.Cells["User Group Name Hidden"].Value = string.Empty;
+												else
+													result.Cells["User Group Name Hidden"].Value = result.Cells["User Group Name"].Value.ToString().Trim();
+											}
+										}
+
+										xTransUsrAndGp.Commit();
+									}
+									catch { xTransUsrAndGp.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											if (bFilteredButton)
+												btnUserAndGroupFiltered_Click(sender, null);
+											else
+												btnUserAndGroup_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Wildcard User"
+
+								case "Wildcard User":
+									DbTransaction xTransUserWildCard = conn.BeginTransaction();
+
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if ((result.Cells["Wildcard"].Value != null) && (result.Cells["Wildcard"].Value.ToString().Trim() != string.Empty) && (result.Cells["Item Group"].Value != null) && (result.Cells["Item Group"].Value.ToString().Trim() != string.Empty))
+											{
+												string strWildCardHiddenValue = string.Empty;
+												string strWildCardHiddenValue1 = string.Empty;
+
+												if (result.Cells["Wildcard Hidden"].Value != null)
+													strWildCardHiddenValue = result.Cells["Wildcard Hidden"].Value.ToString().Trim();
+
+												if (result.Cells["Item Group Hidden"].Value != null)
+													strWildCardHiddenValue1 = result.Cells["Item Group Hidden"].Value.ToString().Trim();
+
+												// Same argument order as the other wildcard saves:
+												// the hidden item group comes before the hidden
+												// wildcard.
+												objclsGroupAdminData.AddWildcardFeatureList(db, xTransUserWildCard, "User", result.Cells["Wildcard"].Value.ToString().Trim(), result.Cells["Item Group"].Value.ToString().Trim(), strWildCardHiddenValue1, strWildCardHiddenValue, string.Empty);
+
+											}
+										}
+										xTransUserWildCard.Commit();
+									}
+									catch { xTransUserWildCard.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											btnWildCardUser_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save User and Group List"
+
+								case "tabUserAndGroupList":
+
+									DbTransaction xTransUserListBox = conn.BeginTransaction();
+									try
+									{
+
+										// The ribbon bars select the mode. With both enabled, the
+										// selected users are crossed with the selected groups.
+										// With both disabled, the grid rows are written as option
+										// file data. In any mixed state no data call is made, and
+										// the empty transaction is still committed.
+										if (ribBarUserName.Enabled && lBoxUserName.SelectedItems.Count > 0 && ribBarUserGroup.Enabled && lBoxUserGroup.SelectedItems.Count > 0)
+										{
+											foreach (string strSelectedUserName in lBoxUserName.SelectedItems)
+												foreach (string strSelectedUserGroup in lBoxUserGroup.SelectedItems)
+													objclsGroupAdminData.AddUpdateUserNameGroupJunction(db, xTransUserListBox, strSelectedUserName, strSelectedUserGroup, string.Empty);
+
+										}
+										else if (!ribBarUserName.Enabled && !ribBarUserGroup.Enabled
+											&& gridGroupAdmin.DataRows.Count > 0)
+										{
+											// Declared once and reassigned for every row, so a
+											// null group is reset to empty rather than kept from
+											// the previous row.
+											string strSelectedUserGrp = string.Empty;
+											foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+											{
+												if (result.Cells["User Name"].Value != null)
+												{
+													if (result.Cells["User Group Name"].Value == null) strSelectedUserGrp = string.Empty;
+													else strSelectedUserGrp = result.Cells["User Group Name"].Value.ToString().Trim();
+
+													objclsGroupAdminData.AddUpdateUserOptionFileData(db, xTransUserListBox, result.Cells["User Name"].Value.ToString().Trim(), strSelectedUserGrp);
+												}
+											}
+											// Delete is offered only after grid rows have been
+											// written in option file mode.
+											btnDelete.Enabled = true;
+											btnDelete.Visible = true;
+										}
+
+										xTransUserListBox.Commit();
+
+									}
+									catch
+									{
+										xTransUserListBox.Rollback();
+									}
+									UserListBox();
+									bNewRowAddCheck = false;
+									#endregion
+
+									break;
+
+								#region "Save Host"
+								case "Host":
+									DbTransaction xTransHostName = conn.BeginTransaction();
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if ((result.Cells["Host Name"].Value != null) && (result.Cells["Host Name"].Value.ToString().Trim() != string.Empty))
+											{
+												string strDescriptionOne = string.Empty;
+												string strDescriptionTwo = string.Empty;
+												string strHostIPv4 = string.Empty;
+												string strHostIPv6 = string.Empty;
+												string strHiddenValue = string.Empty;
+												string strHostName = string.Empty;
+												string strHostIPv4Hidden = string.Empty;
+												string strHostIPv6Hidden = string.Empty;
+
+												// Only non-blank names reach this point, so
+												// strHostName is always set. The previous IPv4 and
+												// IPv6 values are read from their hidden cells
+												// alongside the current ones.
+												if (result.Cells["Host Name"].Value != null)
+												{
+													strHostName = result.Cells["Host Name"].Value.ToString().Trim();
+												}
+												if (result.Cells["Host Name Hidden"].Value != null)
+												{
+													strHiddenValue = result.Cells["Host Name Hidden"].Value.ToString().Trim();
+												}
+												if (result.Cells["Host Description1"].Value != null)
+												{
+													strDescriptionOne = result.Cells["Host Description1"].Value.ToString().Trim();
+												}
+												if (result.Cells["Host Description2"].Value != null)
+												{
+													strDescriptionTwo = result.Cells["Host Description2"].Value.ToString().Trim();
+												}
+												if (result.Cells["Host IPv4 Hidden"].Value != null)
+												{
+													strHostIPv4Hidden = result.Cells["Host IPv4 Hidden"].Value.ToString().Trim();
+												}
+
+												if (result.Cells["Host IPv4"].Value != null)
+												{
+													strHostIPv4 = result.Cells["Host IPv4"].Value.ToString().Trim();
+												}
+												if (result.Cells["Host IPv6 Hidden"].Value != null)
+												{
+													strHostIPv6Hidden = result.Cells["Host IPv6 Hidden"].Value.ToString().Trim();
+												}
+
+												if (result.Cells["Host IPv6"].Value != null)
+												{
+													strHostIPv6 = result.Cells["Host IPv6"].Value.ToString().Trim();
+												}
+
+												// The data call gets current and previous values for
+												// the name and both addresses.
+												objclsGroupAdminData.AddUpdateHostName(db, xTransHostName, strHostName, strDescriptionOne, strDescriptionTwo, strHostIPv4, strHostIPv6, strHiddenValue, strHostIPv4Hidden, strHostIPv6Hidden);
+												result.Cells["Host Name Hidden"].Value = result.Cells["Host Name"].Value.ToString().Trim();
+											}
+										}
+										xTransHostName.Commit();
+									}
+									catch { xTransHostName.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											btnHost_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Host Group"
+								case "Host Group":
+									DbTransaction xTransHostGp = conn.BeginTransaction();
+
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if ((result.Cells["Host Group Name"].Value != null) && (result.Cells["Host Group Name"].Value.ToString().Trim() != string.Empty))
+											{
+												string strDescription = string.Empty;
+												string strHiddenHostGroupName = string.Empty;
+
+												if (result.Cells["Host Group Name Hidden"].Value != null)
+													strHiddenHostGroupName = result.Cells["Host Group Name Hidden"].Value.ToString().Trim();
+
+												if (result.Cells["Host Group Description"].Value != null)
+													strDescription = result.Cells["Host Group Description"].Value.ToString().Trim();
+
+												// The hidden name is read and passed, but the cell
+												// is not rewritten after the call.
+												objclsGroupAdminData.AddUpdateUserHostGroupName(db, xTransHostGp, result.Cells["Host Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strHiddenHostGroupName);
+											}
+										}
+										xTransHostGp.Commit();
+									}
+									catch { xTransHostGp.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											btnHostGroup_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Host and Group"
+								case "Host and Group":
+									string strHostGp = string.Empty;
+									string strHiddenHostGroupName1 = string.Empty;
+
+									DbTransaction xTransHostAndGp = conn.BeginTransaction();
+
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if (result.Cells["Host Name"].Value != null)
+											{
+												if (result.Cells["Host Group Name"].Value == null) strHostGp = string.Empty;
+												else strHostGp = result.Cells["Host Group Name"].Value.ToString().Trim();
+
+												if (result.Cells["Host Group Name Hidden"].Value == null) strHiddenHostGroupName1 = string.Empty;
+												else strHiddenHostGroupName1 = result.Cells["Host Group Name Hidden"].Value.ToString().Trim();
+
+												objclsGroupAdminData.AddUpdateUserNameHostGroupJunction(db, xTransHostAndGp, result.Cells["Host Name"].Value.ToString().Trim(), strHostGp, strHiddenHostGroupName1);
+
+												if ((result.Cells["Host Group Name"].Value == null) || (result.Cells["Host Group Name"].Value.ToString().Trim() == "None"))
+													result.Cells["Host Group Name Hidden"].Value = string.Empty;
+												else
+													result.Cells["Host Group Name Hidden"].Value = result.Cells["Host Group Name"].Value.ToString().Trim();
+											}
+										}
+
+										xTransHostAndGp.Commit();
+									}
+									catch { xTransHostAndGp.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											if (bFilteredButton)
+												btnHostAndGroupFiltered_Click(sender, null);
+											else
+												btnHostAndGroup_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+
+									#endregion
+
+									break;
+
+								#region "Save Wildcard Host"
+
+								case "Wildcard Host":
+									DbTransaction xTransWctHost = conn.BeginTransaction();
+									try
+									{
+										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										{
+											if ((result.Cells["Wildcard"].Value != null) && (result.Cells["Wildcard"].Value.ToString().Trim() != string.Empty) && (result.Cells["Item Group"].Value != null) && (result.Cells["Item Group"].Value.ToString().Trim() != string.Empty))
+											{
+												string strWildCardHiddenValue = string.Empty;
+												string strWildCardHiddenValue1 = string.Empty;
+												string strItemType = string.Empty;
+												string strItemTypeHidden = string.Empty;
+
+												if (result.Cells["Wildcard Hidden"].Value != null)
+													strWildCardHiddenValue = result.Cells["Wildcard Hidden"].Value.ToString().Trim();
+
+												if (result.Cells["Item Group Hidden"].Value != null)
+													strWildCardHiddenValue1 = result.Cells["Item Group Hidden"].Value.ToString().Trim();
+
+												// The direct (string) cast throws if the cell holds
+												// a non-string value. A null type defaults to
+												// "Host", and a null hidden type falls back to the
+												// current type, so an untouched row reports no type
+												// change.
+												strItemType = (string)result.Cells["Item Type"].Value ?? "Host";
+												strItemTypeHidden = (string)result.Cells["Item Type Hidden"].Value ?? strItemType;
+
+												objclsGroupAdminData.AddWildcardFeatureList(db, xTransWctHost, strItemType, result.Cells["Wildcard"].Value.ToString().Trim(), result.Cells["Item Group"].Value.ToString().Trim(), strWildCardHiddenValue1, strWildCardHiddenValue, strItemTypeHidden);
+
+											}
+										}
+										xTransWctHost.Commit();
+									}
+									catch { xTransWctHost.Rollback(); }
+									if (sender.ToString() != "Read from Options File")
+									{
+										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
+										{
+											btnWildCardHost_Click(sender, null);
+										}
+									}
+									bNewRowAddCheck = false;
+									#endregion
+
+									break;
+
+								#region "Save Host and Group List"
+
+								case "tabHostAndGroupList":
+
+									DbTransaction xTransHostListBox = conn.BeginTransaction();
+									try
+									{
+
+										// Same two modes as the user list: both ribbon bars
+										// enabled means the list cross product, both disabled
+										// means the grid is written as option file data.
+										if (ribBarHostName.Enabled && lBoxHostName.SelectedItems.Count > 0 && ribBarHostGroup.Enabled && lBoxHostGroup.SelectedItems.Count > 0)
+										{
+											foreach (string strSelectedHostName in lBoxHostName.SelectedItems)
+												foreach (string strSelectedHostGroup in lBoxHostGroup.SelectedItems)
+													objclsGroupAdminData.AddUpdateUserNameHostGroupJunction(db, xTransHostListBox, strSelectedHostName, strSelectedHostGroup, string.Empty);
+
+										}
+										else if (!ribBarHostName.Enabled && !ribBarHostGroup.Enabled
+											&& gridGroupAdmin.DataRows.Count > 0)
+										{
+											string strSelectedHostGrp = string.Empty;
+											foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+											{
+												if (result.Cells["Host Name"].Value != null)
+												{
+													if (result.Cells["Host Group Name"].Value == null) strSelectedHostGrp = string.Empty;
+													else strSelectedHostGrp = result.Cells["Host Group Name"].Value.ToString().Trim();
+
+													// A row with no group is sent with an empty group
+													// name.
+													objclsGroupAdminData.AddUpdateHostOptionFileData(db, xTransHostListBox, result.Cells["Host Name"].Value.ToString().Trim(), strSelectedHostGrp);
+												}
+											}
+											btnDelete.Enabled = true;
+											btnDelete.Visible = true;
+										}
+
+										xTransHostListBox.Commit();
+
+									}
+									catch
+									{
+										xTransHostListBox.Rollback();
+									}
+									HostListBox();
+									bNewRowAddCheck = false;
+									#endregion
+
+									break;
+							}
+						}
+						// The cursor is reset only when the save reaches this point without an
+						// exception escaping.
+						Cursor.Current = Cursors.Default;
+					}
+					else
+						DevComponents.DotNetBar.MessageBoxEx.Show(this, "There is no data for save.", "FENROTOR Group Admin", MessageBoxButtons.OK, MessageBoxIcon.Information);
+				}
+			}
+			catch (Exception ex)
+			{
+				// Exceptions from outside the per-case try blocks land here, such as
+				// configuration, connection or missing-column errors, and are shown as a plain
+				// message.
+				DevComponents.DotNetBar.MessageBoxEx.Show(this, ex.Message, "FENROTOR Group Admin", MessageBoxButtons.OK, MessageBoxIcon.Information);
+			}
+		}
+	}
+}

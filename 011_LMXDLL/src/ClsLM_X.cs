@@ -1,0 +1,395 @@
+using System;
+using System.Text;
+using System.Data;
+using System.Xml;
+using System.IO;
+using System.Collections.Generic;
+
+namespace LM_X_DLL
+{
+    public class ClsLM_X
+    {
+        #region "public Methods"
+
+        public class FeatureCollection
+        {
+            public string FeatureName { get; set; }
+            public string UsedLic { get; set; }
+            public string TotalLic { get; set; }
+            public List<UserCollection> UserInfo { get; set; }
+        }
+
+        public class UserCollection
+        {
+            public string UserName { get; set; }
+            public string UserHost { get; set; }
+            public string UserIP { get; set; }
+            public string UsedLic { get; set; }
+            public string LoginTime { get; set; }
+            public string CheckOutTime { get; set; }
+            public string BorrowExpireTime { get; set; }
+        }
+
+        public DataSet GetData(string FilePath)
+        {
+            try
+            {
+                FeatureCollection FList = new FeatureCollection();
+                UserCollection UList = new UserCollection();
+                List<FeatureCollection> FeatureListVal = new List<FeatureCollection>();
+                DataSet DS = new DataSet();
+                DataTable DTOutPut1 = null;
+                DataTable DTOutPut2 = null;
+
+                string HostName = string.Empty;
+                
+                // A blank path skips parsing, so both tables stay null and the returned DataSet
+                // has no tables. A null path throws here.
+                if (!FilePath.Trim().Equals(string.Empty))
+                {
+                    //Validate XML file format and tags of XML file
+                    FilePath = XMLFileErrorCorection(FilePath);
+                    
+                    //XML file load
+                    XmlDocument myxml = new XmlDocument();
+                    // With no resolver, the load fetches no external DTDs or entities.
+                    myxml.XmlResolver = null;
+                    DTOutPut1 = GetDataTableForOutPut1();
+                    DTOutPut2 = GetDataTableForOutPut2();
+                    // The tables are created before loading, so a load failure throws out of this
+                    // method before any rows are added.
+                    myxml.Load(FilePath);
+                    
+                    //XML file root
+                    XmlNode XmlNodeData = myxml.SelectSingleNode("LM-X//LICENSE_PATH");
+                    // Only the first LICENSE_PATH found supplies the host, and every row in both
+                    // tables gets that value. If that node has no HOST attribute, this throws.
+                    if(null != XmlNodeData)
+                    {
+                        HostName = XmlNodeData.Attributes["HOST"].Value;
+                    }
+                    // "//" matches FEATURE elements at any depth below LICENSE_PATH, including
+                    // features under different license paths.
+                    foreach (XmlNode Node in myxml.SelectNodes("LM-X//LICENSE_PATH//FEATURE"))
+                    {
+                        FList = new FeatureCollection();
+                        if (null != Node.Attributes)
+                        {
+                            if (null != Node.Attributes["NAME"])
+                                FList.FeatureName = Node.Attributes["NAME"].Value;
+                            if (null != Node.Attributes["USED_LICENSES"])
+                                FList.UsedLic = Node.Attributes["USED_LICENSES"].Value;
+                            if (null != Node.Attributes["TOTAL_LICENSES"])
+                                FList.TotalLic = Node.Attributes["TOTAL_LICENSES"].Value;                                
+                            XmlNodeList list = Node.ChildNodes;
+                            // When the first child is a USED element, its children are the users.
+                            // Otherwise the feature's own children are read as users.
+                            if (null != list && list.Count > 0 && list.Item(0).Name == "USED")
+                            {
+                                list = list.Item(0).ChildNodes;
+                            }                     
+                            if (null != list && list.Count > 0)
+                            {
+                                // UserInfo stays null for a feature with no child nodes; the table
+                                // loop below checks for that.
+                                FList.UserInfo = new List<UserCollection>();
+                                foreach (XmlNode NodeUser in list)
+                                {
+                                    UList = new UserCollection();
+                                    // Only element nodes have attributes, so text and comment
+                                    // children are skipped here.
+                                    if (null != NodeUser.Attributes)
+                                    {
+                                        if (null != NodeUser.Attributes["NAME"])
+                                            UList.UserName = NodeUser.Attributes["NAME"].Value;
+                                        if (null != NodeUser.Attributes["HOST"])
+                                            UList.UserHost = NodeUser.Attributes["HOST"].Value;
+                                        if (null != NodeUser.Attributes["IP"])
+                                            UList.UserIP = NodeUser.Attributes["IP"].Value;
+                                        if (null != NodeUser.Attributes["USED_LICENSES"])
+                                            UList.UsedLic = NodeUser.Attributes["USED_LICENSES"].Value;
+                                        if (null != NodeUser.Attributes["LOGIN_TIME"])
+                                            UList.LoginTime = NodeUser.Attributes["LOGIN_TIME"].Value;
+                                        if (null != NodeUser.Attributes["CHECKOUT_TIME"])
+                                            UList.CheckOutTime = NodeUser.Attributes["CHECKOUT_TIME"].Value;
+                                        if (null != NodeUser.Attributes["BORROW_EXPIRE_TIME"])
+                                            UList.BorrowExpireTime = NodeUser.Attributes["BORROW_EXPIRE_TIME"].Value;
+                                        
+                                        // A user node is added even when it has none of the
+                                        // expected attributes; its fields then stay null.
+                                        FList.UserInfo.Add(UList);
+                                    }
+                                }
+                            }
+
+                            // Features are added in document order, so table rows follow the
+                            // report's order.
+                            FeatureListVal.Add(FList);
+                        }
+                    }
+                }
+
+                // This list is never null. It is empty when the path was blank, so no rows are
+                // written.
+                if (null != FeatureListVal)
+                {
+                    foreach (var item in FeatureListVal)
+                    {
+                        DataRow drHisFeature = DTOutPut1.NewRow();
+                        drHisFeature["Server"] = HostName;
+                        drHisFeature["Feature"] = item.FeatureName;
+                        // Counts are copied as text and not checked as numbers.
+                        drHisFeature["USED_LICENSES"] = item.UsedLic;
+                        drHisFeature["TOTAL_LICENSES"] = item.TotalLic;
+                        DTOutPut1.Rows.Add(drHisFeature);
+                        
+                        if(null != item.UserInfo)
+                        {
+                            foreach(var Uitem in item.UserInfo)
+                            {
+                                DataRow drHisFeatureUser = DTOutPut2.NewRow();
+                                // Each user row repeats the server and feature name so it can be
+                                // related to the matching row of the first table.
+                                drHisFeatureUser["Server"] = HostName;
+                                drHisFeatureUser["Feature"] = item.FeatureName;
+                                drHisFeatureUser["User Name"] = Uitem.UserName;
+                                drHisFeatureUser["User Host"] = Uitem.UserHost;
+                                drHisFeatureUser["User IP"] = Uitem.UserIP;
+                                drHisFeatureUser["Used Licenses"] = Uitem.UsedLic;
+                                drHisFeatureUser["Login Time"] = Uitem.LoginTime;
+                                drHisFeatureUser["Checkout Time"] = Uitem.CheckOutTime;
+                                drHisFeatureUser["Borrow Expire Time"] = Uitem.BorrowExpireTime;
+                                DTOutPut2.Rows.Add(drHisFeatureUser);
+                            }
+                        }
+                    }
+                }
+
+                //Add all DataTable to DataSet
+                if (null != DTOutPut1)
+                {
+                    // The first table holds one row per feature, and the second holds one row per
+                    // user within a feature.
+                    DS.Tables.Add(DTOutPut1);
+                }
+                if (null != DTOutPut2)
+                {
+                    DS.Tables.Add(DTOutPut2);
+                }
+                
+                return DS;
+            }
+            catch (ArgumentOutOfRangeException)
+            {
+                // These handlers only rethrow, so callers see the original exception type.
+                throw;
+            }
+            catch (IOException)
+            {
+                throw;
+            }
+            catch (Exception)
+            {
+                throw;
+            }
+        }
+
+        #endregion
+
+        #region "Private methods"
+        /// <summary>
+        /// Creates the DataSet's DataTable to output 1 with out validating XML tag from XML file.
+        /// </summary>
+        /// <returns>Return a DataSet's DataTable</returns>
+        private DataTable GetDataTableForOutPut1()
+        {
+            //Server: Host Name -> Check the 'HOST' for LICENSE_PATH
+            DataTable dtTable = new DataTable();
+            DataColumn dc1 = new DataColumn("Server");
+                // Every column is a string, so times and license counts keep the report's own text
+                // format.
+                dc1.DataType = System.Type.GetType("System.String");
+                dtTable.Columns.Add(dc1);
+
+            DataColumn dc2 = new DataColumn("Feature");
+                dc2.DataType = System.Type.GetType("System.String");
+                dtTable.Columns.Add(dc2);
+
+            DataColumn dc3 = new DataColumn("USED_LICENSES");
+                dc3.DataType = System.Type.GetType("System.String");
+                dtTable.Columns.Add(dc3);
+
+            DataColumn dc4 = new DataColumn("TOTAL_LICENSES");
+                dc4.DataType = System.Type.GetType("System.String");
+                dtTable.Columns.Add(dc4);
+
+            return dtTable;
+        }
+
+        /// <summary>
+        /// Creates the DataSet's DataTable to output 2 with out validating XML tag from XML file.
+        /// </summary>
+        /// <returns>Return a DataSet's DataTable</returns>
+        private DataTable GetDataTableForOutPut2()
+        {
+            //Server: Host Name -> Check the 'HOST' for LICENSE_PATH
+            DataTable dtTable = new DataTable();
+            DataColumn dc1 = new DataColumn("Server");
+            dc1.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dc1);
+
+            DataColumn dc2 = new DataColumn("Feature");
+            dc2.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dc2);
+
+            DataColumn dc3 = new DataColumn("User Name");
+            dc3.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dc3);
+
+            DataColumn dc4 = new DataColumn("User Host");
+            dc4.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dc4);
+
+            DataColumn dc5 = new DataColumn("User IP");
+            dc5.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dc5);
+
+            DataColumn dc6 = new DataColumn("Used Licenses");
+            dc6.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dc6);
+
+            DataColumn dc7 = new DataColumn("Login Time");
+            dc7.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dc7);
+
+            DataColumn dc8 = new DataColumn("Checkout Time");
+            dc8.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dc8);
+
+            DataColumn dc9 = new DataColumn("Borrow Expire Time");
+            dc9.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dc9);
+            
+            return dtTable;
+        }
+
+        /// <summary>
+        /// Validate the XML file format and fixed the tags.
+        /// </summary>
+        /// <param name="FilePath">Path of XML file</param>
+        /// <returns>Return XML file Path</returns>
+        private string XMLFileErrorCorection(string FilePath)
+        {
+            try
+            {
+                //Create a temporary XML file
+                string strFilePathNew = Environment.CurrentDirectory + "\\Temp_" + Path.GetFileName(FilePath);
+                // On Windows, File.Copy cannot overwrite a hidden file even with overwrite set,
+                // and an earlier run leaves this file hidden, so it is deleted first.
+                if (File.Exists(strFilePathNew))
+                {
+                    File.Delete(strFilePathNew);
+                }
+                File.Copy(FilePath, strFilePathNew, true);
+                File.SetAttributes(strFilePathNew, FileAttributes.Hidden);
+                
+                StringBuilder strBuild = new StringBuilder();
+                string[] strArr = File.ReadAllLines(strFilePathNew);
+                foreach (string strItem in strArr)
+                {
+                    // Only lines holding both '<' and '>' survive, so blank lines, text lines and
+                    // any tag split across several lines are dropped before repair.
+                    if (strItem.Contains("<") && strItem.Contains(">"))
+                        strBuild.Append(strItem + "\n");
+                }
+                // The trailing "\n" leaves an empty last entry; it matches neither branch below
+                // and is dropped.
+                strArr = strBuild.ToString().Split('\n');
+
+                strBuild = new StringBuilder();
+                int intArrCnt = 0;
+                // Lines are tested exactly as read. A line with leading spaces does not start with
+                // '<', so it matches neither branch and is left out of the rewritten file.
+                foreach (string strItem in strArr)
+                {
+                    // These lines are already balanced: declarations, self-closed tags, closing
+                    // tags, and the bare FEATURE and USED tags that wrap child elements.
+                    if ((strItem.StartsWith("<?") && strItem.EndsWith("?>")) || //Start and End XML Tag check
+                        (strItem.StartsWith("<") && strItem.EndsWith("/>")) ||
+                        (strItem.StartsWith("</") && strItem.EndsWith(">")) ||
+                        strItem.ToUpper().Equals("<USED>") ||
+                        strItem.ToUpper().Equals("</USED>") ||
+                        strItem.ToUpper().Equals("</FEATURE>") ||
+                        strItem.ToUpper().Equals("<FEATURE>"))
+                    {
+                        strBuild.Append(strItem + "\r\n");
+                    }
+                    else if (strItem.StartsWith("<") && strItem.EndsWith(">")) //auto correct XML tag
+                    {
+                        string strTagName = string.Empty;
+                        bool blnItemFound = false;
+                        // The tag name ends at the first space when there are attributes, else
+                        // just before the final '>'.
+                        if (strItem.IndexOf(' ') > 0)
+                        {
+                            // For example, "<FEATURE NAME=\"A\">" has its first space at 8, so
+                            // Substring(1, 7) gives "FEATURE" and the search looks for
+                            // "</FEATURE>".
+                            strTagName = strItem.Substring(1, strItem.IndexOf(' ') - 1);
+                        }
+                        else
+                        {
+                            // For example, "<USER>" has length 6, so Substring(1, 4) gives "USER".
+                            strTagName = strItem.Substring(1, strItem.Length - 2);
+                        }
+                        strTagName = "</" + strTagName + ">";
+                        // The search covers only later lines and needs an exact, case-sensitive
+                        // match of the whole line, so an indented or differently cased closing tag
+                        // does not count as found.
+                        for (int intIndex = intArrCnt + 1; intIndex < strArr.Length; intIndex++)
+                        {
+                            if (strArr[intIndex].Equals(strTagName))
+                            {
+                                blnItemFound = true;
+                                break;
+                            }
+                        }
+                        //XML tag for denial list
+                        if (strItem == "<DENIALS>")
+                            blnItemFound = true;
+                        
+                        if (!blnItemFound)
+                        {
+                            // An open tag with no later closing tag is made self-closing. Every
+                            // '>' on the line is replaced, so a '>' inside an attribute value also
+                            // becomes "/>".
+                            strTagName = strItem.Replace(">", "/>");
+                            strBuild.Append(strTagName + "\r\n");
+                        }
+                        else
+                        {
+                            strBuild.Append(strItem + "\r\n");
+                        }
+                    }
+                    // This must advance for every entry, including dropped ones, so that the
+                    // forward search above starts just after the current line in strArr.
+                    intArrCnt = intArrCnt + 1;
+                }
+                // WriteAllText cannot replace a hidden file, so the hidden copy is deleted before
+                // the repaired text is written and hidden again.
+                File.Delete(strFilePathNew);
+                File.WriteAllText(strFilePathNew, strBuild.ToString());
+                File.SetAttributes(strFilePathNew, FileAttributes.Hidden);
+
+                // The caller loads this repaired copy and never the original report.
+                return strFilePathNew;
+            }
+            catch (Exception ex)
+            {
+                // "throw ex" resets the exception's stack trace to this point.
+                throw ex;
+            }
+        }
+        #endregion
+    }
+}

@@ -1,0 +1,255 @@
+using System;
+using System.Data;
+using System.Collections;
+using System.Linq;
+using System.Text;
+using System.IO;
+
+namespace VertexDLL
+{
+    public class Vertex
+    {
+        /// <summary>
+        /// Returns a DataSet holding the single table built below. A blank path skips reading and
+        /// yields the empty six-column table; blank lines are dropped on read.
+        /// </summary>
+        public DataSet GetData(string FilePath)
+        {
+            try
+            {
+                ArrayList arrayList = new ArrayList();
+                DataTable tableForOutPut1 = new DataTable();
+                tableForOutPut1.TableName = "VertexOutPut";
+                DataSet set = new DataSet();
+                string feature = string.Empty;
+                string userName = string.Empty;
+                string hostName = string.Empty;
+                string line = string.Empty;
+                string availableLicenses = string.Empty;
+                Hashtable hashtable = new Hashtable();
+                string ipAddress = string.Empty;
+                string licHandle = string.Empty;
+                int index = 0;
+                bool found;
+                if (FilePath.Trim() != string.Empty)
+                {
+                    StreamReader reader = new StreamReader(FilePath, Encoding.Default);
+                    string readLine = string.Empty;
+                    while (readLine != null)
+                    {
+                        readLine = reader.ReadLine();
+                        if ((readLine != null) && (readLine != string.Empty))
+                        {
+                            arrayList.Add(readLine);
+                        }
+                    }
+                    reader.Close();
+                }
+                // Replaces the table created above, so the "VertexOutPut" name set earlier is not
+                // kept.
+                tableForOutPut1 = GetDataTableForOutPut1();
+                if (arrayList.Count > 0)
+                {
+                    for (; index < arrayList.Count; index++)
+                    {
+                        try
+                        {
+                            line = arrayList[index].ToString();
+                            // The available-licenses section runs until a blank line or the
+                            // "Current license usage:" heading; each line is "feature count" split
+                            // on single spaces. If the file ends inside the section, the indexer
+                            // throws ArgumentOutOfRangeException.
+                            if (line.Trim().Equals("Total number of available licenses:"))
+                            {
+                                index++;
+                                line = string.Empty;
+                                line = arrayList[index].ToString();
+                                while (!(line.Trim().Equals(string.Empty) || line.Trim().Equals("Current license usage:")))
+                                {
+                                    string[] parts = line.Split(new char[] { ' ' });
+                                    if (parts.Length != 0)
+                                    {
+                                        // Add throws ArgumentException on a repeated feature name,
+                                        // and parts[1] throws when a line has no space.
+                                        hashtable.Add(parts[0], parts[1]);
+                                    }
+                                    index++;
+                                    line = arrayList[index].ToString().Trim();
+                                }
+                            }
+                            // Line may still hold the heading that ended the section above, so the
+                            // usage section is picked up in the same pass without reading it
+                            // again.
+                            if (!line.Trim().Equals(string.Empty) && line.Trim().Equals("Current license usage:"))
+                            {
+                                index++;
+                                if (index < arrayList.Count)
+                                {
+                                    // This inner loop consumes the rest of the file, so the outer
+                                    // loop stops after it.
+                                    for (; index < arrayList.Count; index++)
+                                    {
+                                        line = string.Empty;
+                                        line = arrayList[index].ToString();
+                                        line = line.Trim();
+                                        // A line counts as a feature header when, after turning
+                                        // ':' into a space and trimming, it matches a key from the
+                                        // available-licenses section; "Feature1:" becomes
+                                        // "Feature1". Every other non-empty line is taken as a
+                                        // usage line for the most recent feature.
+                                        if (!line.Trim().Equals(string.Empty) && hashtable.Contains(line.Replace(':', ' ').Trim()))
+                                        {
+                                            feature = line.Replace(':', ' ').Trim();
+                                            availableLicenses = (string)hashtable[feature];
+                                        }
+                                        else if (!line.Trim().Equals(string.Empty))
+                                        {
+                                            userName = string.Empty;
+                                            // Fields from the previous usage line are cleared so a
+                                            // line that yields no user (neither "<userUnknown>,"
+                                            // nor a backslash) gets an empty user rather than the
+                                            // last one.
+                                            hostName = string.Empty;
+                                            ipAddress = string.Empty;
+                                            licHandle = string.Empty;
+                                            // Tabs become spaces and double spaces collapse until
+                                            // none remain, so the Split below gives one field per
+                                            // token; a run of four spaces takes two passes.
+                                            while ((line.LastIndexOf("  ") > 0) || (line.LastIndexOf("\t") > 0))
+                                            {
+                                                line = line.Replace("\t", " ");
+                                                line = line.Replace("  ", " ");
+                                            }
+                                            string[] fields = line.Split(new char[] { ' ' });
+                                            if (fields.Length != 0)
+                                            {
+                                                if (fields[2].Trim().Equals("<userUnknown>,"))
+                                                {
+                                                    userName = "UserUnknown";
+                                                }
+                                                else if (fields[2].Trim().Contains('\\'))
+                                                {
+                                                    // Takes the text after the backslash and drops the
+                                                    // last character, e.g. "DOM\jsmith," gives "jsmith".
+                                                    userName = fields[2].Substring(fields[2].IndexOf('\\') + 1, (fields[2].Length - fields[2].IndexOf('\\')) - 2);
+                                                }
+                                                string hostPart = fields[3].Trim();
+                                                hostName = hostPart.Split(new char[] { '(' })[0].Split(new char[] { '.' })[0];
+                                                ipAddress = hostPart.Split(new char[] { '(' })[1].Split(new char[] { ':' })[0];
+                                                // Handle is the text between ":" and ")", e.g. "42".
+                                                licHandle = hostPart.Split(new char[] { '(' })[1].Split(new char[] { ':' })[1].Split(new char[] { ')' })[0];
+                                            }
+                                            DataRow row = tableForOutPut1.NewRow();
+                                            // Rows before any feature header carry an empty
+                                            // feature and count, since feature starts empty.
+                                            row[0] = feature;
+                                            row[1] = availableLicenses;
+                                            row[2] = userName;
+                                            row[3] = hostName;
+                                            row[4] = ipAddress;
+                                            row[5] = licHandle;
+                                            tableForOutPut1.Rows.Add(row);
+                                        }
+                                    }
+                                }
+                                else
+                                {
+                                    // With the heading on the last line there is no usage data, so
+                                    // every feature gets a row with blank user fields; the pass
+                                    // below then finds them all present.
+                                    foreach (DictionaryEntry entry in hashtable)
+                                    {
+                                        DataRow row3 = tableForOutPut1.NewRow();
+                                        row3[0] = entry.Key;
+                                        row3[1] = entry.Value;
+                                        row3[2] = string.Empty;
+                                        row3[3] = string.Empty;
+                                        row3[4] = string.Empty;
+                                        row3[5] = string.Empty;
+                                        tableForOutPut1.Rows.Add(row3);
+                                    }
+                                }
+                            }
+                        }
+                        catch (Exception exception1)
+                        {
+                            throw exception1;
+                        }
+                    }
+                }
+                // Features with no usage line still get one row with blank user fields. The lookup
+                // is a linear scan of the table per feature, so cost grows with features times
+                // rows.
+                foreach (DictionaryEntry entry in hashtable)
+                {
+                    found = false;
+                    for (int i = 0; i < tableForOutPut1.Rows.Count; i++)
+                    {
+                        if (tableForOutPut1.Rows[i][0].ToString() == entry.Key.ToString())
+                        {
+                            found = true;
+                            break;
+                        }
+                    }
+                    if (!found)
+                    {
+                        DataRow row2 = tableForOutPut1.NewRow();
+                        row2[0] = entry.Key;
+                        row2[1] = entry.Value;
+                        row2[2] = string.Empty;
+                        row2[3] = string.Empty;
+                        row2[4] = string.Empty;
+                        row2[5] = string.Empty;
+                        tableForOutPut1.Rows.Add(row2);
+                    }
+                }
+                if (tableForOutPut1 != null)
+                {
+                    set.Tables.Add(tableForOutPut1);
+                }
+                return set;
+            }
+            catch (ArgumentOutOfRangeException exception2)
+            {
+                throw exception2;
+            }
+            catch (IOException exception3)
+            {
+                throw exception3;
+            }
+            catch (Exception exception4)
+            {
+                throw exception4;
+            }
+        }
+
+        /// <summary>
+        /// Six string columns; GetData fills them by position 0 to 5 in this order, so reordering
+        /// here shifts every value.
+        /// </summary>
+        private DataTable GetDataTableForOutPut1()
+        {
+            DataTable table = new DataTable();
+            DataColumn column = new DataColumn("Feature");
+            column.DataType = Type.GetType("System.String");
+            table.Columns.Add(column);
+            DataColumn column2 = new DataColumn("NumberOfAvailableLic");
+            column2.DataType = Type.GetType("System.String");
+            table.Columns.Add(column2);
+            DataColumn column3 = new DataColumn("UserName");
+            column3.DataType = Type.GetType("System.String");
+            table.Columns.Add(column3);
+            DataColumn column4 = new DataColumn("HostName");
+            column4.DataType = Type.GetType("System.String");
+            table.Columns.Add(column4);
+            DataColumn column5 = new DataColumn("IPv4");
+            column5.DataType = Type.GetType("System.String");
+            table.Columns.Add(column5);
+            DataColumn column6 = new DataColumn("LicHandle");
+            column6.DataType = Type.GetType("System.String");
+            table.Columns.Add(column6);
+            return table;
+        }
+
+    }
+}
