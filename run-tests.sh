@@ -1,5 +1,5 @@
 #!/usr/bin/env bash
-# Builds the whole suite (FlexReport.slnx) and runs every test assembly (*/tests/bin/Release/*.Tests.dll)
+# Builds the whole suite (FlexReport.slnx) and runs every test project's assembly (*.Tests.csproj/.vbproj)
 # under Mono, inside Xvfb, with MONO_IOMAP=all so that the code's backslash paths stand.
 # Closes with one line: "tests: N passed, N failed".
 set -uo pipefail
@@ -9,8 +9,9 @@ dotnet build FlexReport.slnx -c Release -nologo -v q -clp:ErrorsOnly || exit 1
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 results="$(mktemp -d)"
 passed=0; failed=0; status=0
-for dll in $(find . -path '*/tests/bin/Release/*.Tests.dll' -not -path './install/*' | sort); do
-  name=$(basename "$dll" .dll)
+for proj in $(git ls-files '*.Tests.csproj' '*.Tests.vbproj' | sort); do
+  name=$(basename "${proj%.*}")
+  dll="$(dirname "$proj")/bin/Release/$name.dll"
   echo "== $name"
   xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$dll" -noshadow -xml "$results/$name.xml" || status=1
   if [ -f "$results/$name.xml" ]; then

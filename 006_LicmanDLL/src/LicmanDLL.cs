@@ -160,7 +160,6 @@ namespace LicmanDLL
                             {
                                 for (int j = i + 1; j < Temparray.Count; j++)
                                 {
-                                    str1 = string.Empty;
                                     str2 = string.Empty;
                                     str4 = string.Empty;
                                     str6 = string.Empty;
@@ -206,15 +205,15 @@ namespace LicmanDLL
                                     // Every comparison here has to hold before the later line
                                     // counts as the close of this session. If none matches before
                                     // the end of the log, the session gets no dt3 row.
-                                    if (str4.Equals(str3) && str9.Equals(str5) && str11.Equals(str10) && str13.Equals(str12) && str7.Equals("0"))
+                                    if (str4.Equals(str3) && str9.Equals(str5) && str11.Equals(str12) && str13.Equals(str14) && str7.Equals("0"))
                                     {
                                         DataRow row1 = dt3.NewRow();
                                         row1[0] = str1;
                                         row1[1] = str2;
                                         row1[2] = str3;
                                         row1[3] = str5;
-                                        row1[4] = str10;
-                                        row1[5] = str12;
+                                        row1[4] = str12;
+                                        row1[5] = str14;
                                         row1[6] = st16;
                                         dt3.Rows.Add(row1);
                                         break;
@@ -437,7 +436,7 @@ namespace LicmanDLL
                                                 str15 = values1[7].Trim();
                                                 strtime1 = values1[8].Trim();
                                             }
-                                            if (str4.Equals(str3) && str9.Equals(str5) && str11.Equals(str10) && str13.Equals(str12) && str7.Equals("1"))
+                                            if (str4.Equals(str3) && str9.Equals(str5) && str11.Equals(str12) && str13.Equals(str14) && str7.Equals("1"))
                                             {
                                                 try
                                                 {
