@@ -115,7 +115,7 @@ Partial Public Class FlexHTMLGen
             folder = mFolder & "\"
             parentfolder = My.Computer.FileSystem.GetParentPath(folder) & "\"
 
-            citems = My.Computer.FileSystem.ReadAllText(htmpath).Split(vbNewLine)
+            citems = Split(My.Computer.FileSystem.ReadAllText(htmpath), vbNewLine)
             If citems.Length > 0 Then
                 For Each controlText In citems
                     If controlText Like "*<META HTTP-EQUIV=""REFRESH""*" Then
@@ -143,9 +143,9 @@ Partial Public Class FlexHTMLGen
                         controlText = Replace(controlText, ".thumbnail {float:left; width:", "").Trim
                         itemwidth = Val(controlText)
                         ' Inverse of the thumbnail width Save writes, so the column count survives
-                        ' a reopen: 800 px and 3 per row give 800/3 - 30 = 237, and 800 \ (237 +
-                        ' 20) = 3. It uses whatever rWidth holds when this line is reached.
-                        itemCount = rWidth \ (itemwidth + 20)  ' per image 10px margin at left and right, 2 x 10
+                        ' a reopen: 800 px and 3 per row give 800/3 - 30 = 237, and 800 / (237 +
+                        ' 30) rounds to 3. It uses whatever rWidth holds when this line is reached.
+                        itemCount = CInt(rWidth / (itemwidth + 30))
                     ElseIf controlText Like "*<img src=""*" Then
                         controlText = Replace(controlText, "<img src=""", "")
                         fpath = controlText.Split("""")(0)
