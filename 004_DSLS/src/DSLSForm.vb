@@ -680,13 +680,13 @@ Public Class DSLSForm
                     If dtDetailedLogTablePrev.Rows.Count > 0 Then
                         DebugLog(Now() & " DSLS PutLogTablePrev append count: " & dtDetailedLogTablePrev.Rows.Count.ToString)
                         If OleDBConnStr <> String.Empty Then
-                            MDBPutLogTablePrev(cnn1, dtDetailedLogTablePrev)
+                            MDBPutLogTablePrev(cnn1, dtDetailedLogTablePrev, "DSLS")
                         ElseIf sqlConnStr <> String.Empty Then
                             ' No transaction is open at this point, so SQLtrans is passed as
                             ' Nothing.
-                            SQLServer_PutLogTablePrev(sqlConn, SQLtrans, dtDetailedLogTablePrev)
+                            SQLServer_PutLogTablePrev(sqlConn, SQLtrans, dtDetailedLogTablePrev, "DSLS")
                         ElseIf XmlConnStr <> String.Empty Then
-                            SQLServer_PutLogTablePrev(sqlConn, SQLtrans, dtDetailedLogTablePrev)
+                            SQLServer_PutLogTablePrev(sqlConn, SQLtrans, dtDetailedLogTablePrev, "DSLS")
                         End If
                     End If
                 End If

@@ -8,7 +8,7 @@ Public Class DSLSRptLog
     ''' strDSLSLastRowString) are processed. Both ByRef values are updated to the new position. Any
     ''' exception, including an empty log, returns a DataSet holding only an "Error" table.
     ''' </summary>
-    Public Function ReadDSLSLog(ByVal strFullpath As String, ByVal bDSLSCompleteLog As Boolean, _
+    Public Function ReadDSLSLogFile(ByVal strFullpath As String, ByVal bDSLSCompleteLog As Boolean, _
                                 ByRef DSLSLastRowID As Long, ByRef strDSLSLastRowString As String, _
                                 Optional ByVal bOnlyDenials As Boolean = False) As DataSet
         ' FileShare.ReadWrite lets the file be opened while the license server still has it open
@@ -149,6 +149,7 @@ Public Class DSLSRptLog
                                 strLine.IndexOf("no more available license") > 0) Then 'if row length>0  
 
                                 strOutWhy = ""
+                                sLog = ""
 
                                 ' With bOnlyDenials, only denial lines set sLog.
                                 If bOnlyDenials = False Then
@@ -231,6 +232,7 @@ Public Class DSLSRptLog
                                         End If
 
                                     Case "DENY"
+                                        strState = sLog
 
                                         'Line with DENY info taking fields apart.
                                         Dim iIndexLineChar As Integer = strLine.IndexOf("LICENSESERV ")

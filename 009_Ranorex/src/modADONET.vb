@@ -676,15 +676,17 @@ Module modADONET
         End Try
     End Function
 
-    Function MDBPutLogTablePrev(ByVal cnn1 As System.Data.OleDb.OleDbConnection, ByVal dtLogTable As DataTable) As Boolean
+    Function MDBPutLogTablePrev(ByVal cnn1 As System.Data.OleDb.OleDbConnection, ByVal dtLogTable As DataTable, ByVal sLicenseSystem As String) As Boolean
         Dim tempcmd As New OleDb.OleDbCommand
         tempcmd.Connection = cnn1
 
         Try
-            ' Jet accepts DELETE * and double-quoted text literals. Only the previous rows of this
-            ' one license system are removed, and rows of other systems are kept.
-            tempcmd.CommandText = "DELETE * FROM tblUserDetailedLogPrev WHERE LicenseSystem=""Ranorex"""
+            ' Jet accepts DELETE *. Only the previous rows of the caller's license system are
+            ' removed, and rows of other systems are kept.
+            tempcmd.CommandText = "DELETE * FROM tblUserDetailedLogPrev WHERE LicenseSystem=?"
+            tempcmd.Parameters.AddWithValue("LicenseSystem", sLicenseSystem)
             tempcmd.ExecuteNonQuery()
+            tempcmd.Parameters.Clear()
 
             Dim iZaehler As Integer
             Dim dDateTime1 As Date
@@ -753,6 +755,20 @@ Module modADONET
 
         Catch e As Exception
 
+        End Try
+    End Function
+
+    ' Removes the stored open checkouts of one license system, as MDBPutLogTablePrev does before
+    ' it writes.
+    Function MDBClearLogTablePrev(ByVal cnn1 As System.Data.OleDb.OleDbConnection, ByVal sLicenseSystem As String) As Boolean
+        Dim tempcmd As New OleDb.OleDbCommand
+        tempcmd.Connection = cnn1
+        Try
+            tempcmd.CommandText = "DELETE * FROM tblUserDetailedLogPrev WHERE LicenseSystem=?"
+            tempcmd.Parameters.AddWithValue("LicenseSystem", sLicenseSystem)
+            tempcmd.ExecuteNonQuery()
+            Return True
+        Catch e As Exception
         End Try
     End Function
 
@@ -1353,7 +1369,7 @@ Module modADONET
             Return Nothing
         End Try
     End Function
-    Function SQLServer_PutLogTablePrev(ByVal sqlConn As SqlConnection, ByVal mySQLTrans As SqlTransaction, ByVal dtLogTable As DataTable) As Boolean
+    Function SQLServer_PutLogTablePrev(ByVal sqlConn As SqlConnection, ByVal mySQLTrans As SqlTransaction, ByVal dtLogTable As DataTable, ByVal sLicenseSystem As String) As Boolean
         Dim tempcmd As New SqlCommand
         tempcmd.Connection = sqlConn
 
@@ -1376,8 +1392,10 @@ Module modADONET
 
             ' Only rows stored under this license-system value are deleted. Previous snapshot rows
             ' from other license systems stay in the table.
-            tempcmd.CommandText = "DELETE FROM tblUserDetailedLogPrev WHERE LicenseSystem='Ranorex'"
+            tempcmd.CommandText = "DELETE FROM tblUserDetailedLogPrev WHERE LicenseSystem=@LicenseSystem"
+            tempcmd.Parameters.AddWithValue("@LicenseSystem", sLicenseSystem)
             tempcmd.ExecuteNonQuery()
+            tempcmd.Parameters.Clear()
 
             Dim iZaehler As Integer
             Dim dDateTime1 As Date
@@ -1491,6 +1509,19 @@ Module modADONET
             mySQLTrans.Commit()
         Catch e As Exception
 
+        End Try
+    End Function
+    ' Removes the stored open checkouts of one license system, as SQLServer_PutLogTablePrev does
+    ' before it writes.
+    Function SQLServer_ClearLogTablePrev(ByVal sqlConn As SqlConnection, ByVal sLicenseSystem As String) As Boolean
+        Dim tempcmd As New SqlCommand
+        tempcmd.Connection = sqlConn
+        Try
+            tempcmd.CommandText = "DELETE FROM tblUserDetailedLogPrev WHERE LicenseSystem=@LicenseSystem"
+            tempcmd.Parameters.AddWithValue("@LicenseSystem", sLicenseSystem)
+            tempcmd.ExecuteNonQuery()
+            Return True
+        Catch e As Exception
         End Try
     End Function
     Function MDB_AddTo_tblPingedHosts(ByVal cnn1 As System.Data.OleDb.OleDbConnection, ByVal sServerName As String, ByVal sFeature As String, ByVal sUserName As String, ByVal sUserHost As String, ByVal dDateCheckedOutDate As Date, ByVal dDateLingerDate As Date, ByVal iLicHandle As Integer, ByVal dDatePingDate As Date, ByVal sPingResult As String) As Boolean

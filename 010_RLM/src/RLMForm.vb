@@ -42,7 +42,7 @@ Public Class RLMForm
                 DebugLog(Now & " Debug log (ProcessRLM) arguments: " & sArg)
             Next
 
-            If args.Length > 0 Then
+            If args.Length > 1 Then
                 iInterval = 10
                 Try
                     ' A non-numeric registry value throws during conversion; the error is logged
@@ -145,8 +145,6 @@ Public Class RLMForm
                     sPort = "5054"
                 End If
                 DebugLog(Now & " Debug log (ProcessRLM) sPort: " & sPort)
-                ' With no mode argument args(1) throws; Form1_Load's catch logs it and the process
-                ' ends.
                 DebugLog(Now & " Debug log (ProcessRLM) arguments(1): " & args(1))
                 ' The mode is compared case-insensitively. Any mode other than IMPORT or SERVICE
                 ' ends the process without reading anything.
@@ -743,19 +741,19 @@ Public Class RLMForm
             If Not dtDetailedLogTablePrevTmp Is Nothing AndAlso dtDetailedLogTablePrevTmp.Rows.Count > 0 Then
                 DebugLog(Now & " RLM PutLogTablePrev append count: " & dtDetailedLogTablePrevTmp.Rows.Count.ToString)
                 If sConnStr <> String.Empty Then
-                    MDBPutLogTablePrev(cnn1, dtDetailedLogTablePrevTmp)
+                    MDBPutLogTablePrev(cnn1, dtDetailedLogTablePrevTmp, "RLM")
                 ElseIf sConnectionString <> String.Empty Then
-                    SQLServer_PutLogTablePrev(sqlConn, sqlTrans, dtDetailedLogTablePrevTmp)
+                    SQLServer_PutLogTablePrev(sqlConn, sqlTrans, dtDetailedLogTablePrevTmp, "RLM")
                 ElseIf sConnectionStringServer <> String.Empty Then
-                    SQLServer_PutLogTablePrev(sqlConn, sqlTrans, dtDetailedLogTablePrevTmp)
+                    SQLServer_PutLogTablePrev(sqlConn, sqlTrans, dtDetailedLogTablePrevTmp, "RLM")
                 End If
             Else
                 If sConnStr <> String.Empty Then
-                    MDBClearLogTablePrev(cnn1)
+                    MDBClearLogTablePrev(cnn1, "RLM")
                 ElseIf sConnectionString <> String.Empty Then
-                    SQLServer_ClearLogTablePrev(sqlConn)
+                    SQLServer_ClearLogTablePrev(sqlConn, "RLM")
                 ElseIf sConnectionStringServer <> String.Empty Then
-                    SQLServer_ClearLogTablePrev(sqlConn)
+                    SQLServer_ClearLogTablePrev(sqlConn, "RLM")
                 End If
             End If
         Catch ex As Exception

@@ -4,8 +4,8 @@ Imports Microsoft.VisualBasic.DateAndTime
 
 ''' <summary>
 ''' Parses an RLM report log into DataTables. All working tables are rebuilt on each
-''' ProcessLicenseinfo call; dtbOutput3new and dtbOutput4new are the copies that get returned,
-''' sorted by file position.
+''' GetFeatureUsageAndDetailedLogTable call; dtbOutput3new and dtbOutput4new are the copies that
+''' get returned, sorted by file position.
 ''' </summary>
 Public Class RlmRptLog
 
@@ -28,7 +28,7 @@ Public Class RlmRptLog
     ''' with only an "Error" table of one ErrorText row. RLMLastRowID and strRLMLastRowString carry
     ''' the resume position from one call to the next.
     ''' </summary>
-    Public Function ProcessLicenseinfo(ByVal strFullpath As String, ByVal bRLMCompleteLog As Boolean, ByRef RLMLastRowID As Int64, ByRef strRLMLastRowString As String) As DataSet
+    Public Function GetFeatureUsageAndDetailedLogTable(ByVal strFullpath As String, ByVal bRLMCompleteLog As Boolean, ByRef RLMLastRowID As Int64, ByRef strRLMLastRowString As String) As DataSet
         debugIndex = 0
         debugTime = Timer
         log = "-------------------------------"
@@ -491,7 +491,8 @@ Try
 
 
                                 Case "DENY"
-                                    ' A denial whose field 8 is "0" gets no Denials row.
+                                    ' A denial whose field 8 is "0" gets neither a Denials row nor a row of
+                                    ' its own.
                                     If ProductArray(8).ToString = "0" = False Then
                                         Select Case intFormat
 
@@ -529,6 +530,8 @@ Try
                                         dataRow5("DateAndTime") = dtDateAndTime
                                         dtbOutput5.Rows.Add(dataRow5)
 
+                                    Else
+                                        dataRow1 = Nothing
                                     End If
 
                                 ' Reached when the first word only begins with OUT, IN or DENY,
@@ -817,7 +820,7 @@ End Try
                                     NewRow("DateAndTimeIn") = InRow("DateAndTime")
                                     deletedIn.Add(InRow, InRow("Index").ToString)
                                     If NewRow("Roam_days") <> 0 Then
-                                        ' Keyed by Index so the Log loop in ProcessLicenseinfo can
+                                        ' Keyed by Index so the Log loop in GetFeatureUsageAndDetailedLogTable can
                                         ' mark this IN with Cur_roam -1.
                                         roamingInRows.Add(InRow, CStr(InRow("Index")))
                                         Exit For
