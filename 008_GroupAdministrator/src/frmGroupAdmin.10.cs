@@ -165,7 +165,7 @@ namespace Group_Administrator
                     // "None" is always the first choice, ahead of the group names. AllowFreeText
                     // false limits the cell to the listed entries.
                     templateComboBox.Items.Add(new object[] { "None" });  
-                    foreach (DataRow foundRow in ds.Tables[0].Rows)
+                    foreach (System.Data.DataRow foundRow in ds.Tables[0].Rows)
                     {
                         templateComboBox.Items.Add(new object[] { foundRow["GroupName"].ToString() });
                     }
@@ -360,7 +360,7 @@ namespace Group_Administrator
                 if (ds.Tables[0].Rows.Count > 0)
                 {
                     templateComboBox.Items.Add(new object[] { "None" });  
-                    foreach (DataRow foundRow in ds.Tables[0].Rows)
+                    foreach (System.Data.DataRow foundRow in ds.Tables[0].Rows)
                     {
                         // Host groups come from the HostGroupName field, not GroupName.
                         templateComboBox.Items.Add(new object[] { foundRow["HostGroupName"].ToString() });

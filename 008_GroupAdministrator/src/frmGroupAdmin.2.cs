@@ -301,7 +301,7 @@ namespace Group_Administrator
 
                     if(appNameSet.Tables[0].Rows.Count > 0)
                     {
-                        foreach(DataRow row in appNameSet.Tables[0].Rows)
+                        foreach(System.Data.DataRow row in appNameSet.Tables[0].Rows)
                         {
                             this.lBoxFeatureName.Items.Add(row["AppName"]);
                         }
@@ -311,7 +311,7 @@ namespace Group_Administrator
 
                     if (appGroupSet.Tables[0].Rows.Count > 0)
                     {
-                        foreach (DataRow row in appGroupSet.Tables[0].Rows)
+                        foreach (System.Data.DataRow row in appGroupSet.Tables[0].Rows)
                         {
                             this.lBoxFeatureGroup.Items.Add(row["AppGroupName"]);
                         }
@@ -333,7 +333,7 @@ namespace Group_Administrator
 
                     if (serverNameSet.Tables[0].Rows.Count > 0)
                     {
-                        foreach (DataRow row in serverNameSet.Tables[0].Rows)
+                        foreach (System.Data.DataRow row in serverNameSet.Tables[0].Rows)
                         {
                             this.lBoxServerName.Items.Add(row["ServerName"]);
                         }
@@ -343,7 +343,7 @@ namespace Group_Administrator
 
                     if (serverGroupSet.Tables[0].Rows.Count > 0)
                     {
-                        foreach (DataRow row in serverGroupSet.Tables[0].Rows)
+                        foreach (System.Data.DataRow row in serverGroupSet.Tables[0].Rows)
                         {
                             this.lBoxServerGroup.Items.Add(row["ServerGroupName"]);
                         }

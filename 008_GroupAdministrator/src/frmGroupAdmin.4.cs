@@ -16,7 +16,6 @@ using DevComponents.DotNetBar.Controls;
 using Xceed.Grid;
 using System.Data.OleDb;
 using System.Data.SqlTypes;
-using Excel = Microsoft.Office.Interop.Excel;
 
 namespace Group_Administrator
 {

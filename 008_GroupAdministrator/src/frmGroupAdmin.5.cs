@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using DevComponents.DotNetBar.Rendering;
 using DevComponents.DotNetBar;
 using DevComponents.Editors;
-using GARepository;
 using Microsoft.Practices.EnterpriseLibrary.Data;
 using System.Data.Common;
 using System.IO;

@@ -13,8 +13,6 @@ namespace Group_Administrator
 {
     public partial class frmGroupAdmin : DevComponents.DotNetBar.Office2007RibbonForm
     {
-        clsGroupAdminData objclsGroupAdminData;
-        bool bFilteredButton;
 
         /// <summary>
         /// Rebuilds the grid for servers and their server groups. bFiltered selects the filtered
