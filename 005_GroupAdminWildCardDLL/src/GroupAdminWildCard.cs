@@ -77,7 +77,7 @@ namespace GroupAdminWildCard_DLL
 
                 if (log)
                 {
-                    if (tempPath == null)
+                    if (string.IsNullOrEmpty(tempPath))
                     {
                         tempPath = System.IO.Path.GetTempPath();
                     }
