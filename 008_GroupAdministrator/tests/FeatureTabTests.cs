@@ -26,28 +26,9 @@ namespace GroupAdministrator.Tests
 
     /// <summary>The Feature tab's jobs, each through the form's own handlers on a shown form, against a fresh
     /// database on the SQL Server stand-in.</summary>
-    public class FeatureTabTests : IClassFixture<StandInFixture>, IDisposable
+    public class FeatureTabTests : GroupAdminFormTest
     {
-        private readonly SqlStandIn sql;
-        private readonly string configFile = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile;
-        private readonly string savedConfig;
-        private readonly string db = "ga" + Guid.NewGuid().ToString("N").Substring(0, 12);
-
-        private frmGroupAdmin form;
-        private readonly List<string> messages = new List<string>();
-        private Func<string, DialogResult> answer = text => DialogResult.Yes;
-
-        public FeatureTabTests(StandInFixture fixture)
-        {
-            sql = fixture.Sql;
-            savedConfig = File.Exists(configFile) ? File.ReadAllText(configFile) : null;
-            sql.WriteSuiteConfig(configFile, db);
-        }
-
-        public void Dispose()
-        {
-            if (savedConfig != null) File.WriteAllText(configFile, savedConfig); else File.Delete(configFile);
-        }
+        public FeatureTabTests(StandInFixture fixture) : base(fixture) { }
 
         // ---- Feature ----
 
@@ -286,124 +267,6 @@ namespace GroupAdministrator.Tests
                 Assert.Equal(new[] { "Do you want to save the changes?" }, messages);
                 Assert.Equal(new[] { "CATIA|new" }, Rows("SELECT AppName, Description FROM tblAppName"));
             });
-        }
-
-        // ---- the form, driven as the user drives it ----
-
-        private GridControl Grid { get { return Field<GridControl>("gridGroupAdmin"); } }
-
-        /// <summary>Runs the body on a UI thread with the form shown; message boxes are answered by
-        /// <see cref="answer"/> and their texts collected.</summary>
-        private void OnForm(Action body)
-        {
-            ExceptionDispatchInfo failure = null;
-            var thread = new Thread(() =>
-            {
-                MessageBoxEx.Answer = (owner, text, caption, buttons, icon, defaultButton) =>
-                {
-                    messages.Add(text);
-                    return buttons == MessageBoxButtons.YesNo ? answer(text) : DialogResult.OK;
-                };
-                try
-                {
-                    form = new frmGroupAdmin();
-                    form.Show();
-                    Application.DoEvents();
-                    body();
-                }
-                catch (Exception ex)
-                {
-                    failure = ExceptionDispatchInfo.Capture(ex);
-                    Console.Error.WriteLine("messages shown: " + string.Join(" / ", messages));
-                }
-                finally
-                {
-                    answer = text => DialogResult.No;
-                    if (form != null) { form.Close(); form.Dispose(); }
-                    MessageBoxEx.Answer = null;
-                }
-            });
-            thread.SetApartmentState(ApartmentState.STA);
-            thread.Start();
-            thread.Join();
-            if (failure != null) failure.Throw();
-        }
-
-        private T Field<T>(string name)
-        {
-            return (T)typeof(frmGroupAdmin).GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
-        }
-
-        private void Click(string buttonItem)
-        {
-            Field<ButtonItem>(buttonItem).PerformClick();
-            Application.DoEvents();
-        }
-
-        private void Save()
-        {
-            Field<ButtonX>("btnSave").PerformClick();
-            Application.DoEvents();
-        }
-
-        /// <summary>Types the values into the grid's insertion row and commits it, as the user does.</summary>
-        private void Type(params (string field, string value)[] values)
-        {
-            InsertionRow row = Field<InsertionRow>("insertionRow");
-            foreach (var v in values)
-            {
-                Grid.CurrentCell = row.Cells[v.field];
-                row.Cells[v.field].Value = v.value;
-            }
-            row.EndEdit();
-        }
-
-        /// <summary>Changes a data row's cell, as the user does in the grid.</summary>
-        private void Edit(int row, string field, string value)
-        {
-            Cell cell = Grid.DataRows[row].Cells[field];
-            Grid.CurrentCell = null;   // leaves the cell the view opened its editor on, as a click elsewhere does
-            Grid.CurrentCell = cell;
-            cell.Value = value;
-        }
-
-        private void Select(params int[] rows)
-        {
-            foreach (int i in rows) Grid.DataRows[i].IsSelected = true;
-        }
-
-        private List<string> GridRows(params string[] fields)
-        {
-            return Grid.DataRows.Cast<Xceed.Grid.DataRow>()
-                .Select(r => string.Join("|", fields.Select(f => Convert.ToString(r.Cells[f].Value ?? r.Cells[f].NullText))))
-                .OrderBy(s => s, StringComparer.Ordinal).ToList();
-        }
-
-        private void Exec(string text, params object[] values)
-        {
-            using (var connection = new SqlConnection(sql.ConnectionString(db)))
-            using (var command = new SqlCommand(text, connection))
-            {
-                for (int i = 0; i < values.Length; i++) command.Parameters.AddWithValue("@p" + i, values[i]);
-                connection.Open();
-                command.ExecuteNonQuery();
-            }
-        }
-
-        /// <summary>The rows of a query, each as its columns joined by '|', sorted.</summary>
-        private List<string> Rows(string query)
-        {
-            var rows = new List<string>();
-            using (var connection = new SqlConnection(sql.ConnectionString(db)))
-            using (var command = new SqlCommand(query, connection))
-            {
-                connection.Open();
-                using (var reader = command.ExecuteReader())
-                    while (reader.Read())
-                        rows.Add(string.Join("|", Enumerable.Range(0, reader.FieldCount).Select(i => Convert.ToString(reader.GetValue(i)))));
-            }
-            rows.Sort(StringComparer.Ordinal);
-            return rows;
         }
     }
 }
