@@ -623,7 +623,7 @@ namespace GroupAdminWildCard_DLL
                                                         if (((strarrayWildcard[i]).Contains(Convert.ToChar("?"))))
                                                         {
                                                             bFetchUser = ContainStringCheckMethod(strItem, (strarrayWildcard[i]), 0);
-
+                                                            if (!bFetchUser) break;
                                                         }
                                                         else if (strItem.Contains(strarrayWildcard[i]))
                                                         {
@@ -1033,9 +1033,9 @@ namespace GroupAdminWildCard_DLL
 
                     if (bReturn)
                     {
-                        // The remaining tail must be strictly longer than the pattern before a
-                        // match is attempted. A tail of exactly the pattern's length gives false.
-                        if (strWordTemp.Substring(iTempPos, strWordTemp.Length - iTempPos).Length > strArrayWord.Length)
+                        // The remaining tail must be at least as long as the pattern before a
+                        // match is attempted.
+                        if (strWordTemp.Substring(iTempPos, strWordTemp.Length - iTempPos).Length >= strArrayWord.Length)
                         {
                             bReturn = InternalStringCheckMethod(strWordTemp.Substring(iTempPos, strWordTemp.Length - iTempPos), strArrayWord);
                             if (!bReturn)

@@ -107,13 +107,14 @@ namespace GroupAdminWildCard.Tests
         [Fact]
         public void StarAndQuestionMark_QuestionMarkPartsCaseSensitive()
         {
-            var matched = MatchFeatures(new[] { "CADRA", "cadre", "barlok", "barlin", "mexy", "mexa", "asetb", "asexb", "awbgxhc", "abgxhc" },
-                "C?D*", "*l?k", "m?*Y", "*s?t*", "*w*g?h*");
+            var matched = MatchFeatures(new[] { "CADRA", "cadre", "barlok", "barlin", "mexy", "mexa", "asetb", "aset", "asexb", "awbgxhc", "abgxhc", "xyzq", "aq" },
+                "C?D*", "*l?k", "m?*Y", "*s?t*", "*w*g?h*", "*x?z*q*");
             Assert.Equal("CADRA", matched["C?D*"]);
             Assert.Equal("barlok", matched["*l?k"]);
             Assert.Equal("mexy", matched["m?*Y"]);
-            Assert.Equal("asetb", matched["*s?t*"]);
+            Assert.Equal("aset,asetb", matched["*s?t*"]);   // the ?-word may end the name
             Assert.Equal("awbgxhc", matched["*w*g?h*"]);
+            Assert.Equal("xyzq", matched["*x?z*q*"]);      // a ?-word that is not found fails the name
         }
 
         /// <summary>Runs the process over Feature names with one group per pattern (named as the pattern);
