@@ -39,28 +39,28 @@ namespace GroupAdminWildCard.Tests
         public void Process_AddsEachMatchToItsGroup_AndASecondRunAddsNothing()
         {
             string db = NewDatabase();
-            Exec(db, "INSERT INTO tblGroups (GroupName) VALUES (@p0)", "Engineers");
-            Exec(db, "INSERT INTO tblHostGroups (HostGroupName) VALUES (@p0)", "Lab");
-            foreach (string app in new[] { "CADRA", "ACAD" }) Exec(db, "INSERT INTO tblAppName (AppName) VALUES (@p0)", app);
-            foreach (string user in new[] { "john", "joan" }) Exec(db, "INSERT INTO tblUserDetails (UserName) VALUES (@p0)", user);
-            Exec(db, "INSERT INTO tblHostDetails (HostName, HostIPv4) VALUES (@p0, @p1)", "ws1", "10.0.0.7");
-            Exec(db, "INSERT INTO tblHostDetails (HostName, HostIPv4) VALUES (@p0, @p1)", "ws2", "10.0.1.7");
-            foreach (string server in new[] { "flicserver", "db01" }) Exec(db, "INSERT INTO tblServerNames (ServerName) VALUES (@p0)", server);
+            sql.Exec(db, "INSERT INTO tblGroups (GroupName) VALUES (@p0)", "Engineers");
+            sql.Exec(db, "INSERT INTO tblHostGroups (HostGroupName) VALUES (@p0)", "Lab");
+            foreach (string app in new[] { "CADRA", "ACAD" }) sql.Exec(db, "INSERT INTO tblAppName (AppName) VALUES (@p0)", app);
+            foreach (string user in new[] { "john", "joan" }) sql.Exec(db, "INSERT INTO tblUserDetails (UserName) VALUES (@p0)", user);
+            sql.Exec(db, "INSERT INTO tblHostDetails (HostName, HostIPv4) VALUES (@p0, @p1)", "ws1", "10.0.0.7");
+            sql.Exec(db, "INSERT INTO tblHostDetails (HostName, HostIPv4) VALUES (@p0, @p1)", "ws2", "10.0.1.7");
+            foreach (string server in new[] { "flicserver", "db01" }) sql.Exec(db, "INSERT INTO tblServerNames (ServerName) VALUES (@p0)", server);
             AddWildcard(db, "Feature", "CAD*", "CAD tools");
             AddWildcard(db, "User", "j?hn", "Engineers");
             AddWildcard(db, "HostIPv4", "10.0.0.*", "Lab");
             AddWildcard(db, "Server", "*lic*", "Licence servers");
-            string groupId = Rows(db, "SELECT GroupId FROM tblGroups").Single();
-            string hostGroupId = Rows(db, "SELECT HostGroupId FROM tblHostGroups").Single();
+            string groupId = sql.Rows(db, "SELECT GroupId FROM tblGroups").Single();
+            string hostGroupId = sql.Rows(db, "SELECT HostGroupId FROM tblHostGroups").Single();
 
             for (int run = 1; run <= 2; run++)
             {
                 new GroupAdminWildCard_DLL.GroupAdminWildCard().GroupAdminWildcardProcess();
 
-                Assert.Equal(new[] { "CADRA|CAD tools" }, Rows(db, "SELECT AppName, AppGroupName FROM tblAppGroupsJunction"));
-                Assert.Equal(new[] { "john|" + groupId }, Rows(db, "SELECT UserName, GroupId FROM tblUserNameGroup"));
-                Assert.Equal(new[] { "ws1|" + hostGroupId }, Rows(db, "SELECT HostName, HostGroupId FROM tblUserNameHostGroup"));
-                Assert.Equal(new[] { "flicserver|Licence servers" }, Rows(db, "SELECT ServerName, ServerGroupName FROM tblServerGroupsJunction"));
+                Assert.Equal(new[] { "CADRA|CAD tools" }, sql.Rows(db, "SELECT AppName, AppGroupName FROM tblAppGroupsJunction"));
+                Assert.Equal(new[] { "john|" + groupId }, sql.Rows(db, "SELECT UserName, GroupId FROM tblUserNameGroup"));
+                Assert.Equal(new[] { "ws1|" + hostGroupId }, sql.Rows(db, "SELECT HostName, HostGroupId FROM tblUserNameHostGroup"));
+                Assert.Equal(new[] { "flicserver|Licence servers" }, sql.Rows(db, "SELECT ServerName, ServerGroupName FROM tblServerGroupsJunction"));
             }
         }
 
@@ -122,12 +122,12 @@ namespace GroupAdminWildCard.Tests
         private Dictionary<string, string> MatchFeatures(string[] names, params string[] patterns)
         {
             string db = NewDatabase();
-            foreach (string name in names) Exec(db, "INSERT INTO tblAppName (AppName) VALUES (@p0)", name);
+            foreach (string name in names) sql.Exec(db, "INSERT INTO tblAppName (AppName) VALUES (@p0)", name);
             foreach (string pattern in patterns) AddWildcard(db, "Feature", pattern, pattern);
 
             new GroupAdminWildCard_DLL.GroupAdminWildCard().GroupAdminWildcardProcess();
 
-            var pairs = Rows(db, "SELECT AppGroupName, AppName FROM tblAppGroupsJunction").Select(r => r.Split('|')).ToList();
+            var pairs = sql.Rows(db, "SELECT AppGroupName, AppName FROM tblAppGroupsJunction").Select(r => r.Split('|')).ToList();
             return patterns.ToDictionary(p => p, p => string.Join(",",
                 pairs.Where(r => r[0] == p).Select(r => r[1]).OrderBy(n => n, StringComparer.Ordinal)));
         }
@@ -142,34 +142,7 @@ namespace GroupAdminWildCard.Tests
 
         private void AddWildcard(string db, string itemType, string wildcard, string itemGroup)
         {
-            Exec(db, "INSERT INTO tblWildcard (ItemType, Wildcard, ItemGroup) VALUES (@p0, @p1, @p2)", itemType, wildcard, itemGroup);
-        }
-
-        private void Exec(string db, string text, params object[] values)
-        {
-            using (var connection = new SqlConnection(sql.ConnectionString(db)))
-            using (var command = new SqlCommand(text, connection))
-            {
-                for (int i = 0; i < values.Length; i++) command.Parameters.AddWithValue("@p" + i, values[i]);
-                connection.Open();
-                command.ExecuteNonQuery();
-            }
-        }
-
-        /// <summary>The rows of a query, each as its columns joined by '|', sorted.</summary>
-        private List<string> Rows(string db, string query)
-        {
-            var rows = new List<string>();
-            using (var connection = new SqlConnection(sql.ConnectionString(db)))
-            using (var command = new SqlCommand(query, connection))
-            {
-                connection.Open();
-                using (var reader = command.ExecuteReader())
-                    while (reader.Read())
-                        rows.Add(string.Join("|", Enumerable.Range(0, reader.FieldCount).Select(i => Convert.ToString(reader.GetValue(i)))));
-            }
-            rows.Sort(StringComparer.Ordinal);
-            return rows;
+            sql.Exec(db, "INSERT INTO tblWildcard (ItemType, Wildcard, ItemGroup) VALUES (@p0, @p1, @p2)", itemType, wildcard, itemGroup);
         }
     }
 }

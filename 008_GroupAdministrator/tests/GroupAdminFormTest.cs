@@ -177,31 +177,9 @@ namespace GroupAdministrator.Tests
                 .OrderBy(s => s, StringComparer.Ordinal).ToList();
         }
 
-        protected void Exec(string text, params object[] values)
-        {
-            using (var connection = new SqlConnection(sql.ConnectionString(db)))
-            using (var command = new SqlCommand(text, connection))
-            {
-                for (int i = 0; i < values.Length; i++) command.Parameters.AddWithValue("@p" + i, values[i]);
-                connection.Open();
-                command.ExecuteNonQuery();
-            }
-        }
+        protected void Exec(string text, params object[] values) { sql.Exec(db, text, values); }
 
         /// <summary>The rows of a query, each as its columns joined by '|', sorted.</summary>
-        protected List<string> Rows(string query)
-        {
-            var rows = new List<string>();
-            using (var connection = new SqlConnection(sql.ConnectionString(db)))
-            using (var command = new SqlCommand(query, connection))
-            {
-                connection.Open();
-                using (var reader = command.ExecuteReader())
-                    while (reader.Read())
-                        rows.Add(string.Join("|", Enumerable.Range(0, reader.FieldCount).Select(i => Convert.ToString(reader.GetValue(i)))));
-            }
-            rows.Sort(StringComparer.Ordinal);
-            return rows;
-        }
+        protected List<string> Rows(string query) { return sql.Rows(db, query); }
     }
 }

@@ -1,4 +1,6 @@
 using System;
+using System.Collections.Generic;
+using System.Data.SqlClient;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
@@ -127,6 +129,34 @@ namespace FlexReport.TestSupport
             string dir = Path.GetDirectoryName(typeof(SqlStandIn).Assembly.Location);
             while (dir != null && !File.Exists(Path.Combine(dir, "FlexReport.slnx"))) dir = Path.GetDirectoryName(dir);
             return dir ?? throw new DirectoryNotFoundException("suite root not found");
+        }
+
+        /// <summary>Runs one statement on a database; the values are the parameters @p0, @p1, ...</summary>
+        public void Exec(string database, string text, params object[] values)
+        {
+            using (var connection = new SqlConnection(ConnectionString(database)))
+            using (var command = new SqlCommand(text, connection))
+            {
+                for (int i = 0; i < values.Length; i++) command.Parameters.AddWithValue("@p" + i, values[i]);
+                connection.Open();
+                command.ExecuteNonQuery();
+            }
+        }
+
+        /// <summary>The rows of a query, each as its columns joined by '|', sorted.</summary>
+        public List<string> Rows(string database, string query)
+        {
+            var rows = new List<string>();
+            using (var connection = new SqlConnection(ConnectionString(database)))
+            using (var command = new SqlCommand(query, connection))
+            {
+                connection.Open();
+                using (var reader = command.ExecuteReader())
+                    while (reader.Read())
+                        rows.Add(string.Join("|", Enumerable.Range(0, reader.FieldCount).Select(i => Convert.ToString(reader.GetValue(i)))));
+            }
+            rows.Sort(StringComparer.Ordinal);
+            return rows;
         }
 
         public void Dispose()
