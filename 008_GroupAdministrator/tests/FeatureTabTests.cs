@@ -1,16 +1,8 @@
 using System;
-using System.Collections.Generic;
-using System.Data.SqlClient;
-using System.IO;
 using System.Linq;
-using System.Reflection;
-using System.Runtime.ExceptionServices;
-using System.Threading;
 using System.Windows.Forms;
 using DevComponents.DotNetBar;
 using FlexReport.TestSupport;
-using Group_Administrator;
-using Xceed.Grid;
 using Xunit;
 
 // DatabaseFactory reads the AppDomain's config file, which every test here rewrites: one test at a time.
