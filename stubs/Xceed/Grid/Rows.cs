@@ -254,7 +254,10 @@ namespace Xceed.Grid
             get { return column; }
         }
 
-        /// <summary>The value; a change raises the template's CellValueChanged. ReadOnly limits only the user.</summary>
+        /// <summary>
+        /// The value; a change raises the template's CellValueChanged and shows in the cell's open editor.
+        /// ReadOnly limits only the user.
+        /// </summary>
         public object Value
         {
             get { return value; }
@@ -263,6 +266,8 @@ namespace Xceed.Grid
                 if (object.Equals(this.value, value))
                     return;
                 this.value = value;
+                if (row.grid != null)
+                    row.grid.ValueWritten(this);
                 row.OnCellValueChanged(this);
             }
         }
