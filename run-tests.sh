@@ -13,7 +13,7 @@ for proj in $(git ls-files '*.Tests.csproj' '*.Tests.vbproj' | sort); do
   name=$(basename "${proj%.*}")
   dll="$(dirname "$proj")/bin/Release/$name.dll"
   echo "== $name"
-  xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$dll" -noshadow -xml "$results/$name.xml" || status=1
+  xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" mono "$runner" "$dll" -noshadow -xml "$results/$name.xml" || status=1
   if [ -f "$results/$name.xml" ]; then
     p=$(grep -o 'passed="[0-9]*"' "$results/$name.xml" | head -1 | tr -dc 0-9)
     f=$(grep -o 'failed="[0-9]*"' "$results/$name.xml" | head -1 | tr -dc 0-9)
