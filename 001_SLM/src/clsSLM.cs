@@ -36,7 +36,8 @@ namespace SLM
                 string sessionKey = "";
                 string OpType = "";
                 // This flag never resets inside a call. Once the banner line is seen, every later
-                // line is split on commas instead of spaces.
+                // line is split on commas instead of spaces; an incremental call also looks for the
+                // banner in the lines before its resume index.
                 bool IsVersion3Format = false;
                 CultureInfo provider = new CultureInfo("en-US");
                 if (FilePath.Trim() != "")
@@ -53,6 +54,7 @@ namespace SLM
                             TxtList.Add(line2);
                         }
                     }
+                    reader.Close();
                     count = 0;
                     bool readRows = true;
                     if (!CompleteLog)
@@ -63,6 +65,11 @@ namespace SLM
                         if (LastrowID < TxtList.Count)
                         {
                             count = Convert.ToInt32(LastrowID);
+                            // A banner before the resume index still sets the comma format.
+                            for (int k = 0; k < count; k++)
+                            {
+                                IsVersion3Format = IsVersion3Format || TxtList[k].ToString().Contains("Sentinel Protection Server");
+                            }
                         }
                         else
                         {
@@ -135,7 +142,9 @@ namespace SLM
                                         }
                                         OpType = "";
                                         string text = "";
-                                        if (array.Length != 0)
+                                        // A line with fewer fields than an event, such as a header
+                                        // or status message, yields no row.
+                                        if (array.Length > (IsVersion3Format ? 7 : 15))
                                         {
                                             if (IsVersion3Format)
                                             {
@@ -257,10 +266,10 @@ namespace SLM
                                                     text2 = text2.Replace("\t", " ");
                                                     text2 = text2.Replace("  ", " ");
                                                 }
-                                                // This is a substring test, so a host or key that is
-                                                // contained in a longer one can match another
-                                                // session's line. The month test here has no
-                                                // surrounding spaces, unlike the outer filter.
+                                                // This substring test only narrows the search; the host
+                                                // and key fields are compared exactly below. The month
+                                                // test here has no surrounding spaces, unlike the outer
+                                                // filter.
                                                 if (text2.Contains(hostname) && text2.Contains(sessionKey) && (text2.Contains("Jan") || text2.Contains("Feb") || text2.Contains("Mar") || text2.Contains("Apr") || text2.Contains("May") || text2.Contains("Jun") || text2.Contains("Jul") || text2.Contains("Aug") || text2.Contains("Sep") || text2.Contains("Oct") || text2.Contains("Nov") || text2.Contains("Dec")))
                                                 {
                                                     string[] array3;
@@ -278,16 +287,18 @@ namespace SLM
                                                             ' '
                                                         });
                                                     }
-                                                    if (array3.Length != 0)
+                                                    if (array3.Length > (IsVersion3Format ? 7 : 15))
                                                     {
                                                         string text3 = "";
+                                                        // Only a line whose host and key fields equal this
+                                                        // session's own can close it.
                                                         if (IsVersion3Format)
                                                         {
-                                                            text3 = array3[1].Trim();
+                                                            text3 = array3[4] == hostname && array3[6] == sessionKey ? array3[1].Trim() : "";
                                                         }
                                                         else
                                                         {
-                                                            text3 = array3[11];
+                                                            text3 = array3[9] + " " + array3[10] == hostname && array3[15] == sessionKey ? array3[11] : "";
                                                         }
                                                         // The pairing rules depend on the format. In the
                                                         // space format, an opening code must be followed by
@@ -365,6 +376,12 @@ namespace SLM
                                         {
                                             dataRow[3] = Convert.ToDateTime(date_in, provider);
                                         }
+                                    }
+                                    catch
+                                    {
+                                    }
+                                    try
+                                    {
                                         if (Colum8.Trim() != "")
                                         {
                                             dataRow[4] = Convert.ToDateTime(Colum8, provider);
@@ -392,15 +409,15 @@ namespace SLM
                                     {
                                         Output1DataTable.Rows.Add(dataRow);
                                         // A checkout with no check-in found later in the loaded
-                                        // lines is reported as a current user. This parse is not
-                                        // guarded, so a bad date here throws out of the method.
+                                        // lines is reported as a current user, with the checkout
+                                        // time parsed above (DBNull if it failed to parse).
                                         if (date_in.Trim() != "" && Colum8.Trim().Equals(""))
                                         {
                                             DataRow dataRow2 = OutputDataTable4CurrentUsers.NewRow();
                                             dataRow2[0] = hostname;
                                             dataRow2[1] = username;
                                             dataRow2[2] = sessionKey;
-                                            dataRow2[3] = Convert.ToDateTime(date_in, provider);
+                                            dataRow2[3] = dataRow[3];
                                             OutputDataTable4CurrentUsers.Rows.Add(dataRow2);
                                         }
                                     }
@@ -420,9 +437,6 @@ namespace SLM
                             Output3DataTable.Rows.Add(dataRow3);
                         }
                     }
-                    // The reader is closed only on the normal path. Any exception thrown before
-                    // this point leaves the file handle open until finalization.
-                    reader.Close();
                 }
                 // Tables that were never created are left out, so a caller must check for their
                 // presence rather than assume three tables.

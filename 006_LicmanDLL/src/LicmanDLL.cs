@@ -104,8 +104,9 @@ namespace LicmanDLL
                         string[] values = str8.Split(' ');
                         // A record that splits into fewer than nine tokens is taken to be wrapped
                         // onto the next line. The two lines are joined, and i is advanced so the
-                        // continuation line is not parsed again as its own record.
-                        if (values.Length<9)
+                        // continuation line is not parsed again as its own record. A short last
+                        // line has nothing to join and fails alone in the try below.
+                        if (values.Length<9 && i + 1 < Temparray.Count)
                         {
                             i = i + 1;
                             str8 = str8 + ' '+ Temparray[i].ToString();
@@ -248,9 +249,14 @@ namespace LicmanDLL
                             string[] values = str8.Split(' ');
                             // When walking backward, a short line is the tail of a wrapped record,
                             // so the line before it is placed in front. The index then steps back
-                            // past that head line.
+                            // past that head line. A short first line, such as a header, has no
+                            // head before it and ends the walk.
                             if (values.Length < 9)
                             {
+                                if (i == 0)
+                                {
+                                    break;
+                                }
                                 i = i - 1;
                                 str8 = Temparray[i].ToString() + ' ' + str8;
                                 str8 = RemoveExtraSpace(str8);
@@ -321,6 +327,10 @@ namespace LicmanDLL
                                 string[] values = str8.Split(' ');
                                 if (values.Length < 9)
                                 {
+                                    if (i == 0)
+                                    {
+                                        break;
+                                    }
                                     i = i - 1;
                                     str8 = Temparray[i].ToString() + ' ' + str8;
                                     str8 = RemoveExtraSpace(str8);
@@ -409,6 +419,10 @@ namespace LicmanDLL
                                             // is the head, so it is prepended and j steps past it.
                                             if (values1.Length<9)
                                             {
+                                                if (j == 0)
+                                                {
+                                                    break;
+                                                }
                                                 j = j - 1;
                                                 str6 = Temparray[j].ToString() + ' ' + str6;
                                                 str6 = RemoveExtraSpace(str6);
@@ -494,8 +508,7 @@ namespace LicmanDLL
             catch (ArgumentOutOfRangeException exArg)
             {
                 // Exceptions are passed on to the caller. Failures outside the per-line try, such
-                // as a missing file or an index past the end while joining a wrapped line, end the
-                // whole call.
+                // as a missing file, end the whole call.
                 throw exArg;
             }
             catch (IOException exIO)

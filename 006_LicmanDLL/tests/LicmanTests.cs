@@ -62,5 +62,25 @@ namespace LicmanDLL.Tests
             Assert.Empty(ds.Tables[0].Rows);
             Assert.Empty(ds.Tables[3].Rows);
         }
+
+        [Fact]
+        public void GetData_CompleteLog_ShortFirstOrLastLine()
+        {
+            foreach (string[] lines in new[]
+            {
+                new[] { "Licman log", Lines[0], Lines[1], Lines[3], Lines[4] },        // header first
+                new[] { Lines[0], Lines[1], Lines[3], Lines[4], "12/05/09 10:40:00 LMD" }, // truncated last line
+            })
+            {
+                File.WriteAllLines(_log, lines);
+                DataSet ds = new Licman().GetData(_log, true, 0, "");
+
+                Assert.Single(ds.Tables[1].Rows);
+                Assert.Equal("bob", ds.Tables[1].Rows[0]["UserName"]);
+                Assert.Single(ds.Tables[2].Rows);
+                Assert.Equal("1234", ds.Tables[2].Rows[0]["ProcessNumber"]);
+                Assert.Equal(new object[] { true, 5L, lines[4] }, ds.Tables[3].Rows[0].ItemArray);
+            }
+        }
     }
 }
