@@ -18,9 +18,9 @@ Public Class MainForm
 
 
             Try
-                ' A missing value reads as 0. A non-numeric value throws and leaves debug logging
-                ' off.
-                bDebugLog = CInt(My.Computer.Registry.GetValue(sRegLoc, "DebugLog", 0)) = True
+                ' A missing value reads as 0; any other number (-1, or 1 as the wildcard DLL reads it)
+                ' turns debug logging on. A non-numeric value throws and leaves debug logging off.
+                bDebugLog = CInt(My.Computer.Registry.GetValue(sRegLoc, "DebugLog", 0)) <> 0
             Catch ex As Exception
                 ErrLog(Now() & " Error DebugLog: " & ex.Message)
             End Try

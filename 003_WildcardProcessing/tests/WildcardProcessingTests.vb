@@ -92,6 +92,23 @@ Public Class WildcardProcessingTests
         Assert.Contains("Error WildcardProcessing: ", System.IO.File.ReadAllText(Path.Combine(temp, "FENROTORFlexReport.log")))
         ' The DLL's own debug lines land there as well.
         Assert.Contains("GroupAdminWildcardProcess started", System.IO.File.ReadAllText(Path.Combine(temp, "FENROTORFlexReportDebug.log")))
+        Assert.Contains(" WildcardProcessing started", System.IO.File.ReadAllText(Path.Combine(temp, "FENROTORFlexReportDebug.log")))
+    End Sub
+
+    <Fact>
+    Public Sub Run_WithDebugLogOne_WritesTheProgramsOwnDebugLines()
+        ' DebugLog 1 turns the DLL's debug log on; the program's own lines come with it.
+        sql.WriteSuiteConfig(Path.Combine(install, "WildcardProcessing.exe.config"), "wp" & Guid.NewGuid().ToString("N").Substring(0, 12))
+        Dim key = Path.Combine(registry, "LocalMachine", "software", "fenrotor world", "fenrotor flexreport core")
+        Directory.CreateDirectory(key)
+        System.IO.File.WriteAllText(Path.Combine(key, "values.xml"), "<values>" & vbLf & "<value name=""DebugLog""" & vbLf & "type=""int"">1</value>" & vbLf & "</values>" & vbLf)
+
+        RunProgram()
+
+        Dim debugLog = System.IO.File.ReadAllText(Path.Combine(temp, "FENROTORFlexReportDebug.log"))
+        Assert.Contains("GroupAdminWildcardProcess ended", debugLog)
+        Assert.Contains(" WildcardProcessing started", debugLog)
+        Assert.Contains(" WildcardProcessing ended", debugLog)
     End Sub
 
     ''' <summary>Starts the program and waits for it to end by itself.</summary>

@@ -468,7 +468,7 @@ namespace GroupAdminWildCard_DLL
                                                     }
 
                                                 }
-                                                else if (!(strarrayWildcard[0]).Equals("*") && (strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
+                                                else if (!(strarrayWildcard[0]).Equals("*"))
                                                 {
                                                     if (((strarrayWildcard[0])).Contains(Convert.ToChar("?")))
                                                     {
@@ -503,6 +503,30 @@ namespace GroupAdminWildCard_DLL
                                                             {
                                                                 bFetchUser = true;
                                                             }
+                                                        }
+                                                    }
+
+                                                    // For "prefix*middle*suffix" the suffix, the last entry,
+                                                    // must also end the name.
+                                                    if (bFetchUser && !(strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
+                                                    {
+                                                        bFetchUser = false;
+                                                        if (((strarrayWildcard[(strarrayWildcard.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                        {
+                                                            string strWordTemp = string.Empty;
+                                                            if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                            {
+                                                                strWordTemp = strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length);
+                                                                bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[(strarrayWildcard.Count - 1)]));
+                                                            }
+
+                                                        }
+                                                        else if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                        {
+                                                                if (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                                {
+                                                                    bFetchUser = true;
+                                                                }
                                                         }
                                                     }
                                                 }
@@ -704,8 +728,9 @@ namespace GroupAdminWildCard_DLL
                                                 {
                                                     // Case-insensitive suffix match for "*suffix". The
                                                     // length guard comes first so that Substring never
-                                                    // gets a negative start.
-                                                    if ((strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0))
+                                                    // gets a negative start. A pattern of stars alone
+                                                    // leaves just "*" in the list and matches every name.
+                                                    if (strarrayWildcard.Count == 1 || ((strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)))
                                                     {
                                                         bFetchUser = true;
                                                     }
@@ -723,7 +748,7 @@ namespace GroupAdminWildCard_DLL
                                                     // For "prefix*suffix" the prefix and suffix may
                                                     // overlap. For example, the pattern "ab*bc" matches
                                                     // the name "abc".
-                                                    if ((strItem.Length >= (strarrayWildcard[0]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0) && string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                    if ((strItem.Length >= (strarrayWildcard[0]).Length) && (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0) && string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
                                                     {
                                                         bFetchUser = true;
                                                     }
@@ -749,6 +774,14 @@ namespace GroupAdminWildCard_DLL
                                                 else if (!(strarrayWildcard[0]).Equals("*") && (strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
                                                 {
                                                     if ((strItem.Length >= (strarrayWildcard[0]).Length) && (strItem.Length >= (strarrayWildcard[2]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0) && (strItem.Contains((strarrayWildcard[2]))))
+                                                    {
+                                                        bFetchUser = true;
+                                                    }
+                                                }
+                                                else
+                                                {
+                                                    // "prefix*middle*suffix": both ends and the middle word.
+                                                    if ((strItem.Length >= (strarrayWildcard[0]).Length) && (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0) && (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0) && (strItem.Contains((strarrayWildcard[2]))))
                                                     {
                                                         bFetchUser = true;
                                                     }
@@ -788,9 +821,8 @@ namespace GroupAdminWildCard_DLL
                                                     for (int i = ipos; i <= ((strarrayWildcard.Count - 1)); i += 2)
                                                     {
 
-                                                        // A word longer than the name is skipped rather than
-                                                        // rejected, so it leaves the current result
-                                                        // unchanged.
+                                                        // A word longer than the name cannot occur in it, so
+                                                        // it fails the name like a word that is not found.
                                                         if ((strItem.Length >= (strarrayWildcard[i]).Length))
                                                         {
                                                             if ((strItem.Contains(strarrayWildcard[i])))
@@ -803,6 +835,11 @@ namespace GroupAdminWildCard_DLL
                                                                 break;
                                                             }
 
+                                                        }
+                                                        else
+                                                        {
+                                                            bFetchUser = false;
+                                                            break;
                                                         }
 
                                                     }
@@ -986,8 +1023,9 @@ namespace GroupAdminWildCard_DLL
         /// <summary>
         /// Tests whether strArrayWord, which may contain '?', occurs anywhere in strWordTemp at or
         /// after iPosition. It finds the first literal character of the pattern, tries a positional
-        /// match from that point, and on failure retries one position further on. Any exception,
-        /// including an out-of-range index, results in false.
+        /// match of the pattern placed so that this character falls there, and on failure retries
+        /// one position further on. Any exception, including an out-of-range index, results in
+        /// false.
         /// </summary>
         private bool ContainStringCheckMethod(string strWordTemp, string strArrayWord, int iPosition)
         {
@@ -1009,7 +1047,7 @@ namespace GroupAdminWildCard_DLL
 
                         if (!(((strArrayWord[iArrayPos]).Equals(Convert.ToChar("?")))))
                         {
-                            for (; iTempPos < strWordTemp.Length; iTempPos++)
+                            for (iTempPos += iArrayPos; iTempPos < strWordTemp.Length; iTempPos++)
                             {
                                 if ((strWordTemp[iTempPos]).Equals(strArrayWord[iArrayPos]))
                                 {
@@ -1033,8 +1071,10 @@ namespace GroupAdminWildCard_DLL
 
                     if (bReturn)
                     {
-                        // The remaining tail must be at least as long as the pattern before a
+                        // The tail starts where the pattern's first character, a '?' or the
+                        // literal one, falls. It must be at least as long as the pattern before a
                         // match is attempted.
+                        iTempPos -= iArrayPos;
                         if (strWordTemp.Substring(iTempPos, strWordTemp.Length - iTempPos).Length >= strArrayWord.Length)
                         {
                             bReturn = InternalStringCheckMethod(strWordTemp.Substring(iTempPos, strWordTemp.Length - iTempPos), strArrayWord);

@@ -79,26 +79,31 @@ namespace GroupAdminWildCard.Tests
         public void StarOnly_OneStar_SuffixAndPrefixSuffix_IgnoreCase()
         {
             // "prefix*" is the job's own rule ("CAD*", above).
-            var matched = MatchFeatures(new[] { "FLEXLIC", "licserver", "abxyz", "ABYZ", "abz" }, "*lic", "ab*yz");
+            var matched = MatchFeatures(new[] { "FLEXLIC", "licserver", "abxyz", "ABYZ", "abz" }, "*lic", "ab*yz", "ab*cdefgh", "*", "***");
             Assert.Equal("FLEXLIC", matched["*lic"]);
             Assert.Equal("ABYZ,abxyz", matched["ab*yz"]);
+            Assert.Equal("", matched["ab*cdefgh"]);   // a suffix longer than the name fails it, and the run goes on
+            Assert.Equal("ABYZ,FLEXLIC,abxyz,abz,licserver", matched["*"]);   // stars alone match every name
+            Assert.Equal("ABYZ,FLEXLIC,abxyz,abz,licserver", matched["***"]);
         }
 
         [Fact]
         public void StarOnly_TwoStars_InnerWordCaseSensitive_EndsIgnoreCase()
         {
             // "*word*" is the job's own rule ("*lic*", above).
-            var matched = MatchFeatures(new[] { "amidxEND", "aMIDend", "PREmidx", "premix" }, "*mid*end", "pre*mid*");
+            var matched = MatchFeatures(new[] { "amidxEND", "aMIDend", "PREmidx", "premix" }, "*mid*end", "pre*mid*", "A*mid*end");
             Assert.Equal("amidxEND", matched["*mid*end"]);
             Assert.Equal("PREmidx", matched["pre*mid*"]);
+            Assert.Equal("amidxEND", matched["A*mid*end"]);
         }
 
         [Fact]
         public void StarOnly_ThreeOrMoreStars_EveryWordMustOccur()
         {
             var matched = MatchFeatures(new[] { "xkym", "xkyn", "pxaybs", "xcydz", "qxeyf", "xqef" },
-                "*k*m*", "p*a*b*s", "*c*d*z", "q*e*f*");
+                "*k*m*", "p*a*b*s", "*c*d*z", "q*e*f*", "*k*longerword*");
             Assert.Equal("xkym", matched["*k*m*"]);
+            Assert.Equal("", matched["*k*longerword*"]);   // a word longer than the name fails it
             Assert.Equal("pxaybs", matched["p*a*b*s"]);
             Assert.Equal("xcydz", matched["*c*d*z"]);
             Assert.Equal("qxeyf", matched["q*e*f*"]);
@@ -108,13 +113,15 @@ namespace GroupAdminWildCard.Tests
         public void StarAndQuestionMark_QuestionMarkPartsCaseSensitive()
         {
             var matched = MatchFeatures(new[] { "CADRA", "cadre", "barlok", "barlin", "mexy", "mexa", "asetb", "aset", "asexb", "awbgxhc", "abgxhc", "xyzq", "aq" },
-                "C?D*", "*l?k", "m?*Y", "*s?t*", "*w*g?h*", "*x?z*q*");
+                "C?D*", "*l?k", "m?*Y", "*s?t*", "*w*g?h*", "*x?z*q*", "C?D*R*a", "*?DR*");
             Assert.Equal("CADRA", matched["C?D*"]);
             Assert.Equal("barlok", matched["*l?k"]);
             Assert.Equal("mexy", matched["m?*Y"]);
             Assert.Equal("aset,asetb", matched["*s?t*"]);   // the ?-word may end the name
             Assert.Equal("awbgxhc", matched["*w*g?h*"]);
             Assert.Equal("xyzq", matched["*x?z*q*"]);      // a ?-word that is not found fails the name
+            Assert.Equal("CADRA", matched["C?D*R*a"]);     // prefix, inner word and suffix
+            Assert.Equal("CADRA", matched["*?DR*"]);       // a ?-word that starts with '?'
         }
 
         /// <summary>Runs the process over Feature names with one group per pattern (named as the pattern);
