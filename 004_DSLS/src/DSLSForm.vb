@@ -290,10 +290,10 @@ Public Class DSLSForm
                 For Each xmlNode2 As XmlNode In xmlConnNode
                     If xmlNode2.Attributes("name").Value = "ConnectionStringServer" Then
                         sqlConnStr = xmlNode2.Attributes("connectionString").Value
-                        sqlConnStr.Replace("MultipleActiveResultSets=True;", "")
+                        sqlConnStr = sqlConnStr.Replace("MultipleActiveResultSets=True;", "")
                         ' The SQL Server connection string must enable MultipleActiveResultSets.
                         ' It is appended when the string does not mention it.
-                        If Not sqlConnStr.Contains("MultipleActiveResultSets") Then sqlConnStr = sqlConnStr & "MultipleActiveResultSets=True;"
+                        If Not sqlConnStr.Contains("MultipleActiveResultSets") Then sqlConnStr = sqlConnStr.TrimEnd(";"c) & ";MultipleActiveResultSets=True;"
                         Try
                             ' This is a trial open only. A failure becomes an ApplicationException
                             ' caught by the outer handler at the end of DSLS, so no log is read
@@ -310,8 +310,8 @@ Public Class DSLSForm
                 For Each xmlNode3 As XmlNode In xmlConnNode
                     If xmlNode3.Attributes("name").Value = "Connectionstring" Then
                         XmlConnStr = xmlNode3.Attributes("connectionString").Value
-                        XmlConnStr.Replace("MultipleActiveResultSets=True;", "")
-                        If Not XmlConnStr.Contains("MultipleActiveResultSets") Then XmlConnStr = XmlConnStr & "MultipleActiveResultSets=True;"
+                        XmlConnStr = XmlConnStr.Replace("MultipleActiveResultSets=True;", "")
+                        If Not XmlConnStr.Contains("MultipleActiveResultSets") Then XmlConnStr = XmlConnStr.TrimEnd(";"c) & ";MultipleActiveResultSets=True;"
                         Try
                             Using sqlConn As SqlConnection = New SqlConnection(XmlConnStr)
                                 sqlConn.Open()
@@ -356,11 +356,12 @@ Public Class DSLSForm
                                 bgnValue = bgn(j)
                                 rowValues = bgnValue.Split(vbTab)
                                 sDSLSPortServer = rowValues(0)
-                                ' This overwrites sPort with the part before "@". From here on,
-                                ' the detail rows of this entry use this port together with
-                                ' sServer from the command line or its default.
+                                ' This overwrites sPort with the part before "@" and sServer with
+                                ' the entry's server. From here on, the detail rows of this entry
+                                ' use this port and server.
                                 sPort = (sDSLSPortServer.Split("@"c)(0))
                                 sDSLSServer = rowValues(1)
+                                sServer = sDSLSServer
                                 DSLSeSW = rowValues(2)
                                 ' Only the text "TRUE", in any letter case, skips the server. Any
                                 ' other value monitors it.
@@ -552,7 +553,7 @@ Public Class DSLSForm
                                                         dataDeniedsRow("Denials") = CInt(dataDenials("Count").ToString)
                                                         dataDeniedsRow("FirstDenial") = CDate(dataDenials("DateAndTime"))
                                                         dataDeniedsRow("LastDenial") = CDate(dataDenials("DateAndTime"))
-                                                        dataDeniedsRow("OUT") = DateSerial(2001, 1, 1)
+                                                        dataDeniedsRow("OUT") = New Date(2001, 1, 1)
                                                         dtDeniedUserLog.Rows.Add(dataDeniedsRow)
                                                     Next
                                                 End If
@@ -803,7 +804,7 @@ Public Class DSLSForm
             Next
 
             ' Only the detailed rows share a transaction. Feature-usage rows above are written
-            ' without one. Any failure rolls back all detailed rows of this call without logging.
+            ' without one. Any failure is logged and rolls back all detailed rows of this call.
             Dim SQLtrans As OleDbTransaction = cnn1.BeginTransaction()
             Try
                 For Each drTmp In dTmp
@@ -827,7 +828,8 @@ Public Class DSLSForm
                     End If
                 Next
                 SQLtrans.Commit()
-            Catch
+            Catch ex As Exception
+                ErrLog(Now() & " Error in DSLS AppendToMDB: " & ex.ToString)
                 SQLtrans.Rollback()
             End Try
         Catch ex As Exception
@@ -883,7 +885,7 @@ Public Class DSLSForm
 
             Dim sqlCmd As New SqlCommand
             ' The emptiness probes and all detailed inserts run in one ReadUncommitted
-            ' transaction. Any failure rolls back all detailed rows without logging.
+            ' transaction. Any failure is logged and rolls back all detailed rows.
             Dim SQLtrans As SqlTransaction = sqlConn.BeginTransaction(IsolationLevel.ReadUncommitted)
             Dim bUserEmpty As Boolean
             Dim bHostEmpty As Boolean
@@ -921,7 +923,8 @@ Public Class DSLSForm
                     End If
                 Next
                 SQLtrans.Commit()
-            Catch
+            Catch ex As Exception
+                ErrLog(Now() & " Error in DSLS AppendToSQLServer: " & ex.ToString)
                 SQLtrans.Rollback()
             End Try
         Catch ex As Exception

@@ -207,7 +207,7 @@ Public Class DSLSRptLog
                                             ' is skipped, and the time field must be at least 12
                                             ' characters long.
                                             dateTimeOut = Convert.ToDateTime(useredits(0).ToString.Replace("/", "-") & " " & useredits(1).ToString.Substring(0, 8) & "." & _
-                                                                       useredits(1).ToString.Substring(9, 3))
+                                                                       useredits(1).ToString.Substring(9, 3), System.Globalization.CultureInfo.InvariantCulture)
                                         End If
                                     Case "IN"
                                         'Line with IN info taking fields apart.
@@ -227,7 +227,7 @@ Public Class DSLSRptLog
                                             sVersion = useredits(3).ToString
                                             strContCount = 1
                                             dateTimeOut = Convert.ToDateTime(useredits(0).ToString.Replace("/", "-") & " " & _
-                                                   useredits(1).ToString.Substring(0, 8) & "." & useredits(1).ToString.Substring(9, 3))
+                                                   useredits(1).ToString.Substring(0, 8) & "." & useredits(1).ToString.Substring(9, 3), System.Globalization.CultureInfo.InvariantCulture)
 
                                         End If
 
@@ -253,7 +253,7 @@ Public Class DSLSRptLog
                                             sVersion = ""
                                             strContCount = 1
                                             dateTimeOut = Convert.ToDateTime(useredits(0).ToString.Replace("/", "-") & " " & useredits(1).ToString.Substring(0, 8) & "." & _
-                                                                    useredits(1).ToString.Substring(9, 3))
+                                                                    useredits(1).ToString.Substring(9, 3), System.Globalization.CultureInfo.InvariantCulture)
 
                                         End If
                                         Dim dtrDSTDet As DataRow
@@ -315,8 +315,9 @@ Public Class DSLSRptLog
                         Dim drHandle As DataRow()
                         ' Looks for an OUT at or before this row for the same product, user and
                         ' host. Single quotes are doubled so the values stay valid inside the
-                        ' Select filter literals.
-                        drHandle = dtbDSTDetailed.Select("State='OUT' AND Product='" & row("Product").ToString.Replace("'", "''") & "' AND User='" & row("User").ToString.Replace("'", "''") & "' AND Host='" & row("Host").ToString.Replace("'", "''") & "' AND DateAndTime<='" & row("DateAndTime") & "'", "DateAndTime")
+                        ' Select filter literals. The time goes in as an invariant #date# literal
+                        ' with its milliseconds.
+                        drHandle = dtbDSTDetailed.Select("State='OUT' AND Product='" & row("Product").ToString.Replace("'", "''") & "' AND User='" & row("User").ToString.Replace("'", "''") & "' AND Host='" & row("Host").ToString.Replace("'", "''") & "' AND DateAndTime<=#" & CDate(row("DateAndTime")).ToString("yyyy-MM-dd HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "#", "DateAndTime")
 
                         ' Every OUT makes a handle. An IN makes one only when no earlier OUT
                         ' exists for the same product, user and host; otherwise the OUT's handle
@@ -341,7 +342,7 @@ Public Class DSLSRptLog
                                 ' The return time is the earliest IN at or after the OUT, found by
                                 ' sorting on DateAndTime. The same IN can close several OUTs with
                                 ' identical keys.
-                                drHandle = dtbDSTDetailed.Select("State='IN' AND Product='" & drnHandle("Product").ToString.Replace("'", "''") & "' AND User='" & drnHandle("User").ToString.Replace("'", "''") & "' AND Host='" & drnHandle("Host").ToString.Replace("'", "''") & "' AND DateAndTime>='" & row("DateAndTime") & "'", "DateAndTime")
+                                drHandle = dtbDSTDetailed.Select("State='IN' AND Product='" & drnHandle("Product").ToString.Replace("'", "''") & "' AND User='" & drnHandle("User").ToString.Replace("'", "''") & "' AND Host='" & drnHandle("Host").ToString.Replace("'", "''") & "' AND DateAndTime>=#" & CDate(row("DateAndTime")).ToString("yyyy-MM-dd HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "#", "DateAndTime")
 
                                 If drHandle.Length > 0 Then
 

@@ -47,9 +47,10 @@ Public Class DSLSTests
             run.SetRegistry("DSLSGrid", {"5054@srvA" & vbTab & "srvA" & vbTab & "x" & vbTab & "False" & vbTab & run.Folder & "a",
                                          "5054@srvB" & vbTab & "srvB" & vbTab & "x" & vbTab & "false" & vbTab & run.Folder & "b"})
 
+            ' Each grid entry's rows carry that entry's server.
             Assert.Equal(0, run.Run("SERVICE"))
-            Assert.Equal({"DSLS|alice|host1|CAT|2024-03-04 10:00|2024-03-04 09:00|0|1"}, Sessions(run))
-            Assert.Equal({"DSLS|carol|host3|DRW|2024-03-04 10:15|DSLS"}, OpenCheckouts(run))
+            Assert.Equal({"srvA|alice|host1|CAT|2024-03-04 10:00|2024-03-04 09:00|0|1"}, Sessions(run))
+            Assert.Equal({"srvB|carol|host3|DRW|2024-03-04 10:15|DSLS"}, OpenCheckouts(run))
             Assert.Empty(Denials(run))
 
             Assert.Equal(0, run.Run("SERVICEDENIALS"))
@@ -73,6 +74,63 @@ Public Class DSLSTests
         ds = New DSLSRptLog().ReadDSLSLogFile(log, True, 0, "", True)
         Assert.Equal({"bob|host2|CAT|1"}, ds.Tables("Denials").Rows.Cast(Of DataRow).Select(Function(r) r("User").ToString & "|" & r("Host").ToString & "|" & r("Product").ToString & "|" & r("Count").ToString).ToArray)
         File.Delete(log)
+    End Sub
+
+    <Fact>
+    Public Sub ImportUsesAConnectionStringWithoutTrailingSemicolonAndLogsAFailedDetailedAppend()
+        For Each name As String In {"ConnectionStringServer", "Connectionstring"}
+            Using run As New ProgramRun(GetType(DSLSForm).Assembly)
+                Dim config As String = Path.Combine(run.Folder, "FENROTOR FlexReport Config.exe.config")
+                Dim doc As XDocument = XDocument.Load(config)
+                doc.Root.Element("connectionStrings").Elements("add").Single(Function(a) a.@name = name).@connectionString =
+                    "Initial Catalog=" & ProgramRun.Database & ";User ID=flexreport;Password=flexreport;Data Source=" & run.Sql.Server
+                doc.Root.Element("dataConfiguration").@defaultDatabase = name
+                doc.Save(config)
+                Dim log As String = run.WriteFile("dsls.log", LogLines)
+                Assert.Equal(0, run.Run("IMPORT", log, "5055", "dsls1"))
+                Assert.Equal({"dsls1|alice|host1|CAT|2024-03-04 10:00|2024-03-04 09:00|0|1"}, Sessions(run))
+                Assert.Equal("", run.ErrorLog())
+            End Using
+        Next
+
+        ' A detailed append that fails (here a database without tblHostDetails) is logged.
+        Using run As New ProgramRun(GetType(DSLSForm).Assembly)
+            run.Sql.Exec(ProgramRun.Database, "DROP TABLE tblHostDetails")
+            Assert.Equal(0, run.Run("IMPORT", run.WriteFile("dsls.log", LogLines), "5055", "dsls1"))
+            Assert.Empty(Sessions(run))
+            Assert.Contains("Error in DSLS AppendToSQLServer", run.ErrorLog())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DatesReadTheSameUnderAnyCulture()
+        Dim log As String = Path.GetTempFileName()
+        File.WriteAllLines(log, {"2024/03/04 09:00:00:500 LICENSESERV srv1 CAT granted to client alice |host1| (pid 1)",
+                                 "2024/03/04 09:00:00:800 LICENSESERV srv1 CAT detached from client alice |host1| (pid 1)"})
+        Dim stamp = Function(v As Object) If(IsDBNull(v), "", CDate(v).ToString("yyyy-MM-dd HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture))
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            For Each name As String In {"en-US", "th-TH", "et-EE"}
+                Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(name)
+                Dim ds As DataSet = New DSLSRptLog().ReadDSLSLogFile(log, True, 0, "", False)
+                Assert.Equal({"alice|2024-03-04 09:00:00.500|2024-03-04 09:00:00.800"}, ds.Tables("Detailed").Rows.Cast(Of DataRow).Select(Function(r) r("User").ToString & "|" & stamp(r("DateAndTimeOut")) & "|" & stamp(r("DateAndTimeIn"))).ToArray)
+            Next
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+            File.Delete(log)
+        End Try
+
+        ' A denial imported under a Buddhist-calendar culture keeps its date and the 2001 placeholder.
+        Using run As New ProgramRun(GetType(DSLSForm).Assembly)
+            Dim lcAll As String = Environment.GetEnvironmentVariable("LC_ALL")
+            Environment.SetEnvironmentVariable("LC_ALL", "th_TH.UTF-8")
+            Try
+                Assert.Equal(0, run.Run("IMPORT", run.WriteFile("dsls.log", LogLines(1)), "5055", "dsls1"))
+            Finally
+                Environment.SetEnvironmentVariable("LC_ALL", lcAll)
+            End Try
+            Assert.Equal({"bob|host2|CAT|2024-03-04 09:30|2001-01-01 00:00|1"}, run.Rows("SELECT UserName, HostName, AppName, FirstDenial, OUT, Denials FROM tblDeniedUserLog"))
+        End Using
     End Sub
 
     <Fact>
