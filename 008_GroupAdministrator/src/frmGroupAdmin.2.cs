@@ -496,7 +496,7 @@ namespace Group_Administrator
                                                     // becomes "GROUP dev alice    bob". That splits into
                                                     // "GROUP", "dev", "alice", three empty tokens and
                                                     // "bob", and the empty tokens are skipped below.
-                                                    while (values[value].ToString().Contains("\\"))
+                                                    while (value < values.Count && values[value].ToString().Contains("\\"))
                                                     {
                                                         lineAppend = lineAppend + " " + values[value].ToString();
 
@@ -505,11 +505,14 @@ namespace Group_Administrator
                                                         value++;
                                                     }
 
-                                                    // After this, value points at the last joined line.
-                                                    // The value++ at the end of the outer loop then
-                                                    // moves past the whole group, so its member lines
-                                                    // are not read again as lines of their own.
-                                                    lineAppend = lineAppend + " " + values[value].ToString();
+                                                    // After this, value points at the last joined line,
+                                                    // or past the end when the file ends in a
+                                                    // continuation. The value++ at the end of the outer
+                                                    // loop then moves past the whole group, so its
+                                                    // member lines are not read again as lines of their
+                                                    // own.
+                                                    if (value < values.Count)
+                                                        lineAppend = lineAppend + " " + values[value].ToString();
 
                                                     // Quotes are stripped only from joined continuation
                                                     // lines. A single-line group keeps its quotes in the
@@ -657,7 +660,7 @@ namespace Group_Administrator
 
                                                     value++;
 
-                                                    while (values[value].ToString().Contains("\\"))
+                                                    while (value < values.Count && values[value].ToString().Contains("\\"))
                                                     {
                                                         lineAppend = lineAppend + " " + values[value].ToString();
 
@@ -666,7 +669,8 @@ namespace Group_Administrator
                                                         value++;
                                                     }
 
-                                                    lineAppend = lineAppend + " " + values[value].ToString();
+                                                    if (value < values.Count)
+                                                        lineAppend = lineAppend + " " + values[value].ToString();
 
                                                     lineAppend = lineAppend.Replace("\"","");
 
@@ -784,8 +788,9 @@ namespace Group_Administrator
                     throw ex;
                 }
 
-                // The cursor and bNewRowByCode are reset only when no exception leaves the block
-                // above. The catch clauses rethrow to the outer handler, which shows the message.
+                // The cursor and bNewRowByCode are reset here when no exception leaves the block
+                // above. The catch clauses rethrow to the outer handler, which resets them too and
+                // shows the message.
                 Cursor.Current = Cursors.Default;
 
                 bNewRowByCode = false;
@@ -794,6 +799,10 @@ namespace Group_Administrator
             }
             catch (Exception ex)
             {
+                Cursor.Current = Cursors.Default;
+
+                bNewRowByCode = false;
+
                 DevComponents.DotNetBar.MessageBoxEx.Show(this, ex.Message, "FENROTOR Group Admin",
                     MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
             }

@@ -23,6 +23,9 @@ namespace Group_Administrator
 	{
 		private void btnSave_Click(object sender, System.EventArgs e)
 		{
+			// The hidden cells as they were before the save; a failed save puts them back, since
+			// its rollback leaves the database with the names they held.
+			List<KeyValuePair<Xceed.Grid.Cell, object>> lstHiddenCells = new List<KeyValuePair<Xceed.Grid.Cell, object>>();
 			try
 			{
 				// When the panel is disabled or the grid hidden, the click does nothing and shows
@@ -63,6 +66,9 @@ namespace Group_Administrator
 						using (DbConnection conn = db.CreateConnection())
 						{
 							conn.Open();
+							foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
+								foreach (Xceed.Grid.Cell cell in row.Cells)
+									if (cell.ParentColumn.Title.EndsWith(" Hidden")) lstHiddenCells.Add(new KeyValuePair<Xceed.Grid.Cell, object>(cell, cell.Value));
 							// An item name that matches no case writes nothing, but the connection
 							// is still opened and closed.
 							switch (strCurrentItem)
@@ -72,9 +78,9 @@ namespace Group_Administrator
 								case "Feature":
 									// Each view gets its own transaction on the shared connection,
 									// and Commit runs only after every row is sent. An exception
-									// on any row rolls back all rows of this save and is absorbed
-									// here, so the outer message box is not shown and the reload
-									// below still runs.
+									// on any row rolls back all rows of this save and goes on to
+									// the outer message box, so the reload below is skipped and
+									// the grid keeps the user's edits.
 									DbTransaction xTransFeature = conn.BeginTransaction();
 									try
 									{
@@ -112,7 +118,7 @@ namespace Group_Administrator
 										xTransFeature.Commit();
 									}
 									catch
-									{ xTransFeature.Rollback(); }
+									{ xTransFeature.Rollback(); throw; }
 									// The reload is skipped when the sender's ToString is "Read
 									// from Options File", or when the sender is a ButtonX
 									// captioned "Delete". In every other case the view is rebuilt
@@ -128,8 +134,8 @@ namespace Group_Administrator
 											btnFeature_Click(sender, null);
 										}
 									}
-									// The new-row flag is cleared after every save, whether the
-									// transaction committed or rolled back.
+									// The new-row flag is cleared after every committed save; a
+									// rolled-back one leaves it set.
 									bNewRowAddCheck = false;
 
 									#endregion
@@ -161,7 +167,7 @@ namespace Group_Administrator
 										}
 										xTransFeatureGroup.Commit();
 									}
-									catch { xTransFeatureGroup.Rollback(); }
+									catch { xTransFeatureGroup.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -214,7 +220,7 @@ namespace Group_Administrator
 
 										xTransAppAndGroup.Commit();
 									}
-									catch { xTransAppAndGroup.Rollback(); }
+									catch { xTransAppAndGroup.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -263,7 +269,7 @@ namespace Group_Administrator
 										}
 										xTransAppWildCard.Commit();
 									}
-									catch { xTransAppWildCard.Rollback(); }
+									catch { xTransAppWildCard.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -294,10 +300,10 @@ namespace Group_Administrator
 													objclsGroupAdminData.AddUpdateAppGroupsJunction(db, xTransListBox, strSelectedFeatureName, strSelectedFeatureGroup, string.Empty);
 											xTransListBox.Commit();
 										}
-										catch { xTransListBox.Rollback(); }
+										catch { xTransListBox.Rollback(); throw; }
 									}
-									// The lists are rebuilt even when nothing was selected or the
-									// save rolled back.
+									// The lists are rebuilt even when nothing was selected, but not
+									// when the save rolled back.
 									FeatureAndFeatureGroupList();
 									bNewRowAddCheck = false;
 
@@ -330,7 +336,7 @@ namespace Group_Administrator
 										}
 										xTransServer.Commit();
 									}
-									catch { xTransServer.Rollback(); }
+									catch { xTransServer.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -369,7 +375,7 @@ namespace Group_Administrator
 										}
 										xTransSrvGp.Commit();
 									}
-									catch { xTransSrvGp.Rollback(); }
+									catch { xTransSrvGp.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -412,7 +418,7 @@ namespace Group_Administrator
 
 										xTransSrvAndGp.Commit();
 									}
-									catch { xTransSrvAndGp.Rollback(); }
+									catch { xTransSrvAndGp.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -454,7 +460,7 @@ namespace Group_Administrator
 										}
 										xTransSrvWildCard.Commit();
 									}
-									catch { xTransSrvWildCard.Rollback(); }
+									catch { xTransSrvWildCard.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -483,9 +489,9 @@ namespace Group_Administrator
 													objclsGroupAdminData.AddUpdateServerGroupsJunction(db, xTransSrvListBox, strSelectedServerName, strSelectedServerGroup, string.Empty);
 											xTransSrvListBox.Commit();
 										}
-										catch { xTransSrvListBox.Rollback(); }
+										catch { xTransSrvListBox.Rollback(); throw; }
 									}
-									// The lists are rebuilt whether or not anything was written.
+									// The lists are rebuilt whether or not anything was selected.
 									ServerAndServerGroupList();
 									bNewRowAddCheck = false;
 
@@ -532,7 +538,7 @@ namespace Group_Administrator
 										}
 										xTransUsrName.Commit();
 									}
-									catch { xTransUsrName.Rollback(); }
+									catch { xTransUsrName.Rollback(); throw; }
 									// Unlike the other views, User reloads only when the sender is
 									// a ButtonX not captioned "Delete". Any other sender,
 									// including the options-file reader, leaves the grid as it is.
@@ -570,7 +576,7 @@ namespace Group_Administrator
 										}
 										xTransUserGp.Commit();
 									}
-									catch { xTransUserGp.Rollback(); }
+									catch { xTransUserGp.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -613,7 +619,7 @@ namespace Group_Administrator
 
 										xTransUsrAndGp.Commit();
 									}
-									catch { xTransUsrAndGp.Rollback(); }
+									catch { xTransUsrAndGp.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -659,7 +665,7 @@ namespace Group_Administrator
 										}
 										xTransUserWildCard.Commit();
 									}
-									catch { xTransUserWildCard.Rollback(); }
+									catch { xTransUserWildCard.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -722,6 +728,7 @@ namespace Group_Administrator
 									catch
 									{
 										xTransUserListBox.Rollback();
+										throw;
 									}
 									UserListBox();
 									bNewRowAddCheck = false;
@@ -794,7 +801,7 @@ namespace Group_Administrator
 										}
 										xTransHostName.Commit();
 									}
-									catch { xTransHostName.Rollback(); }
+									catch { xTransHostName.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -827,14 +834,13 @@ namespace Group_Administrator
 												if (result.Cells["Host Group Description"].Value != null)
 													strDescription = result.Cells["Host Group Description"].Value.ToString().Trim();
 
-												// The hidden name is read and passed, but the cell
-												// is not rewritten after the call.
 												objclsGroupAdminData.AddUpdateUserHostGroupName(db, xTransHostGp, result.Cells["Host Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strHiddenHostGroupName);
+												result.Cells["Host Group Name Hidden"].Value = result.Cells["Host Group Name"].Value.ToString().Trim();
 											}
 										}
 										xTransHostGp.Commit();
 									}
-									catch { xTransHostGp.Rollback(); }
+									catch { xTransHostGp.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -878,7 +884,7 @@ namespace Group_Administrator
 
 										xTransHostAndGp.Commit();
 									}
-									catch { xTransHostAndGp.Rollback(); }
+									catch { xTransHostAndGp.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -930,7 +936,7 @@ namespace Group_Administrator
 										}
 										xTransWctHost.Commit();
 									}
-									catch { xTransWctHost.Rollback(); }
+									catch { xTransWctHost.Rollback(); throw; }
 									if (sender.ToString() != "Read from Options File")
 									{
 										if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") || ((sender.ToString() == "DevComponents.DotNetBar.ButtonX") && ((sender as DevComponents.DotNetBar.ButtonX).Text != "Delete")))
@@ -987,6 +993,7 @@ namespace Group_Administrator
 									catch
 									{
 										xTransHostListBox.Rollback();
+										throw;
 									}
 									HostListBox();
 									bNewRowAddCheck = false;
@@ -1005,9 +1012,9 @@ namespace Group_Administrator
 			}
 			catch (Exception ex)
 			{
-				// Exceptions from outside the per-case try blocks land here, such as
-				// configuration, connection or missing-column errors, and are shown as a plain
-				// message.
+				// Exceptions land here, such as configuration, connection or missing-column
+				// errors and a failed, rolled-back save, and are shown as a plain message.
+				foreach (KeyValuePair<Xceed.Grid.Cell, object> hidden in lstHiddenCells) hidden.Key.Value = hidden.Value;
 				DevComponents.DotNetBar.MessageBoxEx.Show(this, ex.Message, "FENROTOR Group Admin", MessageBoxButtons.OK, MessageBoxIcon.Information);
 			}
 		}

@@ -82,10 +82,10 @@ namespace Group_Administrator
                                     }
                                     catch
                                     {
-                                        // The exception is swallowed here after the rollback, so a
-                                        // failed batch shows no message and the outer catch never
-                                        // sees it.
+                                        // The exception goes on after the rollback to the outer
+                                        // catch, which shows it.
                                         transactionApp.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "Feature Group":
@@ -102,6 +102,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionGrp.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "Wildcard Feature":
@@ -121,6 +122,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionWildCardFeature.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "tabFeatureAndGroup":
@@ -139,6 +141,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionAppGrpJp.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "Server":
@@ -157,6 +160,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionServer.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "Server Group":
@@ -175,6 +179,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionServerGrp.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "Wildcard Server":
@@ -193,6 +198,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionServerWildCard.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "tabServerAndGroupList":
@@ -211,6 +217,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionSrvrGrpJp.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "User":
@@ -229,6 +236,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionUser.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "User Group":
@@ -247,6 +255,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionUserGrp.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "Wildcard User":
@@ -265,6 +274,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionUserWildCard.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "tabUserAndGroupList":
@@ -283,6 +293,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionUserGrpJp.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "Host":
@@ -301,6 +312,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionHost.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "Host Group":
@@ -319,6 +331,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionHostGrp.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "Wildcard Host":
@@ -327,8 +340,10 @@ namespace Group_Administrator
                                     {
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
-                                            // Same three-part key as the other wildcard cases.
-                                            objclsGroupAdminData.DeleteWildcardFeatureList(m_cnnString, transactionHostWildCard, row.Cells["Item Type"].Value.ToString().Trim(), row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim());
+                                            // Same three-part key as the other wildcard cases. A row
+                                            // typed in without a type shows, and was saved as, the
+                                            // NullText "Host".
+                                            objclsGroupAdminData.DeleteWildcardFeatureList(m_cnnString, transactionHostWildCard, (row.Cells["Item Type"].Value ?? row.Cells["Item Type"].NullText).ToString().Trim(), row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim());
                                         }
                                         transactionHostWildCard.Commit();
                                         DeleteGridRows();
@@ -336,6 +351,7 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionHostWildCard.Rollback();
+                                        throw;
                                     }
                                     break;
                                 case "tabHostAndGroupList":
@@ -354,11 +370,12 @@ namespace Group_Administrator
                                     catch
                                     {
                                         transactionHostGrpJp.Rollback();
+                                        throw;
                                     }
                                     break;
                             }
-                            // The inner catches swallow failures, so this line is normally reached
-                            // even after a rollback.
+                            // The inner catches pass failures on after the rollback, so this line
+                            // is reached only when the delete went through.
                             Cursor.Current = Cursors.Default;
                         }
                     }
@@ -366,8 +383,8 @@ namespace Group_Administrator
             }
             catch (Exception ex)
             {
-                // This catches errors outside the per-case transactions, such as a failure in
-                // DoYouWantToSave, creating the database object or opening the connection.
+                // This catches a failed, rolled-back delete and errors outside the per-case
+                // transactions, such as creating the database object or opening the connection.
                 MessageBoxEx.Show(this, ex.Message, "FENROTOR Group Admin", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
             }
         }

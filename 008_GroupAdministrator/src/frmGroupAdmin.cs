@@ -425,9 +425,9 @@ namespace Group_Administrator
                     {
                         if (strCurrentItem == "Wildcard Feature")
                         {
-                            if (dr1.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == dr1.Cells[1].Value.ToString())
+                            if (dr1.Cells[1].Value != null && drCheck.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == dr1.Cells[1].Value.ToString())
                             {
-                                if (dr1.Cells[3].Value != null && drCheck.Cells[3].Value.ToString() == dr1.Cells[3].Value.ToString())
+                                if (dr1.Cells[3].Value != null && drCheck.Cells[3].Value != null && drCheck.Cells[3].Value.ToString() == dr1.Cells[3].Value.ToString())
                                 {
                                     // The loop stops right after this removal, so the enumeration
                                     // over the changed collection never continues.
@@ -438,11 +438,11 @@ namespace Group_Administrator
                         }
                         else if (strCurrentItem == "Wildcard Host")
                         {
-                            if (dr1.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == dr1.Cells[1].Value.ToString())
+                            if (dr1.Cells[1].Value != null && drCheck.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == dr1.Cells[1].Value.ToString())
                             {
                                 // Host wildcard rows use column 4 as the second key; the other
                                 // wildcard modes use column 3.
-                                if (dr1.Cells[4].Value != null && drCheck.Cells[4].Value.ToString() == dr1.Cells[4].Value.ToString())
+                                if (dr1.Cells[4].Value != null && drCheck.Cells[4].Value != null && drCheck.Cells[4].Value.ToString() == dr1.Cells[4].Value.ToString())
                                 {
                                     dr1.Remove();
                                     DRCheck = true;
@@ -451,9 +451,9 @@ namespace Group_Administrator
                         }
                         else if (strCurrentItem == "Wildcard Server")
                         {
-                            if (dr1.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == dr1.Cells[1].Value.ToString())
+                            if (dr1.Cells[1].Value != null && drCheck.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == dr1.Cells[1].Value.ToString())
                             {
-                                if (dr1.Cells[3].Value != null && drCheck.Cells[3].Value.ToString() == dr1.Cells[3].Value.ToString())
+                                if (dr1.Cells[3].Value != null && drCheck.Cells[3].Value != null && drCheck.Cells[3].Value.ToString() == dr1.Cells[3].Value.ToString())
                                 {
                                     dr1.Remove();
                                     DRCheck = true;
@@ -462,9 +462,9 @@ namespace Group_Administrator
                         }
                         else
                         {
-                            if (dr1.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == dr1.Cells[1].Value.ToString())
+                            if (dr1.Cells[1].Value != null && drCheck.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == dr1.Cells[1].Value.ToString())
                             {
-                                if (dr1.Cells[3].Value != null && drCheck.Cells[3].Value.ToString() == dr1.Cells[3].Value.ToString())
+                                if (dr1.Cells[3].Value != null && drCheck.Cells[3].Value != null && drCheck.Cells[3].Value.ToString() == dr1.Cells[3].Value.ToString())
                                 {
                                     dr1.Remove();
                                     DRCheck = true;

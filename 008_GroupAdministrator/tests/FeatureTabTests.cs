@@ -169,6 +169,24 @@ namespace GroupAdministrator.Tests
             });
         }
 
+        [Fact]
+        public void Feature_SaveThatFails_ShowsTheError_AndKeepsTheEdits()
+        {
+            foreach (string app in new[] { "A", "B", "C" }) Exec("INSERT INTO tblAppName (AppName) VALUES (@p0)", app);
+            OnForm(() =>
+            {
+                Click("btnFeature");
+                int a = RowOf("A", "Feature Name"), b = RowOf("B", "Feature Name"), c = RowOf("C", "Feature Name");
+                Edit(a, "Feature Name", "X");
+                Edit(b, "Feature Name", "C");   // C is still taken when this row is sent
+                Edit(c, "Feature Name", "D");
+                Save();
+                Assert.Single(messages);
+                Assert.Equal(new[] { "A", "B", "C" }, Rows("SELECT AppName FROM tblAppName"));
+                Assert.Equal(new[] { "C", "D", "X" }, GridRows("Feature Name"));
+            });
+        }
+
         // ---- Wildcard Feature ----
 
         [Fact]
@@ -215,6 +233,23 @@ namespace GroupAdministrator.Tests
                 Type(("Wildcard", "CAT*"), ("Item Group", "Design"));
                 Save();
                 Assert.Equal(new[] { "Feature|CAT*|CAD", "Feature|CAT*|Design" }, Rows("SELECT ItemType, Wildcard, ItemGroup FROM tblWildcard"));
+            });
+        }
+
+        [Fact]
+        public void WildcardFeature_EarlierRowWithAnEmptyKeyCell_IsSkipped_TheOthersAreSaved()
+        {
+            foreach (string group in new[] { "CAD", "Solvers" }) Exec("INSERT INTO tblAppGroups (AppGroupName) VALUES (@p0)", group);
+            OnForm(() =>
+            {
+                Click("btnWildCardFeature");
+                Type(("Item Group", "CAD"));
+                Type(("Wildcard", "CAT*"), ("Item Group", "CAD"));
+                Type(("Wildcard", "NAS*"));
+                Type(("Wildcard", "NAS*"), ("Item Group", "Solvers"));
+                Save();
+                Assert.Empty(messages);
+                Assert.Equal(new[] { "Feature|CAT*|CAD", "Feature|NAS*|Solvers" }, Rows("SELECT ItemType, Wildcard, ItemGroup FROM tblWildcard"));
             });
         }
 

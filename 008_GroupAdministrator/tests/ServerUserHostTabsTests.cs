@@ -290,6 +290,21 @@ namespace GroupAdministrator.Tests
         }
 
         [Fact]
+        public void WildcardHost_RuleTypedWithoutType_SavedByDelete_IsDeleted()
+        {
+            Exec("INSERT INTO tblHostGroups (HostGroupName) VALUES (@p0)", "labs");
+            OnForm(() =>
+            {
+                Click("btnWildCardHost");
+                Type(("Wildcard", "pc*"), ("Item Group", "labs"));
+                Select(0);
+                Press("btnDelete");   // saves the pending rule first, without reloading the view
+                Assert.Empty(Rows("SELECT ItemType, Wildcard, ItemGroup FROM tblWildcard"));
+                Assert.Empty(Grid.DataRows);
+            });
+        }
+
+        [Fact]
         public void HostLists_Save_LinksSelectedHostsToSelectedGroups()
         {
             foreach (string host in new[] { "pc1", "pc2" }) Exec("INSERT INTO tblHostDetails (HostName) VALUES (@p0)", host);
