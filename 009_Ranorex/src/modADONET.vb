@@ -564,9 +564,7 @@ Module modADONET
         Try
             tempCmd.CommandText = "INSERT INTO tblServerNames (ServerName) Values ('" & sServerName.Replace("'", "''") & "')"
             tempCmd.ExecuteNonQuery()
-            bAdded = True
         Catch ex As Exception
-            bAdded = False
         End Try
 
         'Do not write date 1/1/1970
@@ -577,9 +575,8 @@ Module modADONET
             Exit Function
         End If
 
-        ' bAdded holds the outcome of the server-name insert, because that insert overwrites the
-        ' result of the app-name insert. NoLog is only read when the server name already existed.
-        ' A NULL NoLog throws on conversion and lets the row be logged.
+        ' bAdded holds the outcome of the app-name insert. NoLog is only read when the application
+        ' already existed. A NULL NoLog throws on conversion and lets the row be logged.
         If bAdded = False Then
             Try
                 tempCmd.CommandText = "SELECT NoLog FROM tblAppName WHERE AppName='" & sAppName.Replace("'", "''") & "'"
@@ -611,10 +608,9 @@ Module modADONET
     End Function
 
     Function MDBGetLogTablePrev(ByVal cnn1 As System.Data.OleDb.OleDbConnection) As DataTable
+        Dim drLog As System.Data.OleDb.OleDbDataReader = Nothing
         Try
             Dim dtLogTable As New DataTable("LogTable")
-
-            Dim drLog As System.Data.OleDb.OleDbDataReader
 
             ' These columns use the same names that MDBPutLogTablePrev reads back. Renaming one
             ' breaks that round trip.
@@ -671,7 +667,8 @@ Module modADONET
 
         Catch ex As Exception
             ' Any failure, including a missing LicenseSystem or CheckedOutDateOrg column, returns
-            ' Nothing instead of a partial table.
+            ' Nothing instead of a partial table. An open reader is closed so the connection is free.
+            If drLog IsNot Nothing Then drLog.Close()
             Return Nothing
         End Try
     End Function
@@ -1117,14 +1114,15 @@ Module modADONET
                         sqlCmd.ExecuteNonQuery()
                     Catch exa As SqlException
                         ' Error numbers 2627 and 2601 are duplicate-key errors. The same snapshot
-                        ' row arriving twice is dropped silently, and every other failure of this
-                        ' insert is ignored as well.
+                        ' row arriving twice is dropped silently; every other failure of this
+                        ' insert is written to the error log.
                         If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                             'ignore, data already in database
                         Else
+                            ErrLog(Now & " Error in SQLServer_AddDetailedUserLog: " & exa.ToString)
                         End If
                     Catch ex As Exception
-
+                        ErrLog(Now & " Error in SQLServer_AddDetailedUserLog: " & ex.ToString)
                     End Try
                 Else
                     Try
@@ -1134,9 +1132,10 @@ Module modADONET
                         If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                             'ignore, data already in database
                         Else
+                            ErrLog(Now & " Error in SQLServer_AddDetailedUserLog: " & exa.ToString)
                         End If
                     Catch ex As Exception
-
+                        ErrLog(Now & " Error in SQLServer_AddDetailedUserLog: " & ex.ToString)
                     End Try
                 End If
                 Try
@@ -1252,9 +1251,7 @@ Module modADONET
         Try
             tempCmd.CommandText = "INSERT INTO tblServerNames (ServerName) Values ('" & sServerName.Replace("'", "''") & "')"
             tempCmd.ExecuteNonQuery()
-            bAdded = True
         Catch exa As SqlException
-            bAdded = False
             If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                 'ignore, data already in database
             Else
@@ -1268,8 +1265,8 @@ Module modADONET
             Exit Function
         End If
 
-        ' bAdded reflects the server-name insert only. NoLog is checked only when that insert
-        ' failed. A NULL NoLog throws, and the row is then logged.
+        ' bAdded reflects the app-name insert. NoLog is checked only when that insert failed. A
+        ' NULL NoLog throws, and the row is then logged.
         If bAdded = False Then
             Try
                 tempCmd.CommandText = "SELECT NoLog FROM tblAppName WHERE AppName='" & sAppName.Replace("'", "''") & "'"
@@ -1289,10 +1286,12 @@ Module modADONET
             tempCmd.ExecuteNonQuery()
         Catch exa As SqlException
             ' A duplicate log row is ignored and the method still returns True. Any other
-            ' SqlException is also ignored, and the method returns True.
+            ' SqlException is written to the error log, and the method returns False.
             If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                 'ignore, data already in database
             Else
+                ErrLog(Now & " Error in SQLServer_AddToLog: " & exa.ToString)
+                Return False
             End If
         Catch ex As Exception
             ' For errors that are not SqlException, the two listed numbers return False and
@@ -1308,10 +1307,9 @@ Module modADONET
     End Function
 
     Function SQLServer_GetLogTablePrev(ByVal sqlConn As SqlConnection) As DataTable
+        Dim drLog As SqlDataReader = Nothing
         Try
             Dim dtLogTable As New DataTable("LogTable")
-
-            Dim drLog As SqlDataReader
 
             ' This mirrors the Access version, so both back ends give callers the same column
             ' layout.
@@ -1365,7 +1363,9 @@ Module modADONET
             Return dtLogTable
 
         Catch ex As Exception
-            ' Any failure returns Nothing instead of a partial table.
+            ' Any failure returns Nothing instead of a partial table. An open reader is closed so
+            ' the connection is free.
+            If drLog IsNot Nothing Then drLog.Close()
             Return Nothing
         End Try
     End Function
@@ -1508,7 +1508,9 @@ Module modADONET
             ' exception is swallowed.
             mySQLTrans.Commit()
         Catch e As Exception
-
+            ' The transaction begun here, if still open, is rolled back, so the connection is not
+            ' left inside it.
+            If tempcmd.Transaction IsNot Nothing AndAlso tempcmd.Transaction.Connection IsNot Nothing Then tempcmd.Transaction.Rollback()
         End Try
     End Function
     ' Removes the stored open checkouts of one license system, as SQLServer_PutLogTablePrev does

@@ -56,12 +56,13 @@ Public Class RanorexTests
             Assert.Equal({"Ranorex|carol|host-carol|Ranorex Studio|2024-03-04 12:30|Ranorex"}, OpenLeases(run))
             Assert.Equal("", run.ErrorLog())
 
-            ' A line with too few fields: the reader throws, the error is logged and nothing is written.
-            File.AppendAllLines(log, {"9;Release;L1;carol"})
+            ' A blank line and a line with too few fields write nothing, and carol's release after them
+            ' still ends her lease.
+            File.AppendAllLines(log, {"", "9;Release;L1;carol", Line("Release", "carol", "10.0.0.3", "4", "13:00:00")})
             Assert.Equal(0, run.Run("IMPORT", log))
-            Assert.Contains("Error in Ranorex IMPORT", run.ErrorLog())
-            Assert.Equal(3, Sessions(run).Count)
-            Assert.Equal(1, OpenLeases(run).Count)
+            Assert.Equal("", run.ErrorLog())
+            Assert.Equal("Ranorex|carol|host-carol|Ranorex Studio|2024-03-04 13:00|2024-03-04 12:30|0|1", Sessions(run).Last)
+            Assert.Empty(OpenLeases(run))
         End Using
     End Sub
 
@@ -92,6 +93,33 @@ Public Class RanorexTests
                       "Ranorex Studio|alice|other||09:50",
                       "Ranorex Studio|carol|host-carol|10:30|"}, Leases(ds))
         Assert.Equal({"Ranorex Studio|carol|10.0.0.3"}, ds.Tables("Current").Rows.Cast(Of DataRow).Select(Function(r) r("Feature").ToString & "|" & r("UserName").ToString & "|" & r("IP").ToString).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub ShortLinesAndAnOpenLeaseWithAnUnreadableTimeDoNotEndTheRead()
+        Dim ds As DataSet = Read({Header,
+            Line("Lease", "alice", "10.0.0.1", "1", "09:00:00"),
+            "",
+            "9;Release;L1;alice",
+            Line("Release", "alice", "10.0.0.1", "1", "10:00:00"),
+            String.Join(";", "1", "Lease", "L1", "bob", "host-bob", "10.0.0.2", "2", "1", "5", "Studio", "2024-03-04 10:30")}, True, 0)
+        Assert.Equal({"Ranorex Studio|alice|host-alice|09:00|10:00", "Ranorex Studio|bob|host-bob||"}, Leases(ds))
+        Assert.Equal({"bob|True"}, ds.Tables("Current").Rows.Cast(Of DataRow).Select(Function(r) r("UserName").ToString & "|" & IsDBNull(r("DateAndTimeOut")).ToString).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub AFailedOpenLeaseWriteLeavesNoTransactionOpen()
+        Using sql As SqlStandIn = SqlStandIn.Start(), conn As New SqlConnection(sql.ConnectionString(ProgramRun.Database))
+            conn.Open()
+            ' An older table without LicenseSystem: the delete that starts the write fails.
+            Using cmd As New SqlCommand("ALTER TABLE tblUserDetailedLogPrev DROP COLUMN LicenseSystem", conn)
+                cmd.ExecuteNonQuery()
+            End Using
+            SQLServer_PutLogTablePrev(conn, Nothing, New DataTable, "Ranorex")
+            Using cmd As New SqlCommand("SELECT COUNT(*) FROM tblUserDetailedLogPrev", conn)
+                Assert.Equal(0, CInt(cmd.ExecuteScalar()))
+            End Using
+        End Using
     End Sub
 
     <Fact>

@@ -48,10 +48,12 @@ Namespace RanorexReader
                     While strLine IsNot Nothing
                         strLine = sr.ReadLine()
                         If strLine IsNot Nothing Then
-                            listOfLines.Add(strLine).ToString() _
-                                .Trim()
+                            listOfLines.Add(strLine.ToString() _
+                                .Trim())
                         End If
                     End While
+                    ' Every line is in the list now, so the file is released before any parsing.
+                    sr.Close()
 
                     RowNumber = 0
                     ' In an incremental read, LastrowID is the number of lines handled before,
@@ -102,10 +104,10 @@ Namespace RanorexReader
                                 Dim Parts As String() = Line.Split(";"c)
 
                                 Dim TMD As String = ""
-                                If Parts.Length > 0 Then
+                                If Parts.Length > 10 Then
                                     ' Fields used: 1 action, 3 user, 4 host, 5 IP, 6 session, 7
-                                    ' leased count, 8 max leased, 9 feature, 10 timestamp. Each
-                                    ' data line is expected to have at least 11 fields.
+                                    ' leased count, 8 max leased, 9 feature, 10 timestamp. A line
+                                    ' with fewer than 11 fields (a blank one, say) writes no row.
                                     TMD = Parts(1)
                                     UserName = Parts(3)
                                     HostName = Parts(4)
@@ -131,9 +133,8 @@ Namespace RanorexReader
                                     While index < listOfLines.Count
                                         Dim parts1 As String() = listOfLines(index).ToString().Split(";"c)
                                         Dim FeatureName = If(parts1.Length > 9, "Ranorex " + parts1(9), "")
-                                        ' The release test assumes every later line has at least
-                                        ' 11 fields, the same as the current line.
-                                        If parts1(5) = IP AndAlso parts1(1) = "Release" AndAlso parts1(6) = SessionId _
+                                        ' A later line with fewer than 11 fields is no release.
+                                        If parts1.Length > 10 AndAlso parts1(5) = IP AndAlso parts1(1) = "Release" AndAlso parts1(6) = SessionId _
                                         AndAlso FeatureName = Feature AndAlso parts1(3) = UserName AndAlso parts1(4) = HostName Then
                                             DateAndTimeIn = parts1(10)
                                             ' The paired release's line index is remembered, so
@@ -207,10 +208,8 @@ Namespace RanorexReader
                                         row2(0) = Feature
                                         row2(1) = UserName
                                         row2(2) = HostName
-                                        ' This parse is outside the Try above, so an out time that
-                                        ' failed to parse throws here and ends the whole read.
-                                        row2(3) = DateTime.ParseExact(DateAndTimeOut, "dd.MM.yyyy HH:mm:ss",
-                                                                      Nothing)
+                                        ' The out time as parsed above; DBNull when it failed.
+                                        row2(3) = row("DateAndTimeOut")
                                         row2("IP") = IP
                                         output4Table.Rows.Add(row2)
                                     End If
