@@ -796,7 +796,7 @@ Public Class RLMForm
 
     ''' <summary>
     ''' Feature usage rows are written one by one outside any transaction. Detailed rows are written
-    ''' inside one transaction, and any failure there rolls back every detailed row without writing
+    ''' inside one transaction, and any failure there rolls back every detailed row and is written
     ''' to the error log. Callers pass the same table as dtDetailedLogTableAll and
     ''' dtDetailedLogTableTmp.
     ''' </summary>
@@ -891,6 +891,7 @@ Public Class RLMForm
 
                 transaction.Commit()
             Catch e As Exception
+                ErrLog(Now() & " Error in RLM AppendToMDB, detailed rows rolled back: " & e.ToString)
                 transaction.Rollback()
             End Try
 
@@ -952,7 +953,7 @@ Public Class RLMForm
             ' Add the detailed logging entries here
             sqlCmd = New SqlClient.SqlCommand
             ' The lookup-table checks and all detailed inserts share this command and transaction.
-            ' A failure anywhere rolls back all of them without logging.
+            ' A failure anywhere rolls back all of them and is logged.
             transaction = sqlConn.BeginTransaction(IsolationLevel.ReadUncommitted)
             sqlCmd.Transaction = transaction
             sqlCmd.Connection = sqlConn
@@ -1020,6 +1021,7 @@ Public Class RLMForm
 
                 transaction.Commit()
             Catch e As Exception
+                ErrLog(Now() & " Error in RLM AppendToSQLServer, detailed rows rolled back: " & e.ToString)
                 transaction.Rollback()
             End Try
 

@@ -239,7 +239,7 @@ Try
 
 
             If tempLength > 0 Then
-                Dim ThisChar As Char = thisVerStr.Chars(1)
+                Dim ThisChar As Char = thisVerStr.Chars(0)
 
                 ' The field positions used below depend on single separators, because splitter
                 ' yields an empty field for every extra space. A pair of spaces only at index 0
@@ -1009,7 +1009,7 @@ End Try
         Dim drOut4 As DataRow
         Dim drProd As DataRow = Nothing
         drOut4 = dtbOutput4.NewRow
-        drOut4("Server") = strServer
+        drOut4("Server") = Row("Server")
         If (IsDBNull(Row("Original_Product")) OrElse Row("Original_Product") = "") Then
             drOut4("Product") = Row("Product")
         Else

@@ -77,6 +77,18 @@ Public Class RLMTests
     End Sub
 
     <Fact>
+    Public Sub AFailedDetailedWriteIsLogged()
+        Using run As New ProgramRun(GetType(RLMForm).Assembly)
+            Dim log As String = run.WriteFile("rlm.log", Header, Start, Product, OutLine("alice", "1a", "09:00:00"), InLine("alice", "1a", "10:00:00"))
+            ' Without the user lookup table the detailed rows' transaction fails and is rolled back.
+            run.Sql.Exec(ProgramRun.Database, "DROP TABLE tblUserDetails")
+            Assert.Equal(0, run.Run("IMPORT", log))
+            Assert.Empty(run.Rows("SELECT UserName FROM tblUserDetailedLog"))
+            Assert.Contains("Error in RLM AppendToSQLServer, detailed rows rolled back: ", run.ErrorLog())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ARunWithoutAKnownModeEndsQuietlyAndAMissingLogIsLogged()
         Using run As New ProgramRun(GetType(RLMForm).Assembly)
             Assert.Equal(0, run.Run())
@@ -92,6 +104,12 @@ Public Class RLMTests
         Dim ds As DataSet = Read({Header, Start, Product, OutLine("alice", "1a", "09:00:00"), OutLine("alice", "2b", "09:05:00"),
                                   InLine("alice", "2b", "09:30:00"), InLine("alice", "1a", "10:00:00"), InLine("alice", "3c", "10:30:00")})
         Assert.Equal({"alice|1a|03-04 09:00|03-04 10:00", "alice|2b|03-04 09:05|03-04 09:30", "alice|3c||03-04 10:30"}, Checkouts(ds))
+    End Sub
+
+    <Fact>
+    Public Sub AOneCharacterLineIsSkipped()
+        Dim ds As DataSet = Read({Header, Start, Product, OutLine("alice", "1a", "09:00:00"), "x", InLine("alice", "1a", "10:00:00")})
+        Assert.Equal({"alice|1a|03-04 09:00|03-04 10:00"}, Checkouts(ds))
     End Sub
 
     <Fact>
