@@ -122,10 +122,10 @@ Partial Public Class FlexHTMLGen
                         controlText = Replace(controlText, "<META HTTP-EQUIV=""REFRESH""", "")
                         controlText = Replace(controlText, "CONTENT=""", "").Trim
                         iTime = Val(controlText)
-                    ElseIf controlText Like "*#container*{ width: *px; margin: 0 auto;}*" Then
+                    ElseIf controlText Like "*[#]container*{ width: *px; margin: 0 auto;}*" Then
                         controlText = Replace(controlText, "#container", "")
                         controlText = Replace(controlText, " ", "")
-                        controlText = Replace(controlText, "width:", "")
+                        controlText = Replace(controlText, "{width:", "")
                         rWidth = Val(controlText)
                     ElseIf controlText Like "*<p class=""description"">*" Then
                         controlText = Replace(controlText, "<p class=""description"">", "")
@@ -305,6 +305,7 @@ Partial Public Class FlexHTMLGen
         Catch ex As Exception
             Err.Clear()
             MsgBox("Error occurs when writing to file: " & vbNewLine & outputFile)
+            Return False
         End Try
         Return True
 
@@ -343,10 +344,13 @@ Partial Public Class FlexHTMLGen
     ''' file, and Save catches that.
     ''' </summary>
     Function GetImageSize(imagepath As String) As Size
-        Dim p As New PictureBox
-        p.Load(imagepath)
-        p.SizeMode = PictureBoxSizeMode.AutoSize
-        Return p.Size
+        Using p As New PictureBox
+            p.Load(imagepath)
+            Using p.Image
+                p.SizeMode = PictureBoxSizeMode.AutoSize
+                Return p.Size
+            End Using
+        End Using
     End Function
 
 End Class

@@ -106,6 +106,31 @@ Public Class FlexHTMLGenTests
     End Sub
 
     <Fact>
+    Public Sub A_page_width_other_than_800_comes_back_with_its_images_per_row()
+        MakeImage("chart.jpg", ImageFormat.Jpeg)
+        Invoke(Start(), "Save")
+        ' Saved at 800 px and 2 per row, with 370 px thumbnails; at 1200 px these make 3 per row.
+        File.WriteAllText(Path.Combine(folder, "New Summary.htm"), Page("New Summary.htm").Replace("width: 800px;", "width: 1200px;"))
+        Dim again = Start()
+        Assert.Equal("3", Box(again, "txColumns").Text)
+        Invoke(again, "Save")
+        Assert.Contains("#container { width: 1200px; margin: 0 auto;}", Page("New Summary.htm"))
+        Assert.Contains(".thumbnail {float:left; width:370px;", Page("New Summary.htm"))
+    End Sub
+
+    <Fact>
+    Public Sub A_page_that_cannot_be_written_is_not_reported_saved()
+        MakeImage("chart.jpg", ImageFormat.Jpeg)
+        Dim form = Start()
+        ' A folder in the page's place makes the write fail, also for root.
+        Directory.CreateDirectory(Path.Combine(folder, "New Summary.htm"))
+        Using boxes As New MessageBoxes
+            Assert.False(CBool(Invoke(form, "Save")))
+            Assert.Equal({"Error occurs when writing to file: " & vbNewLine & folder & "\New Summary.htm"}, boxes.Seen)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Images_per_row_must_be_a_number_other_than_zero()
         Dim form = Start()
         Dim columns = Box(form, "txColumns"), time = Box(form, "txTime")

@@ -266,6 +266,7 @@ Public Class frmServiceConfigurator
             regKey = Registry.CurrentUser
             Dim addSubKey As RegistryKey = regKey.CreateSubKey("SOFTWARE\\FENROTOR World\\FENROTOR FlexReport\\Configured")
             addSubKey.SetValue("Configure", "false")
+            addSubKey.Close()
         Catch ex As Exception
             MessageBox.Show(Me, ex.Message, "FENROTOR FlexReport", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -296,6 +297,8 @@ Public Class frmServiceConfigurator
             Me.Cursor = Cursors.Default
 
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(Me, ex.Message, "FENROTOR FlexReport", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -478,6 +481,7 @@ Public Class frmServiceConfigurator
                     _connectionString = ConfigConnNode.Attributes("connectionString").Value
                     Dim iCon As New SqlConnection(_connectionString)
                     iCon.Open()
+                    iCon.Close()
                     MessageBox.Show(Me, "Database Connection Succeeded", "FENROTOR FlexReport", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     ' Only a successful open sets blnTestDBCon, which the exit prompts check.
                     blnConfigure = True
@@ -526,6 +530,7 @@ Public Class frmServiceConfigurator
                     _connectionString = ConfigConnNode.Attributes("connectionString").Value
                     Dim iCon As New SqlConnection(_connectionString)
                     iCon.Open()
+                    iCon.Close()
                     MessageBox.Show(Me, "Database Connection Succeeded", "FENROTOR FlexReport", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     blnConfigure = True
                     blnStartService = True
@@ -706,6 +711,8 @@ Public Class frmServiceConfigurator
             Me.Cursor = Cursors.Default
 
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(Me, ex.Message, "FENROTOR FlexReport", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -16,6 +16,7 @@ namespace LM_X_DLL
             public string FeatureName { get; set; }
             public string UsedLic { get; set; }
             public string TotalLic { get; set; }
+            public string HostName { get; set; }
             public List<UserCollection> UserInfo { get; set; }
         }
 
@@ -62,8 +63,8 @@ namespace LM_X_DLL
                     
                     //XML file root
                     XmlNode XmlNodeData = myxml.SelectSingleNode("LM-X//LICENSE_PATH");
-                    // Only the first LICENSE_PATH found supplies the host, and every row in both
-                    // tables gets that value. If that node has no HOST attribute, this throws.
+                    // The first LICENSE_PATH found must have a HOST attribute, else this throws.
+                    // Each feature's rows take the host of its own LICENSE_PATH, read below.
                     if(null != XmlNodeData)
                     {
                         HostName = XmlNodeData.Attributes["HOST"].Value;
@@ -81,6 +82,9 @@ namespace LM_X_DLL
                                 FList.UsedLic = Node.Attributes["USED_LICENSES"].Value;
                             if (null != Node.Attributes["TOTAL_LICENSES"])
                                 FList.TotalLic = Node.Attributes["TOTAL_LICENSES"].Value;                                
+                            XmlNode PathNode = Node.SelectSingleNode("ancestor::LICENSE_PATH[1]");
+                            if (null != PathNode.Attributes["HOST"])
+                                FList.HostName = PathNode.Attributes["HOST"].Value;
                             XmlNodeList list = Node.ChildNodes;
                             // When the first child is a USED element, its children are the users.
                             // Otherwise the feature's own children are read as users.
@@ -136,7 +140,7 @@ namespace LM_X_DLL
                     foreach (var item in FeatureListVal)
                     {
                         DataRow drHisFeature = DTOutPut1.NewRow();
-                        drHisFeature["Server"] = HostName;
+                        drHisFeature["Server"] = item.HostName;
                         drHisFeature["Feature"] = item.FeatureName;
                         // Counts are copied as text and not checked as numbers.
                         drHisFeature["USED_LICENSES"] = item.UsedLic;
@@ -150,7 +154,7 @@ namespace LM_X_DLL
                                 DataRow drHisFeatureUser = DTOutPut2.NewRow();
                                 // Each user row repeats the server and feature name so it can be
                                 // related to the matching row of the first table.
-                                drHisFeatureUser["Server"] = HostName;
+                                drHisFeatureUser["Server"] = item.HostName;
                                 drHisFeatureUser["Feature"] = item.FeatureName;
                                 drHisFeatureUser["User Name"] = Uitem.UserName;
                                 drHisFeatureUser["User Host"] = Uitem.UserHost;
@@ -298,9 +302,10 @@ namespace LM_X_DLL
                 foreach (string strItem in strArr)
                 {
                     // Only lines holding both '<' and '>' survive, so blank lines, text lines and
-                    // any tag split across several lines are dropped before repair.
+                    // any tag split across several lines are dropped before repair. Indentation is
+                    // trimmed, so nested lines are tested and searched like the others below.
                     if (strItem.Contains("<") && strItem.Contains(">"))
-                        strBuild.Append(strItem + "\n");
+                        strBuild.Append(strItem.Trim() + "\n");
                 }
                 // The trailing "\n" leaves an empty last entry; it matches neither branch below
                 // and is dropped.
@@ -308,8 +313,8 @@ namespace LM_X_DLL
 
                 strBuild = new StringBuilder();
                 int intArrCnt = 0;
-                // Lines are tested exactly as read. A line with leading spaces does not start with
-                // '<', so it matches neither branch and is left out of the rewritten file.
+                // A line that still does not start with '<' after trimming matches neither branch
+                // and is left out of the rewritten file.
                 foreach (string strItem in strArr)
                 {
                     // These lines are already balanced: declarations, self-closed tags, closing
@@ -344,8 +349,8 @@ namespace LM_X_DLL
                         }
                         strTagName = "</" + strTagName + ">";
                         // The search covers only later lines and needs an exact, case-sensitive
-                        // match of the whole line, so an indented or differently cased closing tag
-                        // does not count as found.
+                        // match of the whole trimmed line, so a differently cased closing tag does
+                        // not count as found.
                         for (int intIndex = intArrCnt + 1; intIndex < strArr.Length; intIndex++)
                         {
                             if (strArr[intIndex].Equals(strTagName))

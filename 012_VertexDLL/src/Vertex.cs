@@ -63,7 +63,7 @@ namespace VertexDLL
                             {
                                 index++;
                                 line = string.Empty;
-                                line = arrayList[index].ToString();
+                                line = arrayList[index].ToString().Trim();
                                 while (!(line.Trim().Equals(string.Empty) || line.Trim().Equals("Current license usage:")))
                                 {
                                     string[] parts = line.Split(new char[] { ' ' });
@@ -96,7 +96,9 @@ namespace VertexDLL
                                         // ':' into a space and trimming, it matches a key from the
                                         // available-licenses section; "Feature1:" becomes
                                         // "Feature1". Every other non-empty line is taken as a
-                                        // usage line for the most recent feature.
+                                        // usage line for the most recent feature; one with fewer
+                                        // than four fields, such as the header of an unlisted
+                                        // feature, is skipped below.
                                         if (!line.Trim().Equals(string.Empty) && hashtable.Contains(line.Replace(':', ' ').Trim()))
                                         {
                                             feature = line.Replace(':', ' ').Trim();
@@ -121,6 +123,8 @@ namespace VertexDLL
                                                 line = line.Replace("  ", " ");
                                             }
                                             string[] fields = line.Split(new char[] { ' ' });
+                                            if (fields.Length < 4)
+                                                continue;
                                             if (fields.Length != 0)
                                             {
                                                 if (fields[2].Trim().Equals("<userUnknown>,"))
