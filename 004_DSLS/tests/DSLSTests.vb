@@ -120,16 +120,18 @@ Public Class DSLSTests
             File.Delete(log)
         End Try
 
-        ' A denial imported under a Buddhist-calendar culture keeps its date and the 2001 placeholder.
+        ' An import under a Buddhist-calendar culture stores the log's own dates and the 2001 placeholder.
         Using run As New ProgramRun(GetType(DSLSForm).Assembly)
             Dim lcAll As String = Environment.GetEnvironmentVariable("LC_ALL")
             Environment.SetEnvironmentVariable("LC_ALL", "th_TH.UTF-8")
             Try
-                Assert.Equal(0, run.Run("IMPORT", run.WriteFile("dsls.log", LogLines(1)), "5055", "dsls1"))
+                Assert.Equal(0, run.Run("IMPORT", run.WriteFile("dsls.log", LogLines), "5055", "dsls1"))
             Finally
                 Environment.SetEnvironmentVariable("LC_ALL", lcAll)
             End Try
             Assert.Equal({"bob|host2|CAT|2024-03-04 09:30|2001-01-01 00:00|1"}, run.Rows("SELECT UserName, HostName, AppName, FirstDenial, OUT, Denials FROM tblDeniedUserLog"))
+            Assert.Equal({"dsls1|alice|host1|CAT|2024-03-04 10:00|2024-03-04 09:00|0|1"}, Sessions(run))
+            Assert.Equal({"dsls1|carol|host3|DRW|2024-03-04 10:15|DSLS"}, OpenCheckouts(run))
         End Using
     End Sub
 

@@ -492,7 +492,7 @@ Module modADONET
                 Try
                     ' Jet date literals go between # signs. Minutes are the finest unit kept, so
                     ' 10:15:59 is stored as 10:15.
-                    tempCmd.CommandText = "INSERT INTO tblUserDetailedLog (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "',#" & Format(dDateDateField, "yyyy-MM-dd HH:mm") & "#,#" & Format(dDateCheckedOutDate, "yyyy-MM-dd HH:mm") & "#," & CLng(sLicHandle) & "," & iMultLic & ")"
+                    tempCmd.CommandText = "INSERT INTO tblUserDetailedLog (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "',#" & dDateDateField.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & dDateCheckedOutDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#," & CLng(sLicHandle) & "," & iMultLic & ")"
                     tempCmd.ExecuteNonQuery()
                 Catch ex As Exception
                     ' Only these two error numbers return False. Any other insert failure is
@@ -504,7 +504,7 @@ Module modADONET
 
             Else
                 Try
-                    tempCmd.CommandText = "INSERT INTO tblUserDetailedLog (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "',#" & Format(dDateDateField, "yyyy-MM-dd HH:mm") & "#,#" & Format(dDateLingerDate, "yyyy-MM-dd HH:mm") & "#,#" & Format(dDateCheckedOutDate, "yyyy-MM-dd HH:mm") & "#," & CLng(sLicHandle) & "," & iMultLic & ")"
+                    tempCmd.CommandText = "INSERT INTO tblUserDetailedLog (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "',#" & dDateDateField.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & dDateLingerDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & dDateCheckedOutDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#," & CLng(sLicHandle) & "," & iMultLic & ")"
                     tempCmd.ExecuteNonQuery()
                 Catch ex As Exception
                     If Err.Number = -2147467259 Or Err.Number = 5 Then
@@ -591,7 +591,7 @@ Module modADONET
             ' MaxLic is capped at 100,000,000. A reported 2,147,483,647 is stored as 100,000,000.
             If iMaxLic > 100000000 Then iMaxLic = 100000000
             Dim sProp As String
-            sProp = "INSERT INTO log (ServerName,[DateTime],AppName,MaxLic,UsedLic,Linger) Values ('" & sServerName.Replace("'", "''") & "',#" & Format(dDateTime, "yyyy-MM-dd HH:mm") & "#,'" & sAppName.Replace("'", "''") & "'," & iMaxLic & "," & iUsedLic & "," & iLinger & ")"
+            sProp = "INSERT INTO log (ServerName,[DateTime],AppName,MaxLic,UsedLic,Linger) Values ('" & sServerName.Replace("'", "''") & "',#" & dDateTime.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,'" & sAppName.Replace("'", "''") & "'," & iMaxLic & "," & iUsedLic & "," & iLinger & ")"
             tempCmd.CommandText = sProp
             tempCmd.ExecuteNonQuery()
         Catch ex As Exception
@@ -705,7 +705,7 @@ Module modADONET
                         ' remaining rows are still written. Because of Option Strict Off, a DBNull
                         ' UserName, UserHost, Feature or LicenseSystem makes the late-bound
                         ' Replace throw, and that row is skipped.
-                        tempcmd.CommandText = "INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "',#" & Format(dDateTime1, "yyyy-MM-dd HH:mm") & "#,#" & Format(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate"), "yyyy-MM-dd HH:mm") & "#," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",#" & Format(dDateTime2, "yyyy-MM-dd HH:mm") & "#,'" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
+                        tempcmd.CommandText = "INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "',#" & dDateTime1.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & CDate(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",#" & dDateTime2.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,'" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
 
                         tempcmd.ExecuteNonQuery()
                     Catch x As Exception
@@ -713,7 +713,7 @@ Module modADONET
                     End Try
                 Else
                     Try
-                        tempcmd.CommandText = "INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "',#" & Format(dDateTime1, "yyyy-MM-dd HH:mm") & "#,#" & Format(dtLogTable.Rows.Item(iZaehler).Item("LingerDate"), "yyyy-MM-dd HH:mm") & "#,#" & Format(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate"), "yyyy-MM-dd HH:mm") & "#," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",#" & Format(dDateTime2, "yyyy-MM-dd HH:mm") & "#,'" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
+                        tempcmd.CommandText = "INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "',#" & dDateTime1.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & CDate(dtLogTable.Rows.Item(iZaehler).Item("LingerDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & CDate(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",#" & dDateTime2.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,'" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
 
                         tempcmd.ExecuteNonQuery()
                     Catch x As Exception
@@ -1110,7 +1110,7 @@ Module modADONET
                         ' string as year-month-day. Under some session languages the datetime type
                         ' reads it as year-day-month, so '2020-03-04 10:15' would become 3 April
                         ' instead of 4 March, and a day above 12 would fail to convert.
-                        sqlCmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLog (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "','" & Format(dDateDateField, "yyyy-MM-dd HH:mm") & "','" & Format(dDateCheckedOutDate, "yyyy-MM-dd HH:mm") & "'," & CLng(sLicHandle) & "," & iMultLic & ")"
+                        sqlCmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLog (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "','" & dDateDateField.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dDateCheckedOutDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & CLng(sLicHandle) & "," & iMultLic & ")"
                         sqlCmd.ExecuteNonQuery()
                     Catch exa As SqlException
                         ' Error numbers 2627 and 2601 are duplicate-key errors. The same snapshot
@@ -1126,7 +1126,7 @@ Module modADONET
                     End Try
                 Else
                     Try
-                        sqlCmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLog (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "','" & Format(dDateDateField, "yyyy-MM-dd HH:mm") & "','" & Format(dDateLingerDate, "yyyy-MM-dd HH:mm") & "','" & Format(dDateCheckedOutDate, "yyyy-MM-dd HH:mm") & "'," & CLng(sLicHandle) & "," & iMultLic & ")"
+                        sqlCmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLog (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "','" & dDateDateField.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dDateLingerDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dDateCheckedOutDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & CLng(sLicHandle) & "," & iMultLic & ")"
                         sqlCmd.ExecuteNonQuery()
                     Catch exa As SqlException
                         If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
@@ -1281,7 +1281,7 @@ Module modADONET
             ' MaxLic is capped at 100,000,000.
             If iMaxLic > 100000000 Then iMaxLic = 100000000
             Dim sProp As String
-            sProp = "SET LANGUAGE us_english; INSERT INTO log (ServerName,[DateTime],AppName,MaxLic,UsedLic,Linger) Values ('" & sServerName.Replace("'", "''") & "','" & Format(dDateTime, "yyyy-MM-dd HH:mm") & "','" & sAppName.Replace("'", "''") & "'," & iMaxLic & "," & iUsedLic & "," & iLinger & ")"
+            sProp = "SET LANGUAGE us_english; INSERT INTO log (ServerName,[DateTime],AppName,MaxLic,UsedLic,Linger) Values ('" & sServerName.Replace("'", "''") & "','" & dDateTime.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & sAppName.Replace("'", "''") & "'," & iMaxLic & "," & iUsedLic & "," & iLinger & ")"
             tempCmd.CommandText = sProp
             tempCmd.ExecuteNonQuery()
         Catch exa As SqlException
@@ -1414,7 +1414,7 @@ Module modADONET
                 ' out so the column stays NULL.
                 If IsDBNull(dtLogTable.Rows.Item(iZaehler).Item("LingerDate")) Or ((Not IsDBNull(dtLogTable.Rows.Item(iZaehler).Item("LingerDate"))) AndAlso dtLogTable.Rows.Item(iZaehler).Item("LingerDate") = #1/1/1970#) Then
                     Try
-                        tempcmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "','" & Format(dDateTime1, "yyyy-MM-dd HH:mm") & "','" & Format(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate"), "yyyy-MM-dd HH:mm") & "'," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",'" & Format(dDateTime2, "yyyy-MM-dd HH:mm") & "','" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
+                        tempcmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "','" & dDateTime1.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & CDate(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",'" & dDateTime2.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
 
                         tempcmd.ExecuteNonQuery()
                     Catch exa As SqlException
@@ -1427,7 +1427,7 @@ Module modADONET
                     End Try
                 Else
                     Try
-                        tempcmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "','" & Format(dDateTime1, "yyyy-MM-dd HH:mm") & "','" & Format(dtLogTable.Rows.Item(iZaehler).Item("LingerDate"), "yyyy-MM-dd HH:mm") & "','" & Format(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate"), "yyyy-MM-dd HH:mm") & "'," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",'" & Format(dDateTime2, "yyyy-MM-dd HH:mm") & "','" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
+                        tempcmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "','" & dDateTime1.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & CDate(dtLogTable.Rows.Item(iZaehler).Item("LingerDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & CDate(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",'" & dDateTime2.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
 
                         tempcmd.ExecuteNonQuery()
                     Catch exa As SqlException
@@ -1533,7 +1533,7 @@ Module modADONET
         Try
             ' LingerDate is written as given, including a 1/1/1970 value. No marker check is made
             ' here.
-            Dim sQuery As String = "INSERT INTO tblPingedHosts (ServerName,UserName,UserHost,AppName,CheckedOutDate,LingerDate,LicHandle,PingDate,PingResult) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "',#" & Format(dDateCheckedOutDate, "yyyy-MM-dd HH:mm") & "#,#" & Format(dDateLingerDate, "yyyy-MM-dd HH:mm") & "#," & iLicHandle & ",#" & Format(dDatePingDate, "yyyy-MM-dd HH:mm") & "#,'" & sPingResult.Replace("'", "''") & "')"
+            Dim sQuery As String = "INSERT INTO tblPingedHosts (ServerName,UserName,UserHost,AppName,CheckedOutDate,LingerDate,LicHandle,PingDate,PingResult) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "',#" & dDateCheckedOutDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & dDateLingerDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#," & iLicHandle & ",#" & dDatePingDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,'" & sPingResult.Replace("'", "''") & "')"
             tempCmd.CommandText = sQuery
             tempCmd.ExecuteNonQuery()
         Catch x As Exception
@@ -1551,7 +1551,7 @@ Module modADONET
         tempCmd.Connection = sqlConn
 
         Try
-            Dim sQuery As String = "SET LANGUAGE us_english; INSERT INTO tblPingedHosts (ServerName,UserName,UserHost,AppName,CheckedOutDate,LingerDate,LicHandle,PingDate,PingResult) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "','" & Format(dDateCheckedOutDate, "yyyy-MM-dd HH:mm") & "','" & Format(dDateLingerDate, "yyyy-MM-dd HH:mm") & "'," & iLicHandle & ",'" & Format(dDatePingDate, "yyyy-MM-dd HH:mm") & "','" & sPingResult.Replace("'", "''") & "')"
+            Dim sQuery As String = "SET LANGUAGE us_english; INSERT INTO tblPingedHosts (ServerName,UserName,UserHost,AppName,CheckedOutDate,LingerDate,LicHandle,PingDate,PingResult) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "','" & dDateCheckedOutDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dDateLingerDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & iLicHandle & ",'" & dDatePingDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & sPingResult.Replace("'", "''") & "')"
             tempCmd.CommandText = sQuery
             tempCmd.ExecuteNonQuery()
         Catch exa As SqlException
