@@ -1,4 +1,4 @@
-// Stand-in for Xceed.Editors.WinComboBox, written from the callers in 008_GroupAdministrator: the
+// Stand-in for Xceed.Editors.WinComboBox, written from the callers in GroupAdministrator: the
 // template of a grid combo editor. It is never shown itself; the grid reads its items when a combo cell
 // is edited.
 using System.Collections.Generic;

@@ -1,4 +1,4 @@
-// Stand-in for Xceed.Grid.Collections, written from the callers in 008_GroupAdministrator: the grid's
+// Stand-in for Xceed.Grid.Collections, written from the callers in GroupAdministrator: the grid's
 // data rows (in the order they were added; nothing reorders them) and its live list of selected rows.
 using System.Collections;
 using System.Collections.Generic;

@@ -1,4 +1,4 @@
-// Stand-in for the Xceed grid's columns, written from the callers in 008_GroupAdministrator: a column
+// Stand-in for the Xceed grid's columns, written from the callers in GroupAdministrator: a column
 // has a field name (also its title), a data type, width, display position, visibility, read-only flag,
 // the text shown for empty cells and an optional combo editor. Columns are found by field name or by
 // their position in add order.

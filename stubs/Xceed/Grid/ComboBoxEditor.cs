@@ -1,4 +1,4 @@
-// Stand-in for Xceed.Grid.Editors.ComboBoxEditor, written from the callers in 008_GroupAdministrator:
+// Stand-in for Xceed.Grid.Editors.ComboBoxEditor, written from the callers in GroupAdministrator:
 // the editor a combo column uses; it takes its items and free-text rule from a WinComboBox template.
 using Xceed.Editors;
 

@@ -1,4 +1,4 @@
-// Stand-in for Xceed.Grid.GridControl, written from the callers in 008_GroupAdministrator: an unbound,
+// Stand-in for Xceed.Grid.GridControl, written from the callers in GroupAdministrator: an unbound,
 // in-memory grid on Windows Forms. This file holds the model (columns, data rows, current cell,
 // selection, insertion row, events); GridControl.View.cs draws it and takes mouse and keyboard input.
 using System;

@@ -1,4 +1,4 @@
-// Stand-in for the Xceed grid's rows and cells, written from the callers in 008_GroupAdministrator.
+// Stand-in for the Xceed grid's rows and cells, written from the callers in GroupAdministrator.
 // A cell row holds one cell per current grid column, in add order, and hands out the same Cell objects
 // each time. Data rows raise CellValueChanged through the grid's data-row template; the insertion row
 // collects typed values and turns them into a new data row when it is committed (EndEdit).

@@ -1,5 +1,5 @@
 // Stand-in for the Xceed grid's styling and small types, written from the callers in
-// 008_GroupAdministrator: the licence key (a plain property), the style sheet the grid paints with,
+// GroupAdministrator: the licence key (a plain property), the style sheet the grid paints with,
 // the enums the Designer sets and the InitializingNewDataRow event types.
 using System;
 using System.Collections.Generic;
