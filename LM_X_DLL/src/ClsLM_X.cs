@@ -35,9 +35,9 @@ namespace LM_X_DLL
         {
             try
             {
-                FeatureCollection FList = new FeatureCollection();
-                UserCollection UList = new UserCollection();
-                List<FeatureCollection> FeatureListVal = new List<FeatureCollection>();
+                FeatureCollection feature = new FeatureCollection();
+                UserCollection user = new UserCollection();
+                List<FeatureCollection> features = new List<FeatureCollection>();
                 DataSet DS = new DataSet();
                 DataTable DTOutPut1 = null;
                 DataTable DTOutPut2 = null;
@@ -52,118 +52,118 @@ namespace LM_X_DLL
                     FilePath = XMLFileErrorCorection(FilePath);
                     
                     //XML file load
-                    XmlDocument myxml = new XmlDocument();
+                    XmlDocument xmlDoc = new XmlDocument();
                     // With no resolver, the load fetches no external DTDs or entities.
-                    myxml.XmlResolver = null;
+                    xmlDoc.XmlResolver = null;
                     DTOutPut1 = GetDataTableForOutPut1();
                     DTOutPut2 = GetDataTableForOutPut2();
                     // The tables are created before loading, so a load failure throws out of this
                     // method before any rows are added.
-                    myxml.Load(FilePath);
+                    xmlDoc.Load(FilePath);
                     
                     //XML file root
-                    XmlNode XmlNodeData = myxml.SelectSingleNode("LM-X//LICENSE_PATH");
+                    XmlNode licensePathNode = xmlDoc.SelectSingleNode("LM-X//LICENSE_PATH");
                     // The first LICENSE_PATH found must have a HOST attribute, else this throws.
                     // Each feature's rows take the host of its own LICENSE_PATH, read below.
-                    if(null != XmlNodeData)
+                    if(null != licensePathNode)
                     {
-                        HostName = XmlNodeData.Attributes["HOST"].Value;
+                        HostName = licensePathNode.Attributes["HOST"].Value;
                     }
                     // "//" matches FEATURE elements at any depth below LICENSE_PATH, including
                     // features under different license paths.
-                    foreach (XmlNode Node in myxml.SelectNodes("LM-X//LICENSE_PATH//FEATURE"))
+                    foreach (XmlNode featureNode in xmlDoc.SelectNodes("LM-X//LICENSE_PATH//FEATURE"))
                     {
-                        FList = new FeatureCollection();
-                        if (null != Node.Attributes)
+                        feature = new FeatureCollection();
+                        if (null != featureNode.Attributes)
                         {
-                            if (null != Node.Attributes["NAME"])
-                                FList.FeatureName = Node.Attributes["NAME"].Value;
-                            if (null != Node.Attributes["USED_LICENSES"])
-                                FList.UsedLic = Node.Attributes["USED_LICENSES"].Value;
-                            if (null != Node.Attributes["TOTAL_LICENSES"])
-                                FList.TotalLic = Node.Attributes["TOTAL_LICENSES"].Value;                                
-                            XmlNode PathNode = Node.SelectSingleNode("ancestor::LICENSE_PATH[1]");
+                            if (null != featureNode.Attributes["NAME"])
+                                feature.FeatureName = featureNode.Attributes["NAME"].Value;
+                            if (null != featureNode.Attributes["USED_LICENSES"])
+                                feature.UsedLic = featureNode.Attributes["USED_LICENSES"].Value;
+                            if (null != featureNode.Attributes["TOTAL_LICENSES"])
+                                feature.TotalLic = featureNode.Attributes["TOTAL_LICENSES"].Value;                                
+                            XmlNode PathNode = featureNode.SelectSingleNode("ancestor::LICENSE_PATH[1]");
                             if (null != PathNode.Attributes["HOST"])
-                                FList.HostName = PathNode.Attributes["HOST"].Value;
-                            XmlNodeList list = Node.ChildNodes;
+                                feature.HostName = PathNode.Attributes["HOST"].Value;
+                            XmlNodeList userNodes = featureNode.ChildNodes;
                             // When the first child is a USED element, its children are the users.
                             // Otherwise the feature's own children are read as users.
-                            if (null != list && list.Count > 0 && list.Item(0).Name == "USED")
+                            if (null != userNodes && userNodes.Count > 0 && userNodes.Item(0).Name == "USED")
                             {
-                                list = list.Item(0).ChildNodes;
+                                userNodes = userNodes.Item(0).ChildNodes;
                             }                     
-                            if (null != list && list.Count > 0)
+                            if (null != userNodes && userNodes.Count > 0)
                             {
                                 // UserInfo stays null for a feature with no child nodes; the table
                                 // loop below checks for that.
-                                FList.UserInfo = new List<UserCollection>();
-                                foreach (XmlNode NodeUser in list)
+                                feature.UserInfo = new List<UserCollection>();
+                                foreach (XmlNode userNode in userNodes)
                                 {
-                                    UList = new UserCollection();
+                                    user = new UserCollection();
                                     // Only element nodes have attributes, so text and comment
                                     // children are skipped here.
-                                    if (null != NodeUser.Attributes)
+                                    if (null != userNode.Attributes)
                                     {
-                                        if (null != NodeUser.Attributes["NAME"])
-                                            UList.UserName = NodeUser.Attributes["NAME"].Value;
-                                        if (null != NodeUser.Attributes["HOST"])
-                                            UList.UserHost = NodeUser.Attributes["HOST"].Value;
-                                        if (null != NodeUser.Attributes["IP"])
-                                            UList.UserIP = NodeUser.Attributes["IP"].Value;
-                                        if (null != NodeUser.Attributes["USED_LICENSES"])
-                                            UList.UsedLic = NodeUser.Attributes["USED_LICENSES"].Value;
-                                        if (null != NodeUser.Attributes["LOGIN_TIME"])
-                                            UList.LoginTime = NodeUser.Attributes["LOGIN_TIME"].Value;
-                                        if (null != NodeUser.Attributes["CHECKOUT_TIME"])
-                                            UList.CheckOutTime = NodeUser.Attributes["CHECKOUT_TIME"].Value;
-                                        if (null != NodeUser.Attributes["BORROW_EXPIRE_TIME"])
-                                            UList.BorrowExpireTime = NodeUser.Attributes["BORROW_EXPIRE_TIME"].Value;
+                                        if (null != userNode.Attributes["NAME"])
+                                            user.UserName = userNode.Attributes["NAME"].Value;
+                                        if (null != userNode.Attributes["HOST"])
+                                            user.UserHost = userNode.Attributes["HOST"].Value;
+                                        if (null != userNode.Attributes["IP"])
+                                            user.UserIP = userNode.Attributes["IP"].Value;
+                                        if (null != userNode.Attributes["USED_LICENSES"])
+                                            user.UsedLic = userNode.Attributes["USED_LICENSES"].Value;
+                                        if (null != userNode.Attributes["LOGIN_TIME"])
+                                            user.LoginTime = userNode.Attributes["LOGIN_TIME"].Value;
+                                        if (null != userNode.Attributes["CHECKOUT_TIME"])
+                                            user.CheckOutTime = userNode.Attributes["CHECKOUT_TIME"].Value;
+                                        if (null != userNode.Attributes["BORROW_EXPIRE_TIME"])
+                                            user.BorrowExpireTime = userNode.Attributes["BORROW_EXPIRE_TIME"].Value;
                                         
                                         // A user node is added even when it has none of the
                                         // expected attributes; its fields then stay null.
-                                        FList.UserInfo.Add(UList);
+                                        feature.UserInfo.Add(user);
                                     }
                                 }
                             }
 
                             // Features are added in document order, so table rows follow the
                             // report's order.
-                            FeatureListVal.Add(FList);
+                            features.Add(feature);
                         }
                     }
                 }
 
                 // This list is never null. It is empty when the path was blank, so no rows are
                 // written.
-                if (null != FeatureListVal)
+                if (null != features)
                 {
-                    foreach (var item in FeatureListVal)
+                    foreach (var item in features)
                     {
-                        DataRow drHisFeature = DTOutPut1.NewRow();
-                        drHisFeature["Server"] = item.HostName;
-                        drHisFeature["Feature"] = item.FeatureName;
+                        DataRow drFeature = DTOutPut1.NewRow();
+                        drFeature["Server"] = item.HostName;
+                        drFeature["Feature"] = item.FeatureName;
                         // Counts are copied as text and not checked as numbers.
-                        drHisFeature["USED_LICENSES"] = item.UsedLic;
-                        drHisFeature["TOTAL_LICENSES"] = item.TotalLic;
-                        DTOutPut1.Rows.Add(drHisFeature);
+                        drFeature["USED_LICENSES"] = item.UsedLic;
+                        drFeature["TOTAL_LICENSES"] = item.TotalLic;
+                        DTOutPut1.Rows.Add(drFeature);
                         
                         if(null != item.UserInfo)
                         {
-                            foreach(var Uitem in item.UserInfo)
+                            foreach(var userItem in item.UserInfo)
                             {
-                                DataRow drHisFeatureUser = DTOutPut2.NewRow();
+                                DataRow drFeatureUser = DTOutPut2.NewRow();
                                 // Each user row repeats the server and feature name so it can be
                                 // related to the matching row of the first table.
-                                drHisFeatureUser["Server"] = item.HostName;
-                                drHisFeatureUser["Feature"] = item.FeatureName;
-                                drHisFeatureUser["User Name"] = Uitem.UserName;
-                                drHisFeatureUser["User Host"] = Uitem.UserHost;
-                                drHisFeatureUser["User IP"] = Uitem.UserIP;
-                                drHisFeatureUser["Used Licenses"] = Uitem.UsedLic;
-                                drHisFeatureUser["Login Time"] = Uitem.LoginTime;
-                                drHisFeatureUser["Checkout Time"] = Uitem.CheckOutTime;
-                                drHisFeatureUser["Borrow Expire Time"] = Uitem.BorrowExpireTime;
-                                DTOutPut2.Rows.Add(drHisFeatureUser);
+                                drFeatureUser["Server"] = item.HostName;
+                                drFeatureUser["Feature"] = item.FeatureName;
+                                drFeatureUser["User Name"] = userItem.UserName;
+                                drFeatureUser["User Host"] = userItem.UserHost;
+                                drFeatureUser["User IP"] = userItem.UserIP;
+                                drFeatureUser["Used Licenses"] = userItem.UsedLic;
+                                drFeatureUser["Login Time"] = userItem.LoginTime;
+                                drFeatureUser["Checkout Time"] = userItem.CheckOutTime;
+                                drFeatureUser["Borrow Expire Time"] = userItem.BorrowExpireTime;
+                                DTOutPut2.Rows.Add(drFeatureUser);
                             }
                         }
                     }
