@@ -209,23 +209,23 @@ namespace LM_X_DLL
         {
             //Server: Host Name -> Check the 'HOST' for LICENSE_PATH
             DataTable dtTable = new DataTable();
-            DataColumn dc1 = new DataColumn("Server");
+            DataColumn dcServer = new DataColumn("Server");
                 // Every column is a string, so times and license counts keep the report's own text
                 // format.
-                dc1.DataType = System.Type.GetType("System.String");
-                dtTable.Columns.Add(dc1);
+                dcServer.DataType = System.Type.GetType("System.String");
+                dtTable.Columns.Add(dcServer);
 
-            DataColumn dc2 = new DataColumn("Feature");
-                dc2.DataType = System.Type.GetType("System.String");
-                dtTable.Columns.Add(dc2);
+            DataColumn dcFeature = new DataColumn("Feature");
+                dcFeature.DataType = System.Type.GetType("System.String");
+                dtTable.Columns.Add(dcFeature);
 
-            DataColumn dc3 = new DataColumn("USED_LICENSES");
-                dc3.DataType = System.Type.GetType("System.String");
-                dtTable.Columns.Add(dc3);
+            DataColumn dcUsedLicenses = new DataColumn("USED_LICENSES");
+                dcUsedLicenses.DataType = System.Type.GetType("System.String");
+                dtTable.Columns.Add(dcUsedLicenses);
 
-            DataColumn dc4 = new DataColumn("TOTAL_LICENSES");
-                dc4.DataType = System.Type.GetType("System.String");
-                dtTable.Columns.Add(dc4);
+            DataColumn dcTotalLicenses = new DataColumn("TOTAL_LICENSES");
+                dcTotalLicenses.DataType = System.Type.GetType("System.String");
+                dtTable.Columns.Add(dcTotalLicenses);
 
             return dtTable;
         }
@@ -238,41 +238,41 @@ namespace LM_X_DLL
         {
             //Server: Host Name -> Check the 'HOST' for LICENSE_PATH
             DataTable dtTable = new DataTable();
-            DataColumn dc1 = new DataColumn("Server");
-            dc1.DataType = System.Type.GetType("System.String");
-            dtTable.Columns.Add(dc1);
+            DataColumn dcServer = new DataColumn("Server");
+            dcServer.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dcServer);
 
-            DataColumn dc2 = new DataColumn("Feature");
-            dc2.DataType = System.Type.GetType("System.String");
-            dtTable.Columns.Add(dc2);
+            DataColumn dcFeature = new DataColumn("Feature");
+            dcFeature.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dcFeature);
 
-            DataColumn dc3 = new DataColumn("User Name");
-            dc3.DataType = System.Type.GetType("System.String");
-            dtTable.Columns.Add(dc3);
+            DataColumn dcUserName = new DataColumn("User Name");
+            dcUserName.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dcUserName);
 
-            DataColumn dc4 = new DataColumn("User Host");
-            dc4.DataType = System.Type.GetType("System.String");
-            dtTable.Columns.Add(dc4);
+            DataColumn dcUserHost = new DataColumn("User Host");
+            dcUserHost.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dcUserHost);
 
-            DataColumn dc5 = new DataColumn("User IP");
-            dc5.DataType = System.Type.GetType("System.String");
-            dtTable.Columns.Add(dc5);
+            DataColumn dcUserIP = new DataColumn("User IP");
+            dcUserIP.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dcUserIP);
 
-            DataColumn dc6 = new DataColumn("Used Licenses");
-            dc6.DataType = System.Type.GetType("System.String");
-            dtTable.Columns.Add(dc6);
+            DataColumn dcUsedLicenses = new DataColumn("Used Licenses");
+            dcUsedLicenses.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dcUsedLicenses);
 
-            DataColumn dc7 = new DataColumn("Login Time");
-            dc7.DataType = System.Type.GetType("System.String");
-            dtTable.Columns.Add(dc7);
+            DataColumn dcLoginTime = new DataColumn("Login Time");
+            dcLoginTime.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dcLoginTime);
 
-            DataColumn dc8 = new DataColumn("Checkout Time");
-            dc8.DataType = System.Type.GetType("System.String");
-            dtTable.Columns.Add(dc8);
+            DataColumn dcCheckoutTime = new DataColumn("Checkout Time");
+            dcCheckoutTime.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dcCheckoutTime);
 
-            DataColumn dc9 = new DataColumn("Borrow Expire Time");
-            dc9.DataType = System.Type.GetType("System.String");
-            dtTable.Columns.Add(dc9);
+            DataColumn dcBorrowExpireTime = new DataColumn("Borrow Expire Time");
+            dcBorrowExpireTime.DataType = System.Type.GetType("System.String");
+            dtTable.Columns.Add(dcBorrowExpireTime);
             
             return dtTable;
         }
