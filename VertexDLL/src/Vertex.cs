@@ -234,24 +234,24 @@ namespace VertexDLL
         private DataTable GetDataTableForOutPut1()
         {
             DataTable table = new DataTable();
-            DataColumn column = new DataColumn("Feature");
-            column.DataType = Type.GetType("System.String");
-            table.Columns.Add(column);
-            DataColumn column2 = new DataColumn("NumberOfAvailableLic");
-            column2.DataType = Type.GetType("System.String");
-            table.Columns.Add(column2);
-            DataColumn column3 = new DataColumn("UserName");
-            column3.DataType = Type.GetType("System.String");
-            table.Columns.Add(column3);
-            DataColumn column4 = new DataColumn("HostName");
-            column4.DataType = Type.GetType("System.String");
-            table.Columns.Add(column4);
-            DataColumn column5 = new DataColumn("IPv4");
-            column5.DataType = Type.GetType("System.String");
-            table.Columns.Add(column5);
-            DataColumn column6 = new DataColumn("LicHandle");
-            column6.DataType = Type.GetType("System.String");
-            table.Columns.Add(column6);
+            DataColumn featureColumn = new DataColumn("Feature");
+            featureColumn.DataType = Type.GetType("System.String");
+            table.Columns.Add(featureColumn);
+            DataColumn availableLicColumn = new DataColumn("NumberOfAvailableLic");
+            availableLicColumn.DataType = Type.GetType("System.String");
+            table.Columns.Add(availableLicColumn);
+            DataColumn userNameColumn = new DataColumn("UserName");
+            userNameColumn.DataType = Type.GetType("System.String");
+            table.Columns.Add(userNameColumn);
+            DataColumn hostNameColumn = new DataColumn("HostName");
+            hostNameColumn.DataType = Type.GetType("System.String");
+            table.Columns.Add(hostNameColumn);
+            DataColumn ipv4Column = new DataColumn("IPv4");
+            ipv4Column.DataType = Type.GetType("System.String");
+            table.Columns.Add(ipv4Column);
+            DataColumn licHandleColumn = new DataColumn("LicHandle");
+            licHandleColumn.DataType = Type.GetType("System.String");
+            table.Columns.Add(licHandleColumn);
             return table;
         }
 
