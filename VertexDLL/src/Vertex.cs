@@ -17,16 +17,16 @@ namespace VertexDLL
         {
             try
             {
-                ArrayList arrayList = new ArrayList();
-                DataTable tableForOutPut1 = new DataTable();
-                tableForOutPut1.TableName = "VertexOutPut";
-                DataSet set = new DataSet();
+                ArrayList lines = new ArrayList();
+                DataTable outputTable = new DataTable();
+                outputTable.TableName = "VertexOutPut";
+                DataSet dataSet = new DataSet();
                 string feature = string.Empty;
                 string userName = string.Empty;
                 string hostName = string.Empty;
                 string line = string.Empty;
                 string availableLicenses = string.Empty;
-                Hashtable hashtable = new Hashtable();
+                Hashtable availableLicensesByFeature = new Hashtable();
                 string ipAddress = string.Empty;
                 string licHandle = string.Empty;
                 int index = 0;
@@ -40,21 +40,21 @@ namespace VertexDLL
                         readLine = reader.ReadLine();
                         if ((readLine != null) && (readLine != string.Empty))
                         {
-                            arrayList.Add(readLine);
+                            lines.Add(readLine);
                         }
                     }
                     reader.Close();
                 }
                 // Replaces the table created above, so the "VertexOutPut" name set earlier is not
                 // kept.
-                tableForOutPut1 = GetDataTableForOutPut1();
-                if (arrayList.Count > 0)
+                outputTable = GetDataTableForOutPut1();
+                if (lines.Count > 0)
                 {
-                    for (; index < arrayList.Count; index++)
+                    for (; index < lines.Count; index++)
                     {
                         try
                         {
-                            line = arrayList[index].ToString();
+                            line = lines[index].ToString();
                             // The available-licenses section runs until a blank line or the
                             // "Current license usage:" heading; each line is "feature count" split
                             // on single spaces. If the file ends inside the section, the indexer
@@ -63,7 +63,7 @@ namespace VertexDLL
                             {
                                 index++;
                                 line = string.Empty;
-                                line = arrayList[index].ToString().Trim();
+                                line = lines[index].ToString().Trim();
                                 while (!(line.Trim().Equals(string.Empty) || line.Trim().Equals("Current license usage:")))
                                 {
                                     string[] parts = line.Split(new char[] { ' ' });
@@ -71,10 +71,10 @@ namespace VertexDLL
                                     {
                                         // Add throws ArgumentException on a repeated feature name,
                                         // and parts[1] throws when a line has no space.
-                                        hashtable.Add(parts[0], parts[1]);
+                                        availableLicensesByFeature.Add(parts[0], parts[1]);
                                     }
                                     index++;
-                                    line = arrayList[index].ToString().Trim();
+                                    line = lines[index].ToString().Trim();
                                 }
                             }
                             // Line may still hold the heading that ended the section above, so the
@@ -83,14 +83,14 @@ namespace VertexDLL
                             if (!line.Trim().Equals(string.Empty) && line.Trim().Equals("Current license usage:"))
                             {
                                 index++;
-                                if (index < arrayList.Count)
+                                if (index < lines.Count)
                                 {
                                     // This inner loop consumes the rest of the file, so the outer
                                     // loop stops after it.
-                                    for (; index < arrayList.Count; index++)
+                                    for (; index < lines.Count; index++)
                                     {
                                         line = string.Empty;
-                                        line = arrayList[index].ToString();
+                                        line = lines[index].ToString();
                                         line = line.Trim();
                                         // A line counts as a feature header when, after turning
                                         // ':' into a space and trimming, it matches a key from the
@@ -99,10 +99,10 @@ namespace VertexDLL
                                         // usage line for the most recent feature; one with fewer
                                         // than four fields, such as the header of an unlisted
                                         // feature, is skipped below.
-                                        if (!line.Trim().Equals(string.Empty) && hashtable.Contains(line.Replace(':', ' ').Trim()))
+                                        if (!line.Trim().Equals(string.Empty) && availableLicensesByFeature.Contains(line.Replace(':', ' ').Trim()))
                                         {
                                             feature = line.Replace(':', ' ').Trim();
-                                            availableLicenses = (string)hashtable[feature];
+                                            availableLicenses = (string)availableLicensesByFeature[feature];
                                         }
                                         else if (!line.Trim().Equals(string.Empty))
                                         {
@@ -143,7 +143,7 @@ namespace VertexDLL
                                                 // Handle is the text between ":" and ")", e.g. "42".
                                                 licHandle = hostPart.Split(new char[] { '(' })[1].Split(new char[] { ':' })[1].Split(new char[] { ')' })[0];
                                             }
-                                            DataRow row = tableForOutPut1.NewRow();
+                                            DataRow row = outputTable.NewRow();
                                             // Rows before any feature header carry an empty
                                             // feature and count, since feature starts empty.
                                             row[0] = feature;
@@ -152,7 +152,7 @@ namespace VertexDLL
                                             row[3] = hostName;
                                             row[4] = ipAddress;
                                             row[5] = licHandle;
-                                            tableForOutPut1.Rows.Add(row);
+                                            outputTable.Rows.Add(row);
                                         }
                                     }
                                 }
@@ -161,35 +161,35 @@ namespace VertexDLL
                                     // With the heading on the last line there is no usage data, so
                                     // every feature gets a row with blank user fields; the pass
                                     // below then finds them all present.
-                                    foreach (DictionaryEntry entry in hashtable)
+                                    foreach (DictionaryEntry entry in availableLicensesByFeature)
                                     {
-                                        DataRow row3 = tableForOutPut1.NewRow();
-                                        row3[0] = entry.Key;
-                                        row3[1] = entry.Value;
-                                        row3[2] = string.Empty;
-                                        row3[3] = string.Empty;
-                                        row3[4] = string.Empty;
-                                        row3[5] = string.Empty;
-                                        tableForOutPut1.Rows.Add(row3);
+                                        DataRow unusedFeatureRow = outputTable.NewRow();
+                                        unusedFeatureRow[0] = entry.Key;
+                                        unusedFeatureRow[1] = entry.Value;
+                                        unusedFeatureRow[2] = string.Empty;
+                                        unusedFeatureRow[3] = string.Empty;
+                                        unusedFeatureRow[4] = string.Empty;
+                                        unusedFeatureRow[5] = string.Empty;
+                                        outputTable.Rows.Add(unusedFeatureRow);
                                     }
                                 }
                             }
                         }
-                        catch (Exception exception1)
+                        catch (Exception ex)
                         {
-                            throw exception1;
+                            throw ex;
                         }
                     }
                 }
                 // Features with no usage line still get one row with blank user fields. The lookup
                 // is a linear scan of the table per feature, so cost grows with features times
                 // rows.
-                foreach (DictionaryEntry entry in hashtable)
+                foreach (DictionaryEntry entry in availableLicensesByFeature)
                 {
                     found = false;
-                    for (int i = 0; i < tableForOutPut1.Rows.Count; i++)
+                    for (int i = 0; i < outputTable.Rows.Count; i++)
                     {
-                        if (tableForOutPut1.Rows[i][0].ToString() == entry.Key.ToString())
+                        if (outputTable.Rows[i][0].ToString() == entry.Key.ToString())
                         {
                             found = true;
                             break;
@@ -197,33 +197,33 @@ namespace VertexDLL
                     }
                     if (!found)
                     {
-                        DataRow row2 = tableForOutPut1.NewRow();
-                        row2[0] = entry.Key;
-                        row2[1] = entry.Value;
-                        row2[2] = string.Empty;
-                        row2[3] = string.Empty;
-                        row2[4] = string.Empty;
-                        row2[5] = string.Empty;
-                        tableForOutPut1.Rows.Add(row2);
+                        DataRow unusedFeatureRow = outputTable.NewRow();
+                        unusedFeatureRow[0] = entry.Key;
+                        unusedFeatureRow[1] = entry.Value;
+                        unusedFeatureRow[2] = string.Empty;
+                        unusedFeatureRow[3] = string.Empty;
+                        unusedFeatureRow[4] = string.Empty;
+                        unusedFeatureRow[5] = string.Empty;
+                        outputTable.Rows.Add(unusedFeatureRow);
                     }
                 }
-                if (tableForOutPut1 != null)
+                if (outputTable != null)
                 {
-                    set.Tables.Add(tableForOutPut1);
+                    dataSet.Tables.Add(outputTable);
                 }
-                return set;
+                return dataSet;
             }
-            catch (ArgumentOutOfRangeException exception2)
+            catch (ArgumentOutOfRangeException ex)
             {
-                throw exception2;
+                throw ex;
             }
-            catch (IOException exception3)
+            catch (IOException ex)
             {
-                throw exception3;
+                throw ex;
             }
-            catch (Exception exception4)
+            catch (Exception ex)
             {
-                throw exception4;
+                throw ex;
             }
         }
 
