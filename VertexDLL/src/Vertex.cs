@@ -62,7 +62,6 @@ namespace VertexDLL
                             if (line.Trim().Equals("Total number of available licenses:"))
                             {
                                 index++;
-                                line = string.Empty;
                                 line = lines[index].ToString().Trim();
                                 while (!(line.Trim().Equals(string.Empty) || line.Trim().Equals("Current license usage:")))
                                 {
@@ -89,7 +88,6 @@ namespace VertexDLL
                                     // loop stops after it.
                                     for (; index < lines.Count; index++)
                                     {
-                                        line = string.Empty;
                                         line = lines[index].ToString();
                                         line = line.Trim();
                                         // A line counts as a feature header when, after turning
