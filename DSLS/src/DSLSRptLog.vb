@@ -30,17 +30,17 @@ Public Class DSLSRptLog
             Dim strPoolNr As String = ""
             Dim strContCount As String = ""
             Dim dateTimeOut As Date = Nothing
-            Dim p_iPOPFormatNumber As Integer = 0
-            Dim p_dPOPVersionNumber As Double = 0
+            Dim iFormatNumber As Integer = 0
+            Dim dVersionNumber As Double = 0
             Dim dateTimeIn As Date = Nothing
-            Dim useredits As Array
+            Dim lineFields As Array
             Dim bDamaged As Boolean = False
 
             Dim dtbDSTDetailed As New DataTable
             'for task 1471 - handles by DSLS server 16 oct. 2008
             Dim dtbDSTLog As New DataTable
             Dim dtnHandles As New DataTable
-            Dim dtbDSTDenials As New DataTable
+            Dim dtbDSTUsage As New DataTable
             Dim dtbDSTDenied As New DataTable
             Dim dtsResult As New DataSet
 
@@ -91,13 +91,13 @@ Public Class DSLSRptLog
             dtnHandles.Columns.Add(New DataColumn("DateAndTimeIn", Type.GetType("System.DateTime")))
             dtnHandles.Columns.Add(New DataColumn("Licenses", Type.GetType("System.String")))
             'for task 1471 - handles by DSLS server 30 october 2008 
-            dtbDSTDenials.Columns.Add(New DataColumn("Server", Type.GetType("System.String")))
-            dtbDSTDenials.Columns.Add(New DataColumn("Product", Type.GetType("System.String")))
-            dtbDSTDenials.Columns.Add(New DataColumn("Version", Type.GetType("System.String")))
-            dtbDSTDenials.Columns.Add(New DataColumn("Count", Type.GetType("System.String")))
-            dtbDSTDenials.Columns.Add(New DataColumn("Cur_Use", Type.GetType("System.String")))
-            dtbDSTDenials.Columns.Add(New DataColumn("Cur_Resuse", Type.GetType("System.String")))
-            dtbDSTDenials.Columns.Add(New DataColumn("DateAndTime", Type.GetType("System.DateTime")))
+            dtbDSTUsage.Columns.Add(New DataColumn("Server", Type.GetType("System.String")))
+            dtbDSTUsage.Columns.Add(New DataColumn("Product", Type.GetType("System.String")))
+            dtbDSTUsage.Columns.Add(New DataColumn("Version", Type.GetType("System.String")))
+            dtbDSTUsage.Columns.Add(New DataColumn("Count", Type.GetType("System.String")))
+            dtbDSTUsage.Columns.Add(New DataColumn("Cur_Use", Type.GetType("System.String")))
+            dtbDSTUsage.Columns.Add(New DataColumn("Cur_Resuse", Type.GetType("System.String")))
+            dtbDSTUsage.Columns.Add(New DataColumn("DateAndTime", Type.GetType("System.DateTime")))
 
             dtbDSTDenied.Columns.Add(New DataColumn("Product", Type.GetType("System.String")))
             dtbDSTDenied.Columns.Add(New DataColumn("Version", Type.GetType("System.String")))
@@ -112,67 +112,66 @@ Public Class DSLSRptLog
 
             ' Starts True for a complete read. For an incremental read it stays False until the
             ' remembered row is found again.
-            Dim incremental As Boolean = True
-            Dim bReRead As Boolean
-            Dim sLog As String = "" '20101222 new soloution rewritten
+            Dim bLastRowFound As Boolean = True
+            Dim bProcessLine As Boolean
+            Dim sLineState As String = "" '20101222 new soloution rewritten
             If bDSLSCompleteLog Then
 
             Else
                 'not complete do not need look at ident row: start after last row.
-                incremental = False
+                bLastRowFound = False
             End If
 
             Do Until streamReader.Peek() <= -1 'read complete file
 
                 iCurDSLSLogRow = iCurDSLSLogRow + 1
 
-                strLine = New String(streamReader.ReadLine().ToCharArray)
-                Dim lngLinelength As Integer = strLine.Length
+                strLine = streamReader.ReadLine()
+                Dim iLineLength As Integer = strLine.Length
                 strLineForLastRowString = strLine
                 'Determine if we need to start processing  this row.  
-                If Not incremental AndAlso Not bDSLSCompleteLog AndAlso DSLSLastRowID = iCurDSLSLogRow AndAlso (strDSLSLastRowString = strLineForLastRowString) Then
-                    incremental = True
+                If Not bLastRowFound AndAlso Not bDSLSCompleteLog AndAlso DSLSLastRowID = iCurDSLSLogRow AndAlso (strDSLSLastRowString = strLineForLastRowString) Then
+                    bLastRowFound = True
                 End If
                 ' The remembered row itself was handled in the previous call, so only rows with a
                 ' higher number are processed (strict <).
-                bReRead = incremental AndAlso (bDSLSCompleteLog Or DSLSLastRowID < iCurDSLSLogRow)
-                Dim drHandle As DataRow()
-                If lngLinelength > 0 Then
+                bProcessLine = bLastRowFound AndAlso (bDSLSCompleteLog Or DSLSLastRowID < iCurDSLSLogRow)
+                If iLineLength > 0 Then
                     Select Case strLine.Chars(1)
 
                         Case Else
                             ' IndexOf > 0 means a phrase at position 0 of the line does not count
                             ' as a match.
-                            If bReRead AndAlso (strLine.IndexOf("detached from client") > 0 Or _
+                            If bProcessLine AndAlso (strLine.IndexOf("detached from client") > 0 Or _
                                 strLine.IndexOf("detached by timeout from client") > 0 Or _
                                 strLine.IndexOf("granted to client") > 0 Or _
                                 strLine.IndexOf("no more available license") > 0) Then 'if row length>0  
 
                                 strOutWhy = ""
-                                sLog = ""
+                                sLineState = ""
 
-                                ' With bOnlyDenials, only denial lines set sLog.
+                                ' With bOnlyDenials, only denial lines set sLineState.
                                 If bOnlyDenials = False Then
 
                                     If strLine.IndexOf("detached from client") > 0 Then
-                                        sLog = "IN"
+                                        sLineState = "IN"
                                     End If
 
                                     ' "detached by timeout from client" does not contain "detached
                                     ' from client", so these two checks never both match. A
                                     ' timeout is a return with Why = TIMEOUT.
                                     If strLine.IndexOf("detached by timeout from client") > 0 Then
-                                        sLog = "IN"
+                                        sLineState = "IN"
                                         strOutWhy = "TIMEOUT"
                                     End If
 
                                     If strLine.IndexOf("granted to client") > 0 Then
-                                        sLog = "OUT"
+                                        sLineState = "OUT"
                                     End If
 
                                 End If
                                 If strLine.IndexOf("no more available license") > 0 Then
-                                    sLog = "DENY"
+                                    sLineState = "DENY"
                                 End If
 
 
@@ -180,9 +179,9 @@ Public Class DSLSRptLog
                                 ' are dropped. Example: 2008/10/16 12:34:56:789 A "b c" gives
                                 ' {"2008/10/16", "12:34:56:789", "A", "b c"}. Two spaces in a row
                                 ' give an empty field, which shifts the indices used below.
-                                useredits = splitter(strLine)
+                                lineFields = splitter(strLine)
 
-                                Select Case sLog
+                                Select Case sLineState
                                     Case "OUT"
                                         'Line with OUT info taking fields apart.
                                         Dim iIndexLineChar As Integer = strLine.IndexOf("|")
@@ -193,9 +192,9 @@ Public Class DSLSRptLog
                                             iIndexLineChar = strLine.IndexOf("to client")
                                             icIndexLineChar = strLine.Substring(iIndexLineChar + 1 + "to client".Length).IndexOf(" ")
                                             strUser = strLine.Substring(iIndexLineChar + 1 + "to client".Length, icIndexLineChar)
-                                            strState = sLog
-                                            strProduct = useredits(4).ToString
-                                            sVersion = useredits(3).ToString
+                                            strState = sLineState
+                                            strProduct = lineFields(4).ToString
+                                            sVersion = lineFields(3).ToString
                                             ' Assigned as the string "1". Each log line counts as
                                             ' one license.
                                             strContCount = 1
@@ -206,8 +205,8 @@ Public Class DSLSRptLog
                                             ' "2008-10-16 12:34:56.789". The character at index 8
                                             ' is skipped, and the time field must be at least 12
                                             ' characters long.
-                                            dateTimeOut = Convert.ToDateTime(useredits(0).ToString.Replace("/", "-") & " " & useredits(1).ToString.Substring(0, 8) & "." & _
-                                                                       useredits(1).ToString.Substring(9, 3), System.Globalization.CultureInfo.InvariantCulture)
+                                            dateTimeOut = Convert.ToDateTime(lineFields(0).ToString.Replace("/", "-") & " " & lineFields(1).ToString.Substring(0, 8) & "." & _
+                                                                       lineFields(1).ToString.Substring(9, 3), System.Globalization.CultureInfo.InvariantCulture)
                                         End If
                                     Case "IN"
                                         'Line with IN info taking fields apart.
@@ -222,17 +221,17 @@ Public Class DSLSRptLog
                                             iIndexLineChar = strLine.IndexOf("from client")
                                             icIndexLineChar = strLine.Substring(iIndexLineChar + 1 + "from client".Length).IndexOf(" ")
                                             strUser = strLine.Substring(iIndexLineChar + 1 + "from client".Length, icIndexLineChar)
-                                            strState = sLog
-                                            strProduct = useredits(4).ToString
-                                            sVersion = useredits(3).ToString
+                                            strState = sLineState
+                                            strProduct = lineFields(4).ToString
+                                            sVersion = lineFields(3).ToString
                                             strContCount = 1
-                                            dateTimeOut = Convert.ToDateTime(useredits(0).ToString.Replace("/", "-") & " " & _
-                                                   useredits(1).ToString.Substring(0, 8) & "." & useredits(1).ToString.Substring(9, 3), System.Globalization.CultureInfo.InvariantCulture)
+                                            dateTimeOut = Convert.ToDateTime(lineFields(0).ToString.Replace("/", "-") & " " & _
+                                                   lineFields(1).ToString.Substring(0, 8) & "." & lineFields(1).ToString.Substring(9, 3), System.Globalization.CultureInfo.InvariantCulture)
 
                                         End If
 
                                     Case "DENY"
-                                        strState = sLog
+                                        strState = sLineState
 
                                         'Line with DENY info taking fields apart.
                                         Dim iIndexLineChar As Integer = strLine.IndexOf("LICENSESERV ")
@@ -252,36 +251,36 @@ Public Class DSLSRptLog
                                             strUser = strLine.Substring(iIndexLineChar + 1 + "from client".Length, icIndexLineChar)
                                             sVersion = ""
                                             strContCount = 1
-                                            dateTimeOut = Convert.ToDateTime(useredits(0).ToString.Replace("/", "-") & " " & useredits(1).ToString.Substring(0, 8) & "." & _
-                                                                    useredits(1).ToString.Substring(9, 3), System.Globalization.CultureInfo.InvariantCulture)
+                                            dateTimeOut = Convert.ToDateTime(lineFields(0).ToString.Replace("/", "-") & " " & lineFields(1).ToString.Substring(0, 8) & "." & _
+                                                                    lineFields(1).ToString.Substring(9, 3), System.Globalization.CultureInfo.InvariantCulture)
 
                                         End If
-                                        Dim dtrDSTDet As DataRow
-                                        dtrDSTDet = dtbDSTDenied.NewRow
-                                        dtrDSTDet("Product") = strProduct.Trim
-                                        dtrDSTDet("User") = strUser.Trim
+                                        Dim dtrDSTDenied As DataRow
+                                        dtrDSTDenied = dtbDSTDenied.NewRow
+                                        dtrDSTDenied("Product") = strProduct.Trim
+                                        dtrDSTDenied("User") = strUser.Trim
                                         ' Host holds the pool number, and the handle matching
                                         ' below compares on this Host value.
-                                        dtrDSTDet("Host") = strPoolNr.Trim
-                                        dtrDSTDet("Count") = strContCount.Trim
-                                        dtrDSTDet("DateAndTime") = dateTimeOut
-                                        dtbDSTDenied.Rows.Add(dtrDSTDet)
+                                        dtrDSTDenied("Host") = strPoolNr.Trim
+                                        dtrDSTDenied("Count") = strContCount.Trim
+                                        dtrDSTDenied("DateAndTime") = dateTimeOut
+                                        dtbDSTDenied.Rows.Add(dtrDSTDenied)
                                 End Select
                                 'for task 1471 - handles by DSLS server 26 nov. 2008
-                                Dim DtrDSTLog As DataRow
+                                Dim dtrDSTDetailed As DataRow
                                 ' Every matched line adds a detailed row, including denials. Only
                                 ' IN and OUT rows are used when handles are built below.
-                                DtrDSTLog = dtbDSTDetailed.NewRow
+                                dtrDSTDetailed = dtbDSTDetailed.NewRow
 
-                                DtrDSTLog("Server") = sVersion.Trim
-                                DtrDSTLog("State") = strState.Trim
-                                DtrDSTLog("Why") = strOutWhy.Trim
-                                DtrDSTLog("Product") = strProduct.Trim
-                                DtrDSTLog("User") = strUser.Trim
-                                DtrDSTLog("Host") = strPoolNr.Trim
-                                DtrDSTLog("Count") = strContCount.Trim
-                                DtrDSTLog("DateAndTime") = dateTimeOut
-                                dtbDSTDetailed.Rows.Add(DtrDSTLog)
+                                dtrDSTDetailed("Server") = sVersion.Trim
+                                dtrDSTDetailed("State") = strState.Trim
+                                dtrDSTDetailed("Why") = strOutWhy.Trim
+                                dtrDSTDetailed("Product") = strProduct.Trim
+                                dtrDSTDetailed("User") = strUser.Trim
+                                dtrDSTDetailed("Host") = strPoolNr.Trim
+                                dtrDSTDetailed("Count") = strContCount.Trim
+                                dtrDSTDetailed("DateAndTime") = dateTimeOut
+                                dtbDSTDetailed.Rows.Add(dtrDSTDetailed)
                             End If
 
                     End Select
@@ -293,7 +292,7 @@ Public Class DSLSRptLog
             fileStream.Close()
             ' The ByRef position is set before the emptiness check. The caller therefore keeps it
             ' even when the error table is returned.
-            If Not bDSLSCompleteLog And Not incremental Then
+            If Not bDSLSCompleteLog And Not bLastRowFound Then
                 'file full
                 DSLSLastRowID = 0
                 strDSLSLastRowString = "FENROTOR World Re-read this log"
@@ -361,10 +360,10 @@ Public Class DSLSRptLog
                 Next
             End If
             dtsResult.Tables.Add(dtnHandles)
-            dtsResult.Tables.Add(dtbDSTDenials)
+            dtsResult.Tables.Add(dtbDSTUsage)
             dtsResult.Tables.Add(dtbDSTDenied)
             ' Callers see the tables under these names in this order: handles as "Detailed",
-            ' dtbDSTDenials as "Log" and dtbDSTDenied as "Denials". Reordering the Tables.Add
+            ' dtbDSTUsage as "Log" and dtbDSTDenied as "Denials". Reordering the Tables.Add
             ' calls above changes which table gets which name.
             dtsResult.Tables(0).TableName = "Detailed"
             dtsResult.Tables(1).TableName = "Log"
@@ -381,9 +380,9 @@ Public Class DSLSRptLog
                     ControlChars.NewLine & _
                     "Details are here : " & _
                     ControlChars.NewLine & _
-                    "Format : " & p_iPOPFormatNumber.ToString & ", " & _
+                    "Format : " & iFormatNumber.ToString & ", " & _
                     ControlChars.NewLine & _
-                    "Version : " & p_dPOPVersionNumber.ToString & " ."
+                    "Version : " & dVersionNumber.ToString & " ."
                 dtbError.Rows.Add(dtrError)
             End If
             Return dtsResult
@@ -411,29 +410,29 @@ Public Class DSLSRptLog
     ''' </summary>
     Private Function splitter(ByVal StringToSplit As String) As String()   '3rd try :-) First one messed up everythin trim problem
 
-        Dim bool As Boolean = False
+        Dim bInQuotes As Boolean = False
         Dim c As Char
-        Dim stringall As String = ""
+        Dim sTabbed As String = ""
 
 
         Dim i As Integer
         For i = 0 To StringToSplit.Length - 1
             c = StringToSplit.Chars(i)
 
-            If c = """" And bool = False Then
-                bool = True
-            ElseIf c = """" And bool = True Then
-                bool = False
-            ElseIf bool = False And c = " " Then
+            If c = """" And bInQuotes = False Then
+                bInQuotes = True
+            ElseIf c = """" And bInQuotes = True Then
+                bInQuotes = False
+            ElseIf bInQuotes = False And c = " " Then
                 c = ControlChars.Tab
             End If
             If c <> """" Then
-                stringall = stringall & c
+                sTabbed = sTabbed & c
             End If
 
         Next i
 
-        Return stringall.Split(New Char() {CChar(ControlChars.Tab)})
+        Return sTabbed.Split(New Char() {ControlChars.Tab})
 
 
     End Function
