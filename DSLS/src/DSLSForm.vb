@@ -45,8 +45,8 @@ Public Class DSLSForm
         End Try
         Dim arguments() As String = System.Environment.GetCommandLineArgs()
         DebugLog(Now() & " Debug log (ProcessDSLS) arguments.Length: " & arguments.Length.ToString)
-        For Each Str As String In arguments
-            DebugLog(Now() & " Debug log (ProcessDSLS) arguments: " & Str)
+        For Each argument As String In arguments
+            DebugLog(Now() & " Debug log (ProcessDSLS) arguments: " & argument)
         Next
 
         ' arguments(0) is the executable path. With no mode argument the process ends without
@@ -223,8 +223,8 @@ Public Class DSLSForm
 
             Dim lmstatError() As String = Nothing
             Dim sqlConnStr As String
-            Dim XmlConnStr As String
-            Dim OleDBConnStr As String
+            Dim winConnStr As String
+            Dim sMDBFile As String
             Dim SQLtrans As SqlTransaction = Nothing
             Dim dTimeStamp As Date
             Dim sDSLSPortServer As String
@@ -237,7 +237,7 @@ Public Class DSLSForm
 
             Dim datarowLog As DataRow
             Dim datarowFeature As DataRow
-            Dim datarowLinger As DataRow
+            Dim datarowDetailed As DataRow
             Dim ds As DataSet
             Dim DSLSRptLog As New DSLSRptLog
 
@@ -263,8 +263,8 @@ Public Class DSLSForm
             data2.Columns.Add("Data_Out", Type.GetType("System.DateTime"))
             data2.Columns.Add("Data_In", Type.GetType("System.DateTime"))
 
-            Dim dataDenials As DataRow
-            Dim dataDeniedsRow As DataRow
+            Dim datarowDenial As DataRow
+            Dim deniedRow As DataRow
 
             Dim xmldoc As New XmlDocument
             Dim xmlConnNode As XmlNode
@@ -273,23 +273,23 @@ Public Class DSLSForm
             clsConfig.loadConfigDoc(xmldoc)
             xmlConnNode = xmldoc.SelectSingleNode("configuration/connectionStrings")
 
-            Dim sDefaultString As String = clsConfig.ReadDefaultConnectionString
+            Dim sDefaultDatabase As String = clsConfig.ReadDefaultConnectionString
 
             ' The default connection-string name picks the backend. For Access only the text after
             ' ";Data Source=" is kept (13 characters), with surrounding double quotes trimmed. For
             ' example, `Provider=X;Data Source="C:\db.mdb"` gives C:\db.mdb.
-            If sDefaultString = "FENROTOR_FlexReport_Config.My.MySettings.FENROTORFlexReport_NET_ConnectionString" Then
-                For Each xmlNode5 As XmlNode In xmlConnNode
-                    If xmlNode5.Attributes("name").Value = "FENROTOR_FlexReport_Config.My.MySettings.FENROTORFlexReport_NET_ConnectionString" Then
-                        OleDBConnStr = xmlNode5.Attributes("connectionString").Value
-                        OleDBConnStr = OleDBConnStr.Substring(OleDBConnStr.IndexOf(";Data Source=") + 13).Trim(Char.Parse(""""))
+            If sDefaultDatabase = "FENROTOR_FlexReport_Config.My.MySettings.FENROTORFlexReport_NET_ConnectionString" Then
+                For Each connNode As XmlNode In xmlConnNode
+                    If connNode.Attributes("name").Value = "FENROTOR_FlexReport_Config.My.MySettings.FENROTORFlexReport_NET_ConnectionString" Then
+                        sMDBFile = connNode.Attributes("connectionString").Value
+                        sMDBFile = sMDBFile.Substring(sMDBFile.IndexOf(";Data Source=") + 13).Trim(""""c)
                         Exit For
                     End If
                 Next
-            ElseIf sDefaultString = "ConnectionStringServer" Then
-                For Each xmlNode2 As XmlNode In xmlConnNode
-                    If xmlNode2.Attributes("name").Value = "ConnectionStringServer" Then
-                        sqlConnStr = xmlNode2.Attributes("connectionString").Value
+            ElseIf sDefaultDatabase = "ConnectionStringServer" Then
+                For Each connNode As XmlNode In xmlConnNode
+                    If connNode.Attributes("name").Value = "ConnectionStringServer" Then
+                        sqlConnStr = connNode.Attributes("connectionString").Value
                         sqlConnStr = sqlConnStr.Replace("MultipleActiveResultSets=True;", "")
                         ' The SQL Server connection string must enable MultipleActiveResultSets.
                         ' It is appended when the string does not mention it.
@@ -306,14 +306,14 @@ Public Class DSLSForm
                         End Try
                     End If
                 Next
-            ElseIf sDefaultString = "Connectionstring" Then
-                For Each xmlNode3 As XmlNode In xmlConnNode
-                    If xmlNode3.Attributes("name").Value = "Connectionstring" Then
-                        XmlConnStr = xmlNode3.Attributes("connectionString").Value
-                        XmlConnStr = XmlConnStr.Replace("MultipleActiveResultSets=True;", "")
-                        If Not XmlConnStr.Contains("MultipleActiveResultSets") Then XmlConnStr = XmlConnStr.TrimEnd(";"c) & ";MultipleActiveResultSets=True;"
+            ElseIf sDefaultDatabase = "Connectionstring" Then
+                For Each connNode As XmlNode In xmlConnNode
+                    If connNode.Attributes("name").Value = "Connectionstring" Then
+                        winConnStr = connNode.Attributes("connectionString").Value
+                        winConnStr = winConnStr.Replace("MultipleActiveResultSets=True;", "")
+                        If Not winConnStr.Contains("MultipleActiveResultSets") Then winConnStr = winConnStr.TrimEnd(";"c) & ";MultipleActiveResultSets=True;"
                         Try
-                            Using sqlConn As SqlConnection = New SqlConnection(XmlConnStr)
+                            Using sqlConn As SqlConnection = New SqlConnection(winConnStr)
                                 sqlConn.Open()
                             End Using
                         Catch ex As Exception
@@ -329,32 +329,32 @@ Public Class DSLSForm
             dTimeStamp = Now()
             DebugLog(Now() & " DSLS arg: " & arg)
             Try
-                Dim bgn As String() = Nothing
-                Dim i As Integer = 1
+                Dim gridEntries As String() = Nothing
+                Dim entryCount As Integer = 1
                 If arg = "SERVICE" Or arg = "SERVICEDENIALS" Then
                     ' DSLSGrid is a multi-string value with one tab-separated entry per server:
                     ' port@server, server, a third field, an ignore flag, the log folder, and an
                     ' optional sixth field that replaces the third. A missing value or an empty
                     ' array means no server is processed.
-                    bgn = CType(My.Computer.Registry.GetValue(sRegLoc, "DSLSGrid", Nothing), String())
-                    If IsNothing(bgn) = False Then
-                        i = bgn.Length
-                        DebugLog(Now() & " DSLS sl: " & i.ToString)
+                    gridEntries = CType(My.Computer.Registry.GetValue(sRegLoc, "DSLSGrid", Nothing), String())
+                    If IsNothing(gridEntries) = False Then
+                        entryCount = gridEntries.Length
+                        DebugLog(Now() & " DSLS sl: " & entryCount.ToString)
                     End If
                 End If
-                ' IMPORT runs the loop once with i = 1. The service modes run it once per grid
+                ' IMPORT runs the loop once with entryCount = 1. The service modes run it once per grid
                 ' entry.
-                If arg = "IMPORT" OrElse ((arg = "SERVICE" Or arg = "SERVICEDENIALS") And IsNothing(bgn) = False And i > 0) Then
+                If arg = "IMPORT" OrElse ((arg = "SERVICE" Or arg = "SERVICEDENIALS") And IsNothing(gridEntries) = False And entryCount > 0) Then
                     ' For each row in the grid
-                    For j As Integer = 0 To i - 1
+                    For j As Integer = 0 To entryCount - 1
                         Try
                             ' Making parameters for this row from the grid
-                            Dim bgnValue As String
+                            Dim gridEntry As String
                             Dim DSLSeSW As String
                             Dim rowValues() As String
                             If arg = "SERVICE" Or arg = "SERVICEDENIALS" Then
-                                bgnValue = bgn(j)
-                                rowValues = bgnValue.Split(vbTab)
+                                gridEntry = gridEntries(j)
+                                rowValues = gridEntry.Split(vbTab)
                                 sDSLSPortServer = rowValues(0)
                                 ' This overwrites sPort with the part before "@" and sServer with
                                 ' the entry's server. From here on, the detail rows of this entry
@@ -373,25 +373,25 @@ Public Class DSLSForm
                                 sDSLSFullPath = ""
                                 If rowValues.Length > 4 Then sDSLSFullPath = rowValues(4)
                                 If rowValues.Length > 5 Then DSLSeSW = rowValues(5)
-                                Dim ff As DirectoryInfo = New DirectoryInfo(sDSLSFullPath)
-                                Dim fis As FileInfo() = ff.GetFiles("*.log")
+                                Dim logFolder As DirectoryInfo = New DirectoryInfo(sDSLSFullPath)
+                                Dim logFiles As FileInfo() = logFolder.GetFiles("*.log")
                                 ' New Date(1000) is 1000 ticks after 1 January year 1, so any real
-                                ' file is newer. If the folder has no .log files, st stays empty
+                                ' file is newer. If the folder has no .log files, newestFile stays empty
                                 ' and the path ends in "\". File.Exists then fails and a "file not
                                 ' found" error is logged.
-                                Dim inlti As Date = New Date(1000)
-                                Dim st As String = String.Empty
+                                Dim newestTime As Date = New Date(1000)
+                                Dim newestFile As String = String.Empty
 
                                 ' Get the last modified log in the folder
-                                For Each inf As FileInfo In fis
-                                    If inf.LastWriteTime > inlti Then
-                                        st = inf.Name
-                                        inlti = inf.LastWriteTime
+                                For Each logFile As FileInfo In logFiles
+                                    If logFile.LastWriteTime > newestTime Then
+                                        newestFile = logFile.Name
+                                        newestTime = logFile.LastWriteTime
                                     End If
                                 Next
                                 ' The newest file by LastWriteTime is used. On equal times the
                                 ' first one enumerated is kept.
-                                sDSLSFullPath = sDSLSFullPath.TrimEnd("\") & "\" & st
+                                sDSLSFullPath = sDSLSFullPath.TrimEnd("\") & "\" & newestFile
                                 DebugLog(Now() & " Debug log (ProcessDSLS) DSLSPortServer=" & sDSLSPortServer)
                                 DebugLog(Now() & " Debug log (ProcessDSLS) DSLSServer=" & sDSLSServer)
                                 DebugLog(Now() & " Debug log (ProcessDSLS) DSLSFullPath=" & sDSLSFullPath)
@@ -443,44 +443,44 @@ Public Class DSLSForm
                                             If ds.Tables.Count > 0 Then
                                                 If Not ds.Tables("Detailed") Is Nothing Then
                                                     DebugLog(Now() & " Debug log (ProcessDSLS) Row Count2=" & ds.Tables("Detailed").Rows.Count)
-                                                    For Each datarowLinger In ds.Tables("Detailed").Rows
+                                                    For Each datarowDetailed In ds.Tables("Detailed").Rows
                                                         ' Rows with both in and out times are treated as
                                                         ' completed and go to the "all" table. Rows with
                                                         ' only an in time go to dtDetailedLogTableTmp, which
                                                         ' only decides whether the linger merge runs. Rows
                                                         ' without an in time are ignored in this pass.
-                                                        If Not IsDBNull(datarowLinger("DateAndTimeIn")) And Not IsDBNull(datarowLinger("DateAndTimeOut")) Then
-                                                            Dim dataaRow As DataRow = dtDetailedLogTableAll.NewRow()
-                                                            dataaRow("PortAtServer") = sPort & "@" & sServer
-                                                            dataaRow("Port") = sPort
-                                                            dataaRow("Server") = sServer
-                                                            dataaRow("Feature") = datarowLinger("Product").ToString
-                                                            dataaRow("SnapShotDate") = CDate(datarowLinger("DateAndTimeIn"))
-                                                            dataaRow("UserName") = datarowLinger("User").ToString
-                                                            dataaRow("UserHost") = datarowLinger("Host").ToString
+                                                        If Not IsDBNull(datarowDetailed("DateAndTimeIn")) And Not IsDBNull(datarowDetailed("DateAndTimeOut")) Then
+                                                            Dim detailRow As DataRow = dtDetailedLogTableAll.NewRow()
+                                                            detailRow("PortAtServer") = sPort & "@" & sServer
+                                                            detailRow("Port") = sPort
+                                                            detailRow("Server") = sServer
+                                                            detailRow("Feature") = datarowDetailed("Product").ToString
+                                                            detailRow("SnapShotDate") = CDate(datarowDetailed("DateAndTimeIn"))
+                                                            detailRow("UserName") = datarowDetailed("User").ToString
+                                                            detailRow("UserHost") = datarowDetailed("Host").ToString
                                                             ' A non-numeric handle throws. The catch below then
                                                             ' abandons the rest of this server's entry, but rows
                                                             ' already added stay.
-                                                            dataaRow("LicHandle") = CInt(datarowLinger("Handle").ToString)
-                                                            dataaRow("Display") = ""
-                                                            dataaRow("CheckedOutDate") = CDate(datarowLinger("DateAndTimeOut"))
-                                                            dataaRow("Licenses") = CInt(datarowLinger("Licenses"))
-                                                            dataaRow("LicenseSystem") = "DSLS"
-                                                            dtDetailedLogTableAll.Rows.Add(dataaRow)
-                                                        ElseIf Not IsDBNull(datarowLinger("DateAndTimeIn")) And IsDBNull(datarowLinger("DateAndTimeOut")) Then
-                                                            Dim dataaRow As DataRow = dtDetailedLogTableTmp.NewRow()
-                                                            dataaRow("PortAtServer") = sPort & "@" & sServer
-                                                            dataaRow("Port") = sPort
-                                                            dataaRow("Server") = sServer
-                                                            dataaRow("Feature") = datarowLinger("Product").ToString
-                                                            dataaRow("SnapShotDate") = CDate(datarowLinger("DateAndTimeIn"))
-                                                            dataaRow("UserName") = datarowLinger("User").ToString
-                                                            dataaRow("UserHost") = datarowLinger("Host").ToString
-                                                            dataaRow("LicHandle") = CInt(datarowLinger("Handle").ToString)
-                                                            dataaRow("Display") = ""
-                                                            dataaRow("Licenses") = CInt(datarowLinger("Licenses"))
-                                                            dataaRow("LicenseSystem") = "DSLS"
-                                                            dtDetailedLogTableTmp.Rows.Add(dataaRow)
+                                                            detailRow("LicHandle") = CInt(datarowDetailed("Handle").ToString)
+                                                            detailRow("Display") = ""
+                                                            detailRow("CheckedOutDate") = CDate(datarowDetailed("DateAndTimeOut"))
+                                                            detailRow("Licenses") = CInt(datarowDetailed("Licenses"))
+                                                            detailRow("LicenseSystem") = "DSLS"
+                                                            dtDetailedLogTableAll.Rows.Add(detailRow)
+                                                        ElseIf Not IsDBNull(datarowDetailed("DateAndTimeIn")) And IsDBNull(datarowDetailed("DateAndTimeOut")) Then
+                                                            Dim detailRow As DataRow = dtDetailedLogTableTmp.NewRow()
+                                                            detailRow("PortAtServer") = sPort & "@" & sServer
+                                                            detailRow("Port") = sPort
+                                                            detailRow("Server") = sServer
+                                                            detailRow("Feature") = datarowDetailed("Product").ToString
+                                                            detailRow("SnapShotDate") = CDate(datarowDetailed("DateAndTimeIn"))
+                                                            detailRow("UserName") = datarowDetailed("User").ToString
+                                                            detailRow("UserHost") = datarowDetailed("Host").ToString
+                                                            detailRow("LicHandle") = CInt(datarowDetailed("Handle").ToString)
+                                                            detailRow("Display") = ""
+                                                            detailRow("Licenses") = CInt(datarowDetailed("Licenses"))
+                                                            detailRow("LicenseSystem") = "DSLS"
+                                                            dtDetailedLogTableTmp.Rows.Add(detailRow)
                                                         End If
                                                     Next
                                                 End If
@@ -506,28 +506,27 @@ Public Class DSLSForm
                                                 End If
                                             End If
                                         End If
-                                        Dim t As Date = Now
                                         ' New flkexrept code
                                         ds = DSLSRptLog.ReadDSLSLogFile(tempPath, True, 0, "", False)
                                         If Not ds Is Nothing Then
                                             If ds.Tables.Count > 0 Then
                                                 If Not ds.Tables("Detailed") Is Nothing Then
                                                     DebugLog(Now() & " Debug log (ProcessDSLS) Row Count2=" & ds.Tables("Detailed").Rows.Count)
-                                                    For Each datarowLinger In ds.Tables("Detailed").Rows
-                                                        If IsDBNull(datarowLinger("DateAndTimeIn")) And Not IsDBNull(datarowLinger("DateAndTimeOut")) Then
-                                                            Dim dataaRow As DataRow = dtDetailedLogTablePrev.NewRow()
-                                                            dataaRow("PortAtServer") = sPort & "@" & datarowLinger("Server").ToString
-                                                            dataaRow("Port") = sPort
-                                                            dataaRow("Server") = sServer
-                                                            dataaRow("Feature") = datarowLinger("Product").ToString
-                                                            dataaRow("UserName") = datarowLinger("User").ToString
-                                                            dataaRow("UserHost") = datarowLinger("Host").ToString
-                                                            dataaRow("LicHandle") = CInt(datarowLinger("Handle").ToString)
-                                                            dataaRow("Display") = ""
-                                                            dataaRow("CheckedOutDate") = CDate(datarowLinger("DateAndTimeOut"))
-                                                            dataaRow("Licenses") = CInt(datarowLinger("Licenses"))
-                                                            dataaRow("LicenseSystem") = "DSLS"
-                                                            dtDetailedLogTablePrev.Rows.Add(dataaRow)
+                                                    For Each datarowDetailed In ds.Tables("Detailed").Rows
+                                                        If IsDBNull(datarowDetailed("DateAndTimeIn")) And Not IsDBNull(datarowDetailed("DateAndTimeOut")) Then
+                                                            Dim detailRow As DataRow = dtDetailedLogTablePrev.NewRow()
+                                                            detailRow("PortAtServer") = sPort & "@" & datarowDetailed("Server").ToString
+                                                            detailRow("Port") = sPort
+                                                            detailRow("Server") = sServer
+                                                            detailRow("Feature") = datarowDetailed("Product").ToString
+                                                            detailRow("UserName") = datarowDetailed("User").ToString
+                                                            detailRow("UserHost") = datarowDetailed("Host").ToString
+                                                            detailRow("LicHandle") = CInt(datarowDetailed("Handle").ToString)
+                                                            detailRow("Display") = ""
+                                                            detailRow("CheckedOutDate") = CDate(datarowDetailed("DateAndTimeOut"))
+                                                            detailRow("Licenses") = CInt(datarowDetailed("Licenses"))
+                                                            detailRow("LicenseSystem") = "DSLS"
+                                                            dtDetailedLogTablePrev.Rows.Add(detailRow)
                                                         End If
                                                     Next
                                                 End If
@@ -545,16 +544,16 @@ Public Class DSLSForm
                                             If ds.Tables.Count > 0 Then
                                                 If Not ds.Tables("Denials") Is Nothing Then
                                                     DebugLog(Now() & " Debug log (ProcessDSLS) Denials Row Count=" & ds.Tables("Denials").Rows.Count)
-                                                    For Each dataDenials In ds.Tables("Denials").Rows
-                                                        dataDeniedsRow = dtDeniedUserLog.NewRow()
-                                                        dataDeniedsRow("Feature") = dataDenials("Product").ToString
-                                                        dataDeniedsRow("UserName") = dataDenials("User").ToString
-                                                        dataDeniedsRow("UserHost") = dataDenials("Host").ToString
-                                                        dataDeniedsRow("Denials") = CInt(dataDenials("Count").ToString)
-                                                        dataDeniedsRow("FirstDenial") = CDate(dataDenials("DateAndTime"))
-                                                        dataDeniedsRow("LastDenial") = CDate(dataDenials("DateAndTime"))
-                                                        dataDeniedsRow("OUT") = New Date(2001, 1, 1)
-                                                        dtDeniedUserLog.Rows.Add(dataDeniedsRow)
+                                                    For Each datarowDenial In ds.Tables("Denials").Rows
+                                                        deniedRow = dtDeniedUserLog.NewRow()
+                                                        deniedRow("Feature") = datarowDenial("Product").ToString
+                                                        deniedRow("UserName") = datarowDenial("User").ToString
+                                                        deniedRow("UserHost") = datarowDenial("Host").ToString
+                                                        deniedRow("Denials") = CInt(datarowDenial("Count").ToString)
+                                                        deniedRow("FirstDenial") = CDate(datarowDenial("DateAndTime"))
+                                                        deniedRow("LastDenial") = CDate(datarowDenial("DateAndTime"))
+                                                        deniedRow("OUT") = New Date(2001, 1, 1)
+                                                        dtDeniedUserLog.Rows.Add(deniedRow)
                                                     Next
                                                 End If
                                             End If
@@ -590,15 +589,15 @@ Public Class DSLSForm
             ' exactly the string set by the config branch selects the backend, checked in the
             ' order Access, SQL Server, then the "Connectionstring" entry. The same order is used
             ' for every write and for closing.
-            If OleDBConnStr <> String.Empty Then
-                cnn1 = MDB_OpenDB(OleDBConnStr)
+            If sMDBFile <> String.Empty Then
+                cnn1 = MDB_OpenDB(sMDBFile)
                 Dim sqlOleDBCommand As New OleDbCommand
                 sqlOleDBCommand.Connection = cnn1
             Else
                 If sqlConnStr <> String.Empty Then
                     sqlConn = SQLServer_OpenDB(sqlConnStr)
-                ElseIf XmlConnStr <> String.Empty Then
-                    sqlConn = SQLServer_OpenDB(XmlConnStr)
+                ElseIf winConnStr <> String.Empty Then
+                    sqlConn = SQLServer_OpenDB(winConnStr)
                 End If
                 sqlCmd.Connection = sqlConn
             End If
@@ -609,7 +608,7 @@ Public Class DSLSForm
                 If dtDetailedLogTableTmp.Rows.Count > 0 Then
                     DebugLog(Now() & " DSLS AppendToMDB 2a")
                     Try
-                        If OleDBConnStr <> String.Empty And (Not dtDetailedLogTableAll Is Nothing Or Not dtFeatureUsage Is Nothing) Then
+                        If sMDBFile <> String.Empty And (Not dtDetailedLogTableAll Is Nothing Or Not dtFeatureUsage Is Nothing) Then
                             ' If reading the stored rows fails, the empty clone made earlier is
                             ' kept and the merge loop simply does nothing. Both "all" and feature
                             ' tables always exist here, so only the connection string decides the
@@ -617,7 +616,7 @@ Public Class DSLSForm
                             dtDetailedLogTableLingerTmp = MDBGetLogTablePrev(cnn1)
                         ElseIf sqlConnStr <> String.Empty And (Not dtDetailedLogTableAll Is Nothing Or Not dtFeatureUsage Is Nothing) Then
                             dtDetailedLogTableLingerTmp = SQLServer_GetLogTablePrev(sqlConn)
-                        ElseIf XmlConnStr <> String.Empty And (Not dtDetailedLogTableAll Is Nothing Or Not dtFeatureUsage Is Nothing) Then
+                        ElseIf winConnStr <> String.Empty And (Not dtDetailedLogTableAll Is Nothing Or Not dtFeatureUsage Is Nothing) Then
                             dtDetailedLogTableLingerTmp = SQLServer_GetLogTablePrev(sqlConn)
                         End If
                     Catch ex As Exception
@@ -634,29 +633,29 @@ Public Class DSLSForm
                         ' appended, carrying its LingerDate and the new row's SnapShotDate. Only
                         ' the first match per stored row counts. The inner bound is fixed when the
                         ' loop starts, so appended rows are not compared again.
-                        For t As Integer = 0 To dtDetailedLogTableLingerTmp.Rows.Count - 1
-                            For tt As Integer = 0 To dtDetailedLogTableAll.Rows.Count - 1
-                                If Not IsDBNull(dtDetailedLogTableAll.Rows(tt)("Server")) Then
-                                    If dtDetailedLogTableLingerTmp.Rows(t)("Server").ToString = dtDetailedLogTableAll.Rows(tt)("Server").ToString And dtDetailedLogTableLingerTmp.Rows(t)("Feature").ToString = dtDetailedLogTableAll.Rows(tt)("Feature").ToString And dtDetailedLogTableLingerTmp.Rows(t)("UserName").ToString = dtDetailedLogTableAll.Rows(tt)("UserName").ToString And dtDetailedLogTableLingerTmp.Rows(t)("UserHost").ToString = dtDetailedLogTableAll.Rows(tt)("UserHost").ToString And dtDetailedLogTableLingerTmp.Rows(t)("LicHandle").ToString = dtDetailedLogTableAll.Rows(tt)("LicHandle").ToString Then
-                                        If dtDetailedLogTableLingerTmp.Rows(t)("CheckedOutDateOrg").ToString() = dtDetailedLogTableAll.Rows(tt)("CheckedOutDate").ToString() Then
+                        For iLinger As Integer = 0 To dtDetailedLogTableLingerTmp.Rows.Count - 1
+                            For iAll As Integer = 0 To dtDetailedLogTableAll.Rows.Count - 1
+                                If Not IsDBNull(dtDetailedLogTableAll.Rows(iAll)("Server")) Then
+                                    If dtDetailedLogTableLingerTmp.Rows(iLinger)("Server").ToString = dtDetailedLogTableAll.Rows(iAll)("Server").ToString And dtDetailedLogTableLingerTmp.Rows(iLinger)("Feature").ToString = dtDetailedLogTableAll.Rows(iAll)("Feature").ToString And dtDetailedLogTableLingerTmp.Rows(iLinger)("UserName").ToString = dtDetailedLogTableAll.Rows(iAll)("UserName").ToString And dtDetailedLogTableLingerTmp.Rows(iLinger)("UserHost").ToString = dtDetailedLogTableAll.Rows(iAll)("UserHost").ToString And dtDetailedLogTableLingerTmp.Rows(iLinger)("LicHandle").ToString = dtDetailedLogTableAll.Rows(iAll)("LicHandle").ToString Then
+                                        If dtDetailedLogTableLingerTmp.Rows(iLinger)("CheckedOutDateOrg").ToString() = dtDetailedLogTableAll.Rows(iAll)("CheckedOutDate").ToString() Then
                                             Exit For
                                         End If
                                         Dim dataLingerRow As DataRow
                                         dataLingerRow = dtDetailedLogTableAll.NewRow()
-                                        dataLingerRow("PortAtServer") = dtDetailedLogTableLingerTmp.Rows(t)("PortAtServer")
-                                        dataLingerRow("Port") = dtDetailedLogTableLingerTmp.Rows(t)("Port")
-                                        dataLingerRow("Server") = dtDetailedLogTableLingerTmp.Rows(t)("Server")
-                                        dataLingerRow("Feature") = dtDetailedLogTableLingerTmp.Rows(t)("Feature")
-                                        dataLingerRow("SnapShotDate") = dtDetailedLogTableAll.Rows(tt)("SnapShotDate")
-                                        dataLingerRow("UserName") = dtDetailedLogTableLingerTmp.Rows(t)("UserName")
-                                        dataLingerRow("UserHost") = dtDetailedLogTableLingerTmp.Rows(t)("UserHost")
+                                        dataLingerRow("PortAtServer") = dtDetailedLogTableLingerTmp.Rows(iLinger)("PortAtServer")
+                                        dataLingerRow("Port") = dtDetailedLogTableLingerTmp.Rows(iLinger)("Port")
+                                        dataLingerRow("Server") = dtDetailedLogTableLingerTmp.Rows(iLinger)("Server")
+                                        dataLingerRow("Feature") = dtDetailedLogTableLingerTmp.Rows(iLinger)("Feature")
+                                        dataLingerRow("SnapShotDate") = dtDetailedLogTableAll.Rows(iAll)("SnapShotDate")
+                                        dataLingerRow("UserName") = dtDetailedLogTableLingerTmp.Rows(iLinger)("UserName")
+                                        dataLingerRow("UserHost") = dtDetailedLogTableLingerTmp.Rows(iLinger)("UserHost")
                                         dataLingerRow("Display") = ""
-                                        dataLingerRow("CheckedOutDate") = dtDetailedLogTableLingerTmp.Rows(t)("CheckedOutDate")
-                                        dataLingerRow("LingerDate") = dtDetailedLogTableLingerTmp.Rows(t)("LingerDate")
-                                        dataLingerRow("LicHandle") = dtDetailedLogTableLingerTmp.Rows(t)("LicHandle")
+                                        dataLingerRow("CheckedOutDate") = dtDetailedLogTableLingerTmp.Rows(iLinger)("CheckedOutDate")
+                                        dataLingerRow("LingerDate") = dtDetailedLogTableLingerTmp.Rows(iLinger)("LingerDate")
+                                        dataLingerRow("LicHandle") = dtDetailedLogTableLingerTmp.Rows(iLinger)("LicHandle")
                                         dataLingerRow("LicenseType") = ""
-                                        dataLingerRow("Licenses") = CInt(dtDetailedLogTableLingerTmp.Rows(t)("Licenses"))
-                                        dataLingerRow("LicenseSystem") = dtDetailedLogTableLingerTmp.Rows(t)("LicenseSystem")
+                                        dataLingerRow("Licenses") = CInt(dtDetailedLogTableLingerTmp.Rows(iLinger)("Licenses"))
+                                        dataLingerRow("LicenseSystem") = dtDetailedLogTableLingerTmp.Rows(iLinger)("LicenseSystem")
                                         dtDetailedLogTableAll.Rows.Add(dataLingerRow)
                                         Exit For
                                     End If
@@ -680,13 +679,13 @@ Public Class DSLSForm
                 If Not dtDetailedLogTablePrev Is Nothing Then
                     If dtDetailedLogTablePrev.Rows.Count > 0 Then
                         DebugLog(Now() & " DSLS PutLogTablePrev append count: " & dtDetailedLogTablePrev.Rows.Count.ToString)
-                        If OleDBConnStr <> String.Empty Then
+                        If sMDBFile <> String.Empty Then
                             MDBPutLogTablePrev(cnn1, dtDetailedLogTablePrev, "DSLS")
                         ElseIf sqlConnStr <> String.Empty Then
                             ' No transaction is open at this point, so SQLtrans is passed as
                             ' Nothing.
                             SQLServer_PutLogTablePrev(sqlConn, SQLtrans, dtDetailedLogTablePrev, "DSLS")
-                        ElseIf XmlConnStr <> String.Empty Then
+                        ElseIf winConnStr <> String.Empty Then
                             SQLServer_PutLogTablePrev(sqlConn, SQLtrans, dtDetailedLogTablePrev, "DSLS")
                         End If
                     End If
@@ -702,7 +701,7 @@ Public Class DSLSForm
                 If dtFeatureUsage.Rows.Count > 0 Then DebugLog(Now() & " DSLS dtFeatureUsage count: " & dtFeatureUsage.Rows.Count.ToString)
             End If
             Try
-                If OleDBConnStr <> String.Empty Then
+                If sMDBFile <> String.Empty Then
                     ' The same table is passed as both the "all" and the "new rows" argument.
                     ' Every row in it is therefore both counted for linger totals and written as a
                     ' detailed row. Open checkouts held in dtDetailedLogTableTmp are only used for
@@ -710,7 +709,7 @@ Public Class DSLSForm
                     AppendToMDB(cnn1, dTimeStamp, lmstatError, dtDetailedLogTableAll, dtDetailedLogTableAll, dtFeatureUsage)
                 ElseIf sqlConnStr <> String.Empty Then
                     AppendToSQLServer(sqlConn, dTimeStamp, lmstatError, dtDetailedLogTableAll, dtDetailedLogTableAll, dtFeatureUsage)
-                ElseIf XmlConnStr <> String.Empty Then
+                ElseIf winConnStr <> String.Empty Then
                     AppendToSQLServer(sqlConn, dTimeStamp, lmstatError, dtDetailedLogTableAll, dtDetailedLogTableAll, dtFeatureUsage)
                 End If
             Catch ex As Exception
@@ -718,13 +717,13 @@ Public Class DSLSForm
             End Try
 
             Try
-                If OleDBConnStr <> String.Empty Then
+                If sMDBFile <> String.Empty Then
                     ' Denials are written one row at a time. Each insert handles its own failure,
                     ' so one bad row does not stop the rest.
                     For Each rowOleDBDenials As DataRow In dtDeniedUserLog.Rows
                         MDB_AddDeniedUserLog(cnn1, rowOleDBDenials("UserName").ToString, rowOleDBDenials("UserHost").ToString, rowOleDBDenials("Feature").ToString, CDate(rowOleDBDenials("FirstDenial")), CDate(rowOleDBDenials("LastDenial")), CDate(rowOleDBDenials("OUT")), CInt(rowOleDBDenials("Denials")))
                     Next
-                ElseIf sqlConnStr <> String.Empty Or XmlConnStr <> String.Empty Then
+                ElseIf sqlConnStr <> String.Empty Or winConnStr <> String.Empty Then
                     For Each rowDenials As DataRow In dtDeniedUserLog.Rows
                         SQLServer_AddDeniedUserLog(sqlConn, rowDenials("UserName").ToString, rowDenials("UserHost").ToString, rowDenials("Feature").ToString, CDate(rowDenials("FirstDenial")), CDate(rowDenials("LastDenial")), CDate(rowDenials("OUT")), CInt(rowDenials("Denials")))
                     Next
@@ -733,11 +732,11 @@ Public Class DSLSForm
                 ErrLog(Now() & " Error in DSLS Denials: " & ex.ToString)
             End Try
 
-            If OleDBConnStr <> String.Empty Then
+            If sMDBFile <> String.Empty Then
                 MDB_CloseDB(cnn1)
             ElseIf sqlConnStr <> String.Empty Then
                 SQLServer_CloseDB(sqlConn)
-            ElseIf XmlConnStr <> String.Empty Then
+            ElseIf winConnStr <> String.Empty Then
                 SQLServer_CloseDB(sqlConn)
             End If
             dtFeatureUsage = Nothing
@@ -766,25 +765,25 @@ Public Class DSLSForm
             dvFeatureUsage = New DataView(dtFeatureUsage)
             dvFeatureUsage.Sort = "PortAtServer,Feature"
 
-            Dim dTmp As DataView
-            dTmp = New DataView(dtDetailedLogTableTmp)
+            Dim dvTmp As DataView
+            dvTmp = New DataView(dtDetailedLogTableTmp)
 
-            Dim dAll As DataView
-            dAll = New DataView(dtDetailedLogTableAll)
+            Dim dvAll As DataView
+            dvAll = New DataView(dtDetailedLogTableAll)
 
             For Each drvFeatureUsage In dvFeatureUsage
                 If drvFeatureUsage("Feature").ToString <> "" Then
                     ' Add Feature Usage to "tblLog"
-                    Dim i As Integer = 0
+                    Dim iLingerCount As Integer = 0
                     ' The linger count is computed only for base features (without " @ ") that
                     ' report an available count. It counts rows with a LingerDate for the same
                     ' PortAtServer and for the feature itself or any "feature @ ..." variant. For
                     ' example, "ABC 5" counts "ABC 5" and "ABC 5 @ x".
                     If InStr(drvFeatureUsage("Feature").ToString, " @ ") = 0 And drvFeatureUsage("AvailableLicences").ToString <> "" Then
-                        dAll.RowFilter = "PortAtServer LIKE '" & drvFeatureUsage("PortAtServer").ToString & "' AND (Feature LIKE '" & drvFeatureUsage("Feature").ToString.Replace("'", "''") & "' OR Feature LIKE '" & drvFeatureUsage("Feature").ToString.Replace("'", "''") & " @ *')"
-                        For Each drTmp In dAll
+                        dvAll.RowFilter = "PortAtServer LIKE '" & drvFeatureUsage("PortAtServer").ToString & "' AND (Feature LIKE '" & drvFeatureUsage("Feature").ToString.Replace("'", "''") & "' OR Feature LIKE '" & drvFeatureUsage("Feature").ToString.Replace("'", "''") & " @ *')"
+                        For Each drTmp In dvAll
                             If IsDate(drTmp("LingerDate")) Then
-                                i = i + 1
+                                iLingerCount = iLingerCount + 1
                             End If
                         Next
                     End If
@@ -794,7 +793,7 @@ Public Class DSLSForm
                     Dim Server() As String = PortAtServer(1).Split(",")
                     dTimeStamp = CDate(drvFeatureUsage("DateTime"))
                     If drvFeatureUsage("AvailableLicences").ToString <> "" Then
-                        MDB_AddToLog(cnn1, Server(0), dTimeStamp, drvFeatureUsage("Feature").ToString, CInt(drvFeatureUsage("AvailableLicences")), CInt(drvFeatureUsage("UsedLicences")), i)
+                        MDB_AddToLog(cnn1, Server(0), dTimeStamp, drvFeatureUsage("Feature").ToString, CInt(drvFeatureUsage("AvailableLicences")), CInt(drvFeatureUsage("UsedLicences")), iLingerCount)
                     Else
                         ' Without an available count, 0 is written for both the count and the
                         ' linger total.
@@ -805,9 +804,9 @@ Public Class DSLSForm
 
             ' Only the detailed rows share a transaction. Feature-usage rows above are written
             ' without one. Any failure is logged and rolls back all detailed rows of this call.
-            Dim SQLtrans As OleDbTransaction = cnn1.BeginTransaction()
+            Dim oleTrans As OleDbTransaction = cnn1.BeginTransaction()
             Try
-                For Each drTmp In dTmp
+                For Each drTmp In dvTmp
                     ' Writing through the DataRowView changes the underlying table row as well.
                     If IsDBNull(drTmp("Licenses")) Or drTmp("Licenses").ToString = "" Then
                         drTmp("Licenses") = 0
@@ -821,16 +820,16 @@ Public Class DSLSForm
                         ' A row without a LingerDate is stored with 1 January 1970 as its linger
                         ' date.
                         If drTmp("LingerDate").ToString = "" Then
-                            MDB_AddDetailedUserLog(cnn1, SQLtrans, drTmp("Server").ToString, drTmp("Feature").ToString, drTmp("UserName").ToString, drTmp("UserHost").ToString, CDate(drTmp("SnapShotDate")), #1/1/1970#, CDate(drTmp("CheckedOutDate")), drTmp("LicHandle").ToString, CInt(drTmp("Licenses")))
+                            MDB_AddDetailedUserLog(cnn1, oleTrans, drTmp("Server").ToString, drTmp("Feature").ToString, drTmp("UserName").ToString, drTmp("UserHost").ToString, CDate(drTmp("SnapShotDate")), #1/1/1970#, CDate(drTmp("CheckedOutDate")), drTmp("LicHandle").ToString, CInt(drTmp("Licenses")))
                         Else
-                            MDB_AddDetailedUserLog(cnn1, SQLtrans, drTmp("Server").ToString, drTmp("Feature").ToString, drTmp("UserName").ToString, drTmp("UserHost").ToString, CDate(drTmp("SnapShotDate")), CDate(drTmp("LingerDate")), CDate(drTmp("CheckedOutDate")), drTmp("LicHandle").ToString, CInt(drTmp("Licenses")))
+                            MDB_AddDetailedUserLog(cnn1, oleTrans, drTmp("Server").ToString, drTmp("Feature").ToString, drTmp("UserName").ToString, drTmp("UserHost").ToString, CDate(drTmp("SnapShotDate")), CDate(drTmp("LingerDate")), CDate(drTmp("CheckedOutDate")), drTmp("LicHandle").ToString, CInt(drTmp("Licenses")))
                         End If
                     End If
                 Next
-                SQLtrans.Commit()
+                oleTrans.Commit()
             Catch ex As Exception
                 ErrLog(Now() & " Error in DSLS AppendToMDB: " & ex.ToString)
-                SQLtrans.Rollback()
+                oleTrans.Rollback()
             End Try
         Catch ex As Exception
             ErrLog(Now() & " Error in DSLS AppendToMDB: " & ex.ToString)
@@ -855,21 +854,21 @@ Public Class DSLSForm
             dvFeatureUsage = New DataView(dtFeatureUsage)
             dvFeatureUsage.Sort = "PortAtServer,Feature"
 
-            Dim dTmp As DataView
-            dTmp = New DataView(dtDetailedLogTableTmp)
+            Dim dvTmp As DataView
+            dvTmp = New DataView(dtDetailedLogTableTmp)
 
-            Dim dAll As DataView
-            dAll = New DataView(dtDetailedLogTableAll)
+            Dim dvAll As DataView
+            dvAll = New DataView(dtDetailedLogTableAll)
 
             For Each drvFeatureUsage In dvFeatureUsage
                 ' Add Feature Usage to "tblLog"
-                Dim i As Integer = 0
+                Dim iLingerCount As Integer = 0
                 ' Unlike the Access version, rows with an empty Feature are not skipped here.
                 If InStr(drvFeatureUsage("Feature").ToString, " @ ") = 0 And drvFeatureUsage("AvailableLicences").ToString <> "" Then
-                    dAll.RowFilter = "PortAtServer LIKE '" & drvFeatureUsage("PortAtServer").ToString & "' AND (Feature LIKE '" & drvFeatureUsage("Feature").ToString.Replace("'", "''") & "' OR Feature LIKE '" & drvFeatureUsage("Feature").ToString.Replace("'", "''") & " @ *')"
-                    For Each drTmp In dAll
+                    dvAll.RowFilter = "PortAtServer LIKE '" & drvFeatureUsage("PortAtServer").ToString & "' AND (Feature LIKE '" & drvFeatureUsage("Feature").ToString.Replace("'", "''") & "' OR Feature LIKE '" & drvFeatureUsage("Feature").ToString.Replace("'", "''") & " @ *')"
+                    For Each drTmp In dvAll
                         If IsDate(drTmp("LingerDate")) Then
-                            i = i + 1
+                            iLingerCount = iLingerCount + 1
                         End If
                     Next
                 End If
@@ -877,7 +876,7 @@ Public Class DSLSForm
                 Dim Server() As String = PortAtServer(1).Split(",")
                 dTimeStamp = CDate(drvFeatureUsage("DateTime"))
                 If drvFeatureUsage("AvailableLicences").ToString <> "" Then
-                    SQLServer_AddToLog(sqlConn, Server(0), dTimeStamp, drvFeatureUsage("Feature").ToString, CInt(drvFeatureUsage("AvailableLicences")), CInt(drvFeatureUsage("UsedLicences")), i)
+                    SQLServer_AddToLog(sqlConn, Server(0), dTimeStamp, drvFeatureUsage("Feature").ToString, CInt(drvFeatureUsage("AvailableLicences")), CInt(drvFeatureUsage("UsedLicences")), iLingerCount)
                 Else
                     SQLServer_AddToLog(sqlConn, Server(0), dTimeStamp, drvFeatureUsage("Feature").ToString, 0, CInt(drvFeatureUsage("UsedLicences")), 0)
                 End If
@@ -905,7 +904,7 @@ Public Class DSLSForm
                 sqlCmd.CommandText = "SELECT TOP(1) * FROM tblServerNames"
                 bServerEmpty = sqlCmd.ExecuteScalar Is Nothing
 
-                For Each drTmp In dTmp
+                For Each drTmp In dvTmp
                     If IsDBNull(drTmp("Licenses")) Or drTmp("Licenses").ToString = "" Then
                         drTmp("Licenses") = 0
                     End If
@@ -999,17 +998,17 @@ Public Class DSLSForm
 
     Private Sub PingHosts(ByVal dtDetailedLogTable As DataTable)
         Try
-            Dim dtTmp As DataRowView
-            Dim dTmp As DataView
-            dTmp = New DataView(dtDetailedLogTable)
+            Dim drvLinger As DataRowView
+            Dim dvLinger As DataView
+            dvLinger = New DataView(dtDetailedLogTable)
             ' Only rows with a LingerDate are pinged.
-            dTmp.RowFilter = "LingerDate Is Not Null"
-            DebugLog(Now() & " Number of rows with borrowed licenses: " & dTmp.Count)
-            For Each dtTmp In dTmp
+            dvLinger.RowFilter = "LingerDate Is Not Null"
+            DebugLog(Now() & " Number of rows with borrowed licenses: " & dvLinger.Count)
+            For Each drvLinger In dvLinger
                 Dim Status As String
                 Dim iRetry As Integer
                 Dim bPingable As Boolean = False
-                Dim sHost As String = dtTmp("UserHost").ToString
+                Dim sHost As String = drvLinger("UserHost").ToString
                 ' A single attempt. An exception from Ping counts as not reachable.
                 For iRetry = 1 To 1
                     Try
@@ -1021,9 +1020,9 @@ Public Class DSLSForm
                 If bPingable Then Status = "OK" Else Status = "ERR"
                 ' The Access connection wins when both class fields are set.
                 If Not IsNothing(cnn1) Then
-                    MDB_AddTo_tblPingedHosts(cnn1, dtTmp("Server").ToString, dtTmp("Feature").ToString, dtTmp("UserName").ToString, dtTmp("UserHost").ToString, CDate(dtTmp("CheckedOutDate")), CDate(dtTmp("LingerDate")), CInt(dtTmp("LicHandle")), Now(), Status)
+                    MDB_AddTo_tblPingedHosts(cnn1, drvLinger("Server").ToString, drvLinger("Feature").ToString, drvLinger("UserName").ToString, drvLinger("UserHost").ToString, CDate(drvLinger("CheckedOutDate")), CDate(drvLinger("LingerDate")), CInt(drvLinger("LicHandle")), Now(), Status)
                 ElseIf Not IsNothing(sqlConn) Then
-                    SQLServer_AddTo_tblPingedHosts(sqlConn, dtTmp("Server").ToString, dtTmp("Feature").ToString, dtTmp("UserName").ToString, dtTmp("UserHost").ToString, CDate(dtTmp("CheckedOutDate")), CDate(dtTmp("LingerDate")), CInt(dtTmp("LicHandle")), Now(), Status)
+                    SQLServer_AddTo_tblPingedHosts(sqlConn, drvLinger("Server").ToString, drvLinger("Feature").ToString, drvLinger("UserName").ToString, drvLinger("UserHost").ToString, CDate(drvLinger("CheckedOutDate")), CDate(drvLinger("LingerDate")), CInt(drvLinger("LicHandle")), Now(), Status)
                 End If
             Next
             ' This clears only the local parameter, not the caller's table.
