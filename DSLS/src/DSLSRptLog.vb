@@ -25,7 +25,7 @@ Public Class DSLSRptLog
             Dim strOutWhy As String = ""
 
             Dim strProduct As String = ""
-            Dim sVersion As String = ""
+            Dim strServer As String = ""
             Dim strUser As String = ""
             Dim strPoolNr As String = ""
             Dim strContCount As String = ""
@@ -184,17 +184,17 @@ Public Class DSLSRptLog
                                 Select Case sLineState
                                     Case "OUT"
                                         'Line with OUT info taking fields apart.
-                                        Dim iIndexLineChar As Integer = strLine.IndexOf("|")
-                                        Dim icIndexLineChar As Integer = strLine.Substring(iIndexLineChar + 1).IndexOf("|")
+                                        Dim iMarkerPos As Integer = strLine.IndexOf("|")
+                                        Dim iFieldLength As Integer = strLine.Substring(iMarkerPos + 1).IndexOf("|")
 
-                                        If iIndexLineChar > 0 And icIndexLineChar > 0 Then
-                                            strPoolNr = strLine.Substring(iIndexLineChar + 1, icIndexLineChar)
-                                            iIndexLineChar = strLine.IndexOf("to client")
-                                            icIndexLineChar = strLine.Substring(iIndexLineChar + 1 + "to client".Length).IndexOf(" ")
-                                            strUser = strLine.Substring(iIndexLineChar + 1 + "to client".Length, icIndexLineChar)
+                                        If iMarkerPos > 0 And iFieldLength > 0 Then
+                                            strPoolNr = strLine.Substring(iMarkerPos + 1, iFieldLength)
+                                            iMarkerPos = strLine.IndexOf("to client")
+                                            iFieldLength = strLine.Substring(iMarkerPos + 1 + "to client".Length).IndexOf(" ")
+                                            strUser = strLine.Substring(iMarkerPos + 1 + "to client".Length, iFieldLength)
                                             strState = sLineState
                                             strProduct = lineFields(4).ToString
-                                            sVersion = lineFields(3).ToString
+                                            strServer = lineFields(3).ToString
                                             ' Assigned as the string "1". Each log line counts as
                                             ' one license.
                                             strContCount = 1
@@ -210,20 +210,20 @@ Public Class DSLSRptLog
                                         End If
                                     Case "IN"
                                         'Line with IN info taking fields apart.
-                                        Dim iIndexLineChar As Integer = strLine.IndexOf("|")
-                                        Dim icIndexLineChar As Integer = strLine.Substring(iIndexLineChar + 1).IndexOf("|")
+                                        Dim iMarkerPos As Integer = strLine.IndexOf("|")
+                                        Dim iFieldLength As Integer = strLine.Substring(iMarkerPos + 1).IndexOf("|")
 
-                                        If iIndexLineChar > 0 And icIndexLineChar > 0 Then
-                                            strPoolNr = strLine.Substring(iIndexLineChar + 1, icIndexLineChar)
+                                        If iMarkerPos > 0 And iFieldLength > 0 Then
+                                            strPoolNr = strLine.Substring(iMarkerPos + 1, iFieldLength)
                                             ' Returns use "from client", so the user offset
                                             ' differs from the OUT case in the length of the
                                             ' phrase.
-                                            iIndexLineChar = strLine.IndexOf("from client")
-                                            icIndexLineChar = strLine.Substring(iIndexLineChar + 1 + "from client".Length).IndexOf(" ")
-                                            strUser = strLine.Substring(iIndexLineChar + 1 + "from client".Length, icIndexLineChar)
+                                            iMarkerPos = strLine.IndexOf("from client")
+                                            iFieldLength = strLine.Substring(iMarkerPos + 1 + "from client".Length).IndexOf(" ")
+                                            strUser = strLine.Substring(iMarkerPos + 1 + "from client".Length, iFieldLength)
                                             strState = sLineState
                                             strProduct = lineFields(4).ToString
-                                            sVersion = lineFields(3).ToString
+                                            strServer = lineFields(3).ToString
                                             strContCount = 1
                                             dateTimeOut = Convert.ToDateTime(lineFields(0).ToString.Replace("/", "-") & " " & _
                                                    lineFields(1).ToString.Substring(0, 8) & "." & lineFields(1).ToString.Substring(9, 3), System.Globalization.CultureInfo.InvariantCulture)
@@ -234,22 +234,22 @@ Public Class DSLSRptLog
                                         strState = sLineState
 
                                         'Line with DENY info taking fields apart.
-                                        Dim iIndexLineChar As Integer = strLine.IndexOf("LICENSESERV ")
+                                        Dim iMarkerPos As Integer = strLine.IndexOf("LICENSESERV ")
                                         ' 12 is the length of "LICENSESERV ". The product is the
                                         ' text from there up to "not granted", minus the one
                                         ' character just before it.
-                                        Dim icIndexLineChar As Integer = strLine.Substring(iIndexLineChar + 12).IndexOf("not granted")
+                                        Dim iFieldLength As Integer = strLine.Substring(iMarkerPos + 12).IndexOf("not granted")
 
-                                        If iIndexLineChar > 0 And icIndexLineChar > 0 Then
+                                        If iMarkerPos > 0 And iFieldLength > 0 Then
 
-                                            strProduct = strLine.Substring(iIndexLineChar + 12, icIndexLineChar - 1)
-                                            iIndexLineChar = strLine.IndexOf("|")
-                                            icIndexLineChar = strLine.Substring(iIndexLineChar + 1).IndexOf("|")
-                                            strPoolNr = strLine.Substring(iIndexLineChar + 1, icIndexLineChar)
-                                            iIndexLineChar = strLine.IndexOf("from client")
-                                            icIndexLineChar = strLine.Substring(iIndexLineChar + 1 + "from client".Length).IndexOf(" ")
-                                            strUser = strLine.Substring(iIndexLineChar + 1 + "from client".Length, icIndexLineChar)
-                                            sVersion = ""
+                                            strProduct = strLine.Substring(iMarkerPos + 12, iFieldLength - 1)
+                                            iMarkerPos = strLine.IndexOf("|")
+                                            iFieldLength = strLine.Substring(iMarkerPos + 1).IndexOf("|")
+                                            strPoolNr = strLine.Substring(iMarkerPos + 1, iFieldLength)
+                                            iMarkerPos = strLine.IndexOf("from client")
+                                            iFieldLength = strLine.Substring(iMarkerPos + 1 + "from client".Length).IndexOf(" ")
+                                            strUser = strLine.Substring(iMarkerPos + 1 + "from client".Length, iFieldLength)
+                                            strServer = ""
                                             strContCount = 1
                                             dateTimeOut = Convert.ToDateTime(lineFields(0).ToString.Replace("/", "-") & " " & lineFields(1).ToString.Substring(0, 8) & "." & _
                                                                     lineFields(1).ToString.Substring(9, 3), System.Globalization.CultureInfo.InvariantCulture)
@@ -272,7 +272,7 @@ Public Class DSLSRptLog
                                 ' IN and OUT rows are used when handles are built below.
                                 dtrDSTDetailed = dtbDSTDetailed.NewRow
 
-                                dtrDSTDetailed("Server") = sVersion.Trim
+                                dtrDSTDetailed("Server") = strServer.Trim
                                 dtrDSTDetailed("State") = strState.Trim
                                 dtrDSTDetailed("Why") = strOutWhy.Trim
                                 dtrDSTDetailed("Product") = strProduct.Trim
