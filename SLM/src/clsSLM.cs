@@ -23,13 +23,13 @@ namespace SLM
             try
             {
                 ArrayList TxtList = new ArrayList();
-                ArrayList ListIdList = new ArrayList();
+                ArrayList pairedLineIndexes = new ArrayList();
                 DataTable Output1DataTable = null;
                 DataTable Output3DataTable = null;
                 DataTable OutputDataTable4CurrentUsers = null;
-                int count = 0;
+                int lineIndex = 0;
                 string line = "";
-                string Colum8 = "";
+                string date_out = "";
                 string date_in = "";
                 string username = "";
                 string hostname = "";
@@ -45,17 +45,17 @@ namespace SLM
                     // The whole file is loaded into memory first, because matching a checkout to
                     // its check-in looks ahead at later lines by index.
                     StreamReader reader = new StreamReader(FilePath);
-                    string line2 = "";
-                    while (line2 != null)
+                    string fileLine = "";
+                    while (fileLine != null)
                     {
-                        line2 = reader.ReadLine();
-                        if (line2 != null)
+                        fileLine = reader.ReadLine();
+                        if (fileLine != null)
                         {
-                            TxtList.Add(line2);
+                            TxtList.Add(fileLine);
                         }
                     }
                     reader.Close();
-                    count = 0;
+                    lineIndex = 0;
                     bool readRows = true;
                     if (!CompleteLog)
                     {
@@ -64,9 +64,9 @@ namespace SLM
                         // work.
                         if (LastrowID < TxtList.Count)
                         {
-                            count = Convert.ToInt32(LastrowID);
+                            lineIndex = Convert.ToInt32(LastrowID);
                             // A banner before the resume index still sets the comma format.
-                            for (int k = 0; k < count; k++)
+                            for (int k = 0; k < lineIndex; k++)
                             {
                                 IsVersion3Format = IsVersion3Format || TxtList[k].ToString().Contains("Sentinel Protection Server");
                             }
@@ -86,19 +86,19 @@ namespace SLM
                         OutputDataTable4CurrentUsers.TableName = "OutPut4";
                         if (TxtList.Count > 0)
                         {
-                            while (count < TxtList.Count)
+                            while (lineIndex < TxtList.Count)
                             {
                                 // The per-line fields are cleared here because a line that fails
                                 // the date test would otherwise reuse the previous line's
                                 // hostname, user and key and emit a duplicate row.
                                 line = "";
-                                Colum8 = "";
+                                date_out = "";
                                 date_in = "";
                                 username = "";
                                 hostname = "";
                                 sessionKey = "";
                                 OpType = "";
-                                line = TxtList[count].ToString();
+                                line = TxtList[lineIndex].ToString();
                                 if (line.Contains("Sentinel Protection Server"))
                                 {
                                     IsVersion3Format = true;
@@ -125,39 +125,39 @@ namespace SLM
                                     // without producing rows.
                                     if (line.Contains(" Jan ") || line.Contains(" Feb ") || line.Contains(" Mar ") || line.Contains(" Apr ") || line.Contains(" May ") || line.Contains(" Jun ") || line.Contains(" Jul ") || line.Contains(" Aug ") || line.Contains(" Sep ") || line.Contains(" Oct ") || line.Contains(" Nov ") || line.Contains(" Dec "))
                                     {
-                                        string[] array;
+                                        string[] fields;
                                         if (IsVersion3Format)
                                         {
-                                            array = line.Split(new char[]
+                                            fields = line.Split(new char[]
                                             {
                                                 ','
                                             });
                                         }
                                         else
                                         {
-                                            array = line.Split(new char[]
+                                            fields = line.Split(new char[]
                                             {
                                                 ' '
                                             });
                                         }
                                         OpType = "";
-                                        string text = "";
+                                        string direction = "";
                                         // A line with fewer fields than an event, such as a header
                                         // or status message, yields no row.
-                                        if (array.Length > (IsVersion3Format ? 7 : 15))
+                                        if (fields.Length > (IsVersion3Format ? 7 : 15))
                                         {
                                             if (IsVersion3Format)
                                             {
                                                 // In the comma format, field 1 holds the operation
                                                 // code. Code 1 starts a session and code 2 ends one.
-                                                OpType = array[1].Trim();
+                                                OpType = fields[1].Trim();
                                             }
                                             else
                                             {
                                                 // In the space format, field 11 holds the operation
                                                 // code. Codes 0, 8, 14 and 15 open a session, and
                                                 // codes 2, 9 to 13 and 16 close one.
-                                                OpType = array[11];
+                                                OpType = fields[11];
                                             }
                                             if (IsVersion3Format)
                                             {
@@ -166,7 +166,7 @@ namespace SLM
                                                 // time. For example, "Mon Mar 4 10:15:00 2013"
                                                 // becomes "2013-Mar-4 10:15:00", which the en-US
                                                 // parse accepts.
-                                                string[] array2 = array[3].Trim().Split(new char[]
+                                                string[] dateParts = fields[3].Trim().Split(new char[]
                                                 {
                                                     ' '
                                                 });
@@ -174,67 +174,67 @@ namespace SLM
                                                 {
                                                     date_in = string.Concat(new string[]
                                                     {
-                                                        array2[4],
+                                                        dateParts[4],
                                                         "-",
-                                                        array2[1],
+                                                        dateParts[1],
                                                         "-",
-                                                        array2[2],
+                                                        dateParts[2],
                                                         " ",
-                                                        array2[3]
+                                                        dateParts[3]
                                                     });
-                                                    text = "in";
+                                                    direction = "in";
                                                 }
                                                 else if (OpType == "2")
                                                 {
-                                                    Colum8 = string.Concat(new string[]
+                                                    date_out = string.Concat(new string[]
                                                     {
-                                                        array2[4],
+                                                        dateParts[4],
                                                         "-",
-                                                        array2[1],
+                                                        dateParts[1],
                                                         "-",
-                                                        array2[2],
+                                                        dateParts[2],
                                                         " ",
-                                                        array2[3]
+                                                        dateParts[3]
                                                     });
-                                                    text = "out";
+                                                    direction = "out";
                                                 }
                                             }
                                             else if (OpType == "0" || OpType == "8" || OpType == "14" || OpType == "15")
                                             {
                                                 date_in = string.Concat(new string[]
                                                 {
-                                                    array[7],
+                                                    fields[7],
                                                     "-",
-                                                    array[4],
+                                                    fields[4],
                                                     "-",
-                                                    array[5],
+                                                    fields[5],
                                                     " ",
-                                                    array[6]
+                                                    fields[6]
                                                 });
-                                                text = "in";
+                                                direction = "in";
                                             }
                                             else if (OpType == "2" || OpType == "9" || OpType == "10" || OpType == "11" || OpType == "12" || OpType == "13" || OpType == "16")
                                             {
-                                                Colum8 = string.Concat(new string[]
+                                                date_out = string.Concat(new string[]
                                                 {
-                                                    array[7],
+                                                    fields[7],
                                                     "-",
-                                                    array[4],
+                                                    fields[4],
                                                     "-",
-                                                    array[5],
+                                                    fields[5],
                                                     " ",
-                                                    array[6]
+                                                    fields[6]
                                                 });
-                                                text = "out";
+                                                direction = "out";
                                             }
                                             // In the comma format, identity fields are taken only
                                             // for recognized operations. Other comma lines
                                             // therefore leave the fields empty and add no row.
-                                            if (IsVersion3Format && text != "")
+                                            if (IsVersion3Format && direction != "")
                                             {
-                                                hostname = array[4];
-                                                username = array[7];
-                                                sessionKey = array[6];
+                                                hostname = fields[4];
+                                                username = fields[7];
+                                                sessionKey = fields[6];
                                             }
                                             if (!IsVersion3Format)
                                             {
@@ -242,63 +242,63 @@ namespace SLM
                                                 // dated line, even when the operation code is
                                                 // unrecognized. Such a line yields a row with no
                                                 // times.
-                                                hostname = array[9] + " " + array[10];
-                                                username = array[14];
-                                                sessionKey = array[15];
+                                                hostname = fields[9] + " " + fields[10];
+                                                username = fields[14];
+                                                sessionKey = fields[15];
                                             }
                                         }
                                         // This scan searches forward from the next line for the
                                         // first closing event with the same host and key. Each
                                         // checkout therefore costs up to the rest of the file, so
                                         // a large log is quadratic.
-                                        int num = count + 1;
-                                        if (text == "in")
+                                        int searchIndex = lineIndex + 1;
+                                        if (direction == "in")
                                         {
-                                            while (num < TxtList.Count)
+                                            while (searchIndex < TxtList.Count)
                                             {
-                                                string text2 = TxtList[num].ToString();
-                                                text2 = text2.Trim(new char[]
+                                                string laterLine = TxtList[searchIndex].ToString();
+                                                laterLine = laterLine.Trim(new char[]
                                                 {
                                                     ' '
                                                 });
-                                                while (text2.LastIndexOf("  ") > 0 || text2.LastIndexOf("\t") > 0)
+                                                while (laterLine.LastIndexOf("  ") > 0 || laterLine.LastIndexOf("\t") > 0)
                                                 {
-                                                    text2 = text2.Replace("\t", " ");
-                                                    text2 = text2.Replace("  ", " ");
+                                                    laterLine = laterLine.Replace("\t", " ");
+                                                    laterLine = laterLine.Replace("  ", " ");
                                                 }
                                                 // This substring test only narrows the search; the host
                                                 // and key fields are compared exactly below. The month
                                                 // test here has no surrounding spaces, unlike the outer
                                                 // filter.
-                                                if (text2.Contains(hostname) && text2.Contains(sessionKey) && (text2.Contains("Jan") || text2.Contains("Feb") || text2.Contains("Mar") || text2.Contains("Apr") || text2.Contains("May") || text2.Contains("Jun") || text2.Contains("Jul") || text2.Contains("Aug") || text2.Contains("Sep") || text2.Contains("Oct") || text2.Contains("Nov") || text2.Contains("Dec")))
+                                                if (laterLine.Contains(hostname) && laterLine.Contains(sessionKey) && (laterLine.Contains("Jan") || laterLine.Contains("Feb") || laterLine.Contains("Mar") || laterLine.Contains("Apr") || laterLine.Contains("May") || laterLine.Contains("Jun") || laterLine.Contains("Jul") || laterLine.Contains("Aug") || laterLine.Contains("Sep") || laterLine.Contains("Oct") || laterLine.Contains("Nov") || laterLine.Contains("Dec")))
                                                 {
-                                                    string[] array3;
+                                                    string[] laterFields;
                                                     if (IsVersion3Format)
                                                     {
-                                                        array3 = text2.Split(new char[]
+                                                        laterFields = laterLine.Split(new char[]
                                                         {
                                                             ','
                                                         });
                                                     }
                                                     else
                                                     {
-                                                        array3 = text2.Split(new char[]
+                                                        laterFields = laterLine.Split(new char[]
                                                         {
                                                             ' '
                                                         });
                                                     }
-                                                    if (array3.Length > (IsVersion3Format ? 7 : 15))
+                                                    if (laterFields.Length > (IsVersion3Format ? 7 : 15))
                                                     {
-                                                        string text3 = "";
+                                                        string laterOpType = "";
                                                         // Only a line whose host and key fields equal this
                                                         // session's own can close it.
                                                         if (IsVersion3Format)
                                                         {
-                                                            text3 = array3[4] == hostname && array3[6] == sessionKey ? array3[1].Trim() : "";
+                                                            laterOpType = laterFields[4] == hostname && laterFields[6] == sessionKey ? laterFields[1].Trim() : "";
                                                         }
                                                         else
                                                         {
-                                                            text3 = array3[9] + " " + array3[10] == hostname && array3[15] == sessionKey ? array3[11] : "";
+                                                            laterOpType = laterFields[9] + " " + laterFields[10] == hostname && laterFields[15] == sessionKey ? laterFields[11] : "";
                                                         }
                                                         // The pairing rules depend on the format. In the
                                                         // space format, an opening code must be followed by
@@ -307,52 +307,52 @@ namespace SLM
                                                         // an opening code of 1 is closed by either 2 or 1,
                                                         // so a second checkout from the same host and key
                                                         // ends the first session.
-                                                        if ((!IsVersion3Format && ((OpType == "0" || OpType == "8" || OpType == "14" || OpType == "15") && (text3 == "2" || text3 == "9" || text3 == "10" || text3 == "11" || text3 == "12" || text3 == "13" || text3 == "16") || (OpType == "8" && text3 == "9"))) || (IsVersion3Format && (OpType == "1" && (text3 == "2" || text3 == "1"))))
+                                                        if ((!IsVersion3Format && ((OpType == "0" || OpType == "8" || OpType == "14" || OpType == "15") && (laterOpType == "2" || laterOpType == "9" || laterOpType == "10" || laterOpType == "11" || laterOpType == "12" || laterOpType == "13" || laterOpType == "16") || (OpType == "8" && laterOpType == "9"))) || (IsVersion3Format && (OpType == "1" && (laterOpType == "2" || laterOpType == "1"))))
                                                         {
                                                             if (IsVersion3Format)
                                                             {
-                                                                string[] array4 = array3[3].Trim().Split(new char[]
+                                                                string[] laterDateParts = laterFields[3].Trim().Split(new char[]
                                                                 {
                                                                     ' '
                                                                 });
                                                                 // The user name is taken from the check-in line, so
                                                                 // the session row carries whatever user that line
                                                                 // names.
-                                                                username = array3[7];
-                                                                Colum8 = string.Concat(new string[]
+                                                                username = laterFields[7];
+                                                                date_out = string.Concat(new string[]
                                                                 {
-                                                                    array4[4],
+                                                                    laterDateParts[4],
                                                                     "-",
-                                                                    array4[1],
+                                                                    laterDateParts[1],
                                                                     "-",
-                                                                    array4[2],
+                                                                    laterDateParts[2],
                                                                     " ",
-                                                                    array4[3]
+                                                                    laterDateParts[3]
                                                                 });
                                                             }
                                                             else
                                                             {
-                                                                username = array3[14];
-                                                                Colum8 = string.Concat(new string[]
+                                                                username = laterFields[14];
+                                                                date_out = string.Concat(new string[]
                                                                 {
-                                                                    array3[7],
+                                                                    laterFields[7],
                                                                     "-",
-                                                                    array3[4],
+                                                                    laterFields[4],
                                                                     "-",
-                                                                    array3[5],
+                                                                    laterFields[5],
                                                                     " ",
-                                                                    array3[6]
+                                                                    laterFields[6]
                                                                 });
                                                             }
                                                             // The matched line's index is recorded so that, when
                                                             // the main loop reaches that line, it is not emitted
                                                             // again as a separate check-in-only row.
-                                                            ListIdList.Add(num);
+                                                            pairedLineIndexes.Add(searchIndex);
                                                             break;
                                                         }
                                                     }
                                                 }
-                                                num++;
+                                                searchIndex++;
                                             }
                                         }
                                     }
@@ -382,59 +382,59 @@ namespace SLM
                                     }
                                     try
                                     {
-                                        if (Colum8.Trim() != "")
+                                        if (date_out.Trim() != "")
                                         {
-                                            dataRow[4] = Convert.ToDateTime(Colum8, provider);
+                                            dataRow[4] = Convert.ToDateTime(date_out, provider);
                                         }
                                     }
                                     catch
                                     {
                                     }
-                                    int num2 = 0;
-                                    bool flag = false;
+                                    int pairedIndex = 0;
+                                    bool alreadyPaired = false;
                                     // Each recorded index is consumed once and then removed. A
                                     // line already paired with a checkout is dropped here instead
                                     // of producing a row.
-                                    while (num2 < ListIdList.Count)
+                                    while (pairedIndex < pairedLineIndexes.Count)
                                     {
-                                        if (count == Convert.ToInt32(ListIdList[num2]))
+                                        if (lineIndex == Convert.ToInt32(pairedLineIndexes[pairedIndex]))
                                         {
-                                            flag = true;
-                                            ListIdList.RemoveAt(num2);
+                                            alreadyPaired = true;
+                                            pairedLineIndexes.RemoveAt(pairedIndex);
                                             break;
                                         }
-                                        num2++;
+                                        pairedIndex++;
                                     }
-                                    if (!flag)
+                                    if (!alreadyPaired)
                                     {
                                         Output1DataTable.Rows.Add(dataRow);
                                         // A checkout with no check-in found later in the loaded
                                         // lines is reported as a current user, with the checkout
                                         // time parsed above (DBNull if it failed to parse).
-                                        if (date_in.Trim() != "" && Colum8.Trim().Equals(""))
+                                        if (date_in.Trim() != "" && date_out.Trim().Equals(""))
                                         {
-                                            DataRow dataRow2 = OutputDataTable4CurrentUsers.NewRow();
-                                            dataRow2[0] = hostname;
-                                            dataRow2[1] = username;
-                                            dataRow2[2] = sessionKey;
-                                            dataRow2[3] = dataRow[3];
-                                            OutputDataTable4CurrentUsers.Rows.Add(dataRow2);
+                                            DataRow currentUserRow = OutputDataTable4CurrentUsers.NewRow();
+                                            currentUserRow[0] = hostname;
+                                            currentUserRow[1] = username;
+                                            currentUserRow[2] = sessionKey;
+                                            currentUserRow[3] = dataRow[3];
+                                            OutputDataTable4CurrentUsers.Rows.Add(currentUserRow);
                                         }
                                     }
                                 }
-                                count++;
+                                lineIndex++;
                             }
                             // The stored position is the full line count, not the index of the
                             // last parsed line, so passing it back as LastrowID resumes at the
                             // first new line. The "Changed" column is set to CompleteLog, not to
                             // whether anything changed.
-                            DataRow dataRow3 = Output3DataTable.NewRow();
-                            dataRow3[0] = CompleteLog;
-                            dataRow3[1] = Convert.ToInt64(TxtList.Count);
+                            DataRow positionRow = Output3DataTable.NewRow();
+                            positionRow[0] = CompleteLog;
+                            positionRow[1] = Convert.ToInt64(TxtList.Count);
                             // The text of the final line is stored alongside the count. Count is
                             // at least one here because of the surrounding check.
-                            dataRow3[2] = TxtList[TxtList.Count - 1].ToString();
-                            Output3DataTable.Rows.Add(dataRow3);
+                            positionRow[2] = TxtList[TxtList.Count - 1].ToString();
+                            Output3DataTable.Rows.Add(positionRow);
                         }
                     }
                 }
@@ -455,17 +455,17 @@ namespace SLM
                 }
                 return dataSet;
             }
-            catch (ArgumentOutOfRangeException ex)
+            catch (ArgumentOutOfRangeException argEx)
+            {
+                throw argEx;
+            }
+            catch (IOException ioEx)
+            {
+                throw ioEx;
+            }
+            catch (Exception ex)
             {
                 throw ex;
-            }
-            catch (IOException ex2)
-            {
-                throw ex2;
-            }
-            catch (Exception ex3)
-            {
-                throw ex3;
             }
         }
 
@@ -476,21 +476,21 @@ namespace SLM
         private DataTable GetDataTableForOutPut1()
         {
             DataTable dataTable = new DataTable();
-            DataColumn dataColumn = new DataColumn("Feature");
-            dataColumn.DataType = Type.GetType("System.String");
-            dataTable.Columns.Add(dataColumn);
-            DataColumn dataColumn2 = new DataColumn("UserName");
-            dataColumn2.DataType = Type.GetType("System.String");
-            dataTable.Columns.Add(dataColumn2);
-            DataColumn dataColumn3 = new DataColumn("HostName");
-            dataColumn3.DataType = Type.GetType("System.String");
-            dataTable.Columns.Add(dataColumn3);
-            DataColumn dataColumn4 = new DataColumn("Data_Out");
-            dataColumn4.DataType = Type.GetType("System.DateTime");
-            dataTable.Columns.Add(dataColumn4);
-            DataColumn dataColumn5 = new DataColumn("Data_In");
-            dataColumn5.DataType = Type.GetType("System.DateTime");
-            dataTable.Columns.Add(dataColumn5);
+            DataColumn featureColumn = new DataColumn("Feature");
+            featureColumn.DataType = Type.GetType("System.String");
+            dataTable.Columns.Add(featureColumn);
+            DataColumn userNameColumn = new DataColumn("UserName");
+            userNameColumn.DataType = Type.GetType("System.String");
+            dataTable.Columns.Add(userNameColumn);
+            DataColumn hostNameColumn = new DataColumn("HostName");
+            hostNameColumn.DataType = Type.GetType("System.String");
+            dataTable.Columns.Add(hostNameColumn);
+            DataColumn dataOutColumn = new DataColumn("Data_Out");
+            dataOutColumn.DataType = Type.GetType("System.DateTime");
+            dataTable.Columns.Add(dataOutColumn);
+            DataColumn dataInColumn = new DataColumn("Data_In");
+            dataInColumn.DataType = Type.GetType("System.DateTime");
+            dataTable.Columns.Add(dataInColumn);
             return dataTable;
         }
         /// <summary>
@@ -500,15 +500,15 @@ namespace SLM
         private DataTable GetDataTableForOutPut3()
         {
             DataTable dataTable = new DataTable();
-            DataColumn dataColumn = new DataColumn("Changed");
-            dataColumn.DataType = Type.GetType("System.Boolean");
-            dataTable.Columns.Add(dataColumn);
-            DataColumn dataColumn2 = new DataColumn("LastRowId");
-            dataColumn2.DataType = Type.GetType("System.Int64");
-            dataTable.Columns.Add(dataColumn2);
-            DataColumn dataColumn3 = new DataColumn("LastRowString");
-            dataColumn3.DataType = Type.GetType("System.String");
-            dataTable.Columns.Add(dataColumn3);
+            DataColumn changedColumn = new DataColumn("Changed");
+            changedColumn.DataType = Type.GetType("System.Boolean");
+            dataTable.Columns.Add(changedColumn);
+            DataColumn lastRowIdColumn = new DataColumn("LastRowId");
+            lastRowIdColumn.DataType = Type.GetType("System.Int64");
+            dataTable.Columns.Add(lastRowIdColumn);
+            DataColumn lastRowStringColumn = new DataColumn("LastRowString");
+            lastRowStringColumn.DataType = Type.GetType("System.String");
+            dataTable.Columns.Add(lastRowStringColumn);
             return dataTable;
         }
         /// <summary>
@@ -518,18 +518,18 @@ namespace SLM
         private DataTable GetDataTableForOutPut4()
         {
             DataTable dataTable = new DataTable();
-            DataColumn dataColumn = new DataColumn("Feature");
-            dataColumn.DataType = Type.GetType("System.String");
-            dataTable.Columns.Add(dataColumn);
-            DataColumn dataColumn2 = new DataColumn("UserName");
-            dataColumn2.DataType = Type.GetType("System.String");
-            dataTable.Columns.Add(dataColumn2);
-            DataColumn dataColumn3 = new DataColumn("HostName");
-            dataColumn3.DataType = Type.GetType("System.String");
-            dataTable.Columns.Add(dataColumn3);
-            DataColumn dataColumn4 = new DataColumn("Data_Out");
-            dataColumn4.DataType = Type.GetType("System.DateTime");
-            dataTable.Columns.Add(dataColumn4);
+            DataColumn featureColumn = new DataColumn("Feature");
+            featureColumn.DataType = Type.GetType("System.String");
+            dataTable.Columns.Add(featureColumn);
+            DataColumn userNameColumn = new DataColumn("UserName");
+            userNameColumn.DataType = Type.GetType("System.String");
+            dataTable.Columns.Add(userNameColumn);
+            DataColumn hostNameColumn = new DataColumn("HostName");
+            hostNameColumn.DataType = Type.GetType("System.String");
+            dataTable.Columns.Add(hostNameColumn);
+            DataColumn dataOutColumn = new DataColumn("Data_Out");
+            dataOutColumn.DataType = Type.GetType("System.DateTime");
+            dataTable.Columns.Add(dataOutColumn);
             return dataTable;
         }
 
