@@ -107,10 +107,7 @@ namespace SLM
                                 // They still count toward the stored line count.
                                 if (line.Length > 2 && line.Substring(0, 1) != "#")
                                 {
-                                    line = line.Trim(new char[]
-                                    {
-                                        ' '
-                                    });
+                                    line = line.Trim(' ');
                                     // Tabs and runs of spaces are collapsed so that splitting on
                                     // single spaces gives fixed field positions. The loop stops
                                     // once no double space or tab remains after the first
@@ -128,17 +125,11 @@ namespace SLM
                                         string[] fields;
                                         if (IsVersion3Format)
                                         {
-                                            fields = line.Split(new char[]
-                                            {
-                                                ','
-                                            });
+                                            fields = line.Split(',');
                                         }
                                         else
                                         {
-                                            fields = line.Split(new char[]
-                                            {
-                                                ' '
-                                            });
+                                            fields = line.Split(' ');
                                         }
                                         OpType = "";
                                         string direction = "";
@@ -166,65 +157,26 @@ namespace SLM
                                                 // time. For example, "Mon Mar 4 10:15:00 2013"
                                                 // becomes "2013-Mar-4 10:15:00", which the en-US
                                                 // parse accepts.
-                                                string[] dateParts = fields[3].Trim().Split(new char[]
-                                                {
-                                                    ' '
-                                                });
+                                                string[] dateParts = fields[3].Trim().Split(' ');
                                                 if (OpType == "1")
                                                 {
-                                                    date_in = string.Concat(new string[]
-                                                    {
-                                                        dateParts[4],
-                                                        "-",
-                                                        dateParts[1],
-                                                        "-",
-                                                        dateParts[2],
-                                                        " ",
-                                                        dateParts[3]
-                                                    });
+                                                    date_in = dateParts[4] + "-" + dateParts[1] + "-" + dateParts[2] + " " + dateParts[3];
                                                     direction = "in";
                                                 }
                                                 else if (OpType == "2")
                                                 {
-                                                    date_out = string.Concat(new string[]
-                                                    {
-                                                        dateParts[4],
-                                                        "-",
-                                                        dateParts[1],
-                                                        "-",
-                                                        dateParts[2],
-                                                        " ",
-                                                        dateParts[3]
-                                                    });
+                                                    date_out = dateParts[4] + "-" + dateParts[1] + "-" + dateParts[2] + " " + dateParts[3];
                                                     direction = "out";
                                                 }
                                             }
                                             else if (OpType == "0" || OpType == "8" || OpType == "14" || OpType == "15")
                                             {
-                                                date_in = string.Concat(new string[]
-                                                {
-                                                    fields[7],
-                                                    "-",
-                                                    fields[4],
-                                                    "-",
-                                                    fields[5],
-                                                    " ",
-                                                    fields[6]
-                                                });
+                                                date_in = fields[7] + "-" + fields[4] + "-" + fields[5] + " " + fields[6];
                                                 direction = "in";
                                             }
                                             else if (OpType == "2" || OpType == "9" || OpType == "10" || OpType == "11" || OpType == "12" || OpType == "13" || OpType == "16")
                                             {
-                                                date_out = string.Concat(new string[]
-                                                {
-                                                    fields[7],
-                                                    "-",
-                                                    fields[4],
-                                                    "-",
-                                                    fields[5],
-                                                    " ",
-                                                    fields[6]
-                                                });
+                                                date_out = fields[7] + "-" + fields[4] + "-" + fields[5] + " " + fields[6];
                                                 direction = "out";
                                             }
                                             // In the comma format, identity fields are taken only
@@ -257,10 +209,7 @@ namespace SLM
                                             while (searchIndex < TxtList.Count)
                                             {
                                                 string laterLine = TxtList[searchIndex].ToString();
-                                                laterLine = laterLine.Trim(new char[]
-                                                {
-                                                    ' '
-                                                });
+                                                laterLine = laterLine.Trim(' ');
                                                 while (laterLine.LastIndexOf("  ") > 0 || laterLine.LastIndexOf("\t") > 0)
                                                 {
                                                     laterLine = laterLine.Replace("\t", " ");
@@ -275,17 +224,11 @@ namespace SLM
                                                     string[] laterFields;
                                                     if (IsVersion3Format)
                                                     {
-                                                        laterFields = laterLine.Split(new char[]
-                                                        {
-                                                            ','
-                                                        });
+                                                        laterFields = laterLine.Split(',');
                                                     }
                                                     else
                                                     {
-                                                        laterFields = laterLine.Split(new char[]
-                                                        {
-                                                            ' '
-                                                        });
+                                                        laterFields = laterLine.Split(' ');
                                                     }
                                                     if (laterFields.Length > (IsVersion3Format ? 7 : 15))
                                                     {
@@ -311,38 +254,17 @@ namespace SLM
                                                         {
                                                             if (IsVersion3Format)
                                                             {
-                                                                string[] laterDateParts = laterFields[3].Trim().Split(new char[]
-                                                                {
-                                                                    ' '
-                                                                });
+                                                                string[] laterDateParts = laterFields[3].Trim().Split(' ');
                                                                 // The user name is taken from the check-in line, so
                                                                 // the session row carries whatever user that line
                                                                 // names.
                                                                 username = laterFields[7];
-                                                                date_out = string.Concat(new string[]
-                                                                {
-                                                                    laterDateParts[4],
-                                                                    "-",
-                                                                    laterDateParts[1],
-                                                                    "-",
-                                                                    laterDateParts[2],
-                                                                    " ",
-                                                                    laterDateParts[3]
-                                                                });
+                                                                date_out = laterDateParts[4] + "-" + laterDateParts[1] + "-" + laterDateParts[2] + " " + laterDateParts[3];
                                                             }
                                                             else
                                                             {
                                                                 username = laterFields[14];
-                                                                date_out = string.Concat(new string[]
-                                                                {
-                                                                    laterFields[7],
-                                                                    "-",
-                                                                    laterFields[4],
-                                                                    "-",
-                                                                    laterFields[5],
-                                                                    " ",
-                                                                    laterFields[6]
-                                                                });
+                                                                date_out = laterFields[7] + "-" + laterFields[4] + "-" + laterFields[5] + " " + laterFields[6];
                                                             }
                                                             // The matched line's index is recorded so that, when
                                                             // the main loop reaches that line, it is not emitted
