@@ -15,64 +15,64 @@ namespace LicmanDLL
         {
             try
             {
-                ArrayList Temparray = new ArrayList();
-                Hashtable startRowVal = new Hashtable();
+                ArrayList logLines = new ArrayList();
+                Hashtable pairedCheckoutRows = new Hashtable();
                 Hashtable DictFeatReadInfo = new Hashtable();
 
-                DataTable dt = new DataTable();
-                DataTable dt2 = new DataTable();
-                DataTable dt3 = new DataTable();
-                DataTable dt4 = new DataTable();
+                DataTable entriesTable = new DataTable();
+                DataTable heldTable = new DataTable();
+                DataTable finishedTable = new DataTable();
+                DataTable markerTable = new DataTable();
                 DataSet ds = new DataSet();
                 
                 int i = 0;
                 bool noNewRows = false;
-                string str1 = string.Empty;
-                string str2 = string.Empty;
-                string str3 = string.Empty;
-                string str4 = string.Empty;
-                string str5 = string.Empty;
-                string str6 = string.Empty;
-                string str7 = string.Empty;
-                string str8 = string.Empty;
-                string str9 = string.Empty;
-                string str10 = string.Empty;
-                string str11 = string.Empty;
-                string str12 = string.Empty;
-                string str13 = string.Empty;
-                string str14 = string.Empty;
-                string str15 = string.Empty;
-                string strtime1 = string.Empty;
-                string st16 = string.Empty;
-                string strtime2 = string.Empty;
+                string dateTime = string.Empty;
+                string otherDateTime = string.Empty;
+                string hostName = string.Empty;
+                string otherHostName = string.Empty;
+                string userName = string.Empty;
+                string otherLine = string.Empty;
+                string otherRequestType = string.Empty;
+                string entryLine = string.Empty;
+                string otherUserName = string.Empty;
+                string requestType = string.Empty;
+                string otherProcessNumber = string.Empty;
+                string processNumber = string.Empty;
+                string otherModuleNumber = string.Empty;
+                string moduleNumber = string.Empty;
+                string otherTotalNoLic = string.Empty;
+                string otherNumberOfLicUsed = string.Empty;
+                string totalNoLic = string.Empty;
+                string numberOfLicUsed = string.Empty;
                 if (FilePath.Trim() != string.Empty)
                 {
                     // Read One file from Path
                     StreamReader sr = new StreamReader(FilePath,System.Text.Encoding.Default);
-                    string str = string.Empty;
-                    while (str != null)
+                    string fileLine = string.Empty;
+                    while (fileLine != null)
                     {
-                        str = sr.ReadLine();
-                        if (str != null && str != string.Empty)
+                        fileLine = sr.ReadLine();
+                        if (fileLine != null && fileLine != string.Empty)
                         {
-                            Temparray.Add(str.ToString());
+                            logLines.Add(fileLine.ToString());
                         }
                     }
                     sr.Close();
 
                     //geting all rows in the file
                     i = 0;
-                    dt = GetDataTableForOutPut1();
-                    dt2 = GetDataTableForOutPut1();
-                    dt3 = GetDataTableForOutPut3();
-                    dt4 = GetDataTableForOutPut4();
+                    entriesTable = GetDataTableForOutPut1();
+                    heldTable = GetDataTableForOutPut1();
+                    finishedTable = GetDataTableForOutPut3();
+                    markerTable = GetDataTableForOutPut4();
                     
-                    // On an incremental call, LastrowID is the line count that dt4 returned last
+                    // On an incremental call, LastrowID is the line count that markerTable returned last
                     // time, so reading resumes at the first line not yet seen. If the file has no
-                    // more lines than that, nothing is parsed and dt4 gets no row.
+                    // more lines than that, nothing is parsed and markerTable gets no row.
                     if (CompleteLog == false)
                     {
-                        if (LastrowID < Temparray.Count)
+                        if (LastrowID < logLines.Count)
                         {
                             i = Convert.ToInt32(LastrowID); 
                         }
@@ -84,34 +84,34 @@ namespace LicmanDLL
 
                 }
                 // The line count covers only non-empty lines, because blank lines are never added
-                // to Temparray. Row ids are therefore positions among non-empty lines, not
+                // to logLines. Row ids are therefore positions among non-empty lines, not
                 // physical file lines.
-                if (!noNewRows && Temparray.Count > 0)
+                if (!noNewRows && logLines.Count > 0)
                 {
-                    for (; i < Temparray.Count; i++)
+                    for (; i < logLines.Count; i++)
                     {
-                        str1 = string.Empty;
-                        str3 = string.Empty;
-                        str5 = string.Empty;
-                        str8 = string.Empty;
-                        str10 = string.Empty;
-                        str12 = string.Empty;
-                        str14 = string.Empty;
-                        st16 = string.Empty;
-                        strtime2 = string.Empty;
-                        str8 = Temparray[i].ToString();
-                        str8 = RemoveExtraSpace(str8);
-                        string[] values = str8.Split(' ');
+                        dateTime = string.Empty;
+                        hostName = string.Empty;
+                        userName = string.Empty;
+                        entryLine = string.Empty;
+                        requestType = string.Empty;
+                        processNumber = string.Empty;
+                        moduleNumber = string.Empty;
+                        totalNoLic = string.Empty;
+                        numberOfLicUsed = string.Empty;
+                        entryLine = logLines[i].ToString();
+                        entryLine = RemoveExtraSpace(entryLine);
+                        string[] values = entryLine.Split(' ');
                         // A record that splits into fewer than nine tokens is taken to be wrapped
                         // onto the next line. The two lines are joined, and i is advanced so the
                         // continuation line is not parsed again as its own record. A short last
                         // line has nothing to join and fails alone in the try below.
-                        if (values.Length<9 && i + 1 < Temparray.Count)
+                        if (values.Length<9 && i + 1 < logLines.Count)
                         {
                             i = i + 1;
-                            str8 = str8 + ' '+ Temparray[i].ToString();
-                            str8 = RemoveExtraSpace(str8);
-                            values = str8.Split(' ');
+                            entryLine = entryLine + ' '+ logLines[i].ToString();
+                            entryLine = RemoveExtraSpace(entryLine);
+                            values = entryLine.Split(' ');
                         }
                         try
                         {
@@ -122,101 +122,101 @@ namespace LicmanDLL
                             // token.
                             if (values[0].Trim().Substring(2, 1) == "/")
                             {
-                                str1 = values[0].Trim().Substring(6, 2) + "." + values[0].Trim().Substring(3, 2) + "." + values[0].Trim().Substring(0, 2) + " " + values[1].Trim();
-                                str3 = values[3].Trim();
-                                str10 = values[4].Trim();
-                                str5 = values[5].Trim();
-                                str12 = values[6].Trim();
-                                str14 = values[7].Trim();
-                                st16 = values[8].Trim();
-                                strtime2 = values[9].Trim();
+                                dateTime = values[0].Trim().Substring(6, 2) + "." + values[0].Trim().Substring(3, 2) + "." + values[0].Trim().Substring(0, 2) + " " + values[1].Trim();
+                                hostName = values[3].Trim();
+                                requestType = values[4].Trim();
+                                userName = values[5].Trim();
+                                processNumber = values[6].Trim();
+                                moduleNumber = values[7].Trim();
+                                totalNoLic = values[8].Trim();
+                                numberOfLicUsed = values[9].Trim();
                             }
                             else
                             {
-                                str1 = values[0].Trim() + " " + values[1].Trim();
-                                str3 = values[2].Trim();
-                                str10 = values[3].Trim();
-                                str5 = values[4].Trim();
-                                str12 = values[5].Trim();
-                                str14 = values[6].Trim();
-                                st16 = values[7].Trim();
-                                strtime2 = values[8].Trim();
+                                dateTime = values[0].Trim() + " " + values[1].Trim();
+                                hostName = values[2].Trim();
+                                requestType = values[3].Trim();
+                                userName = values[4].Trim();
+                                processNumber = values[5].Trim();
+                                moduleNumber = values[6].Trim();
+                                totalNoLic = values[7].Trim();
+                                numberOfLicUsed = values[8].Trim();
                             }
 
-                            DataRow row = dt.NewRow();
-                            row[0] = str1;
-                            row[1] = str3;
-                            row[2] = str10;
-                            row[3] = str5;
-                            row[4] = str12;
-                            row[5] = str14;
-                            row[6] = st16;
-                            row[7] = strtime2;
+                            DataRow row = entriesTable.NewRow();
+                            row[0] = dateTime;
+                            row[1] = hostName;
+                            row[2] = requestType;
+                            row[3] = userName;
+                            row[4] = processNumber;
+                            row[5] = moduleNumber;
+                            row[6] = totalNoLic;
+                            row[7] = numberOfLicUsed;
 
-                            dt.Rows.Add(row);
+                            entriesTable.Rows.Add(row);
                             // A request type of "1" opens a session. The first later line that
                             // matches its fields with request type "0" closes it and produces one
-                            // row in dt3. Only that first match is used, because of the break.
-                            if (str10.Trim().Equals("1"))
+                            // row in finishedTable. Only that first match is used, because of the break.
+                            if (requestType.Trim().Equals("1"))
                             {
-                                for (int j = i + 1; j < Temparray.Count; j++)
+                                for (int j = i + 1; j < logLines.Count; j++)
                                 {
-                                    str2 = string.Empty;
-                                    str4 = string.Empty;
-                                    str6 = string.Empty;
-                                    str7 = string.Empty;
-                                    str9 = string.Empty;
-                                    str11 = string.Empty;
-                                    str13 = string.Empty;
-                                    str15 = string.Empty;
-                                    strtime1 = string.Empty;
-                                    str6 = Temparray[j].ToString();
-                                    str6 = RemoveExtraSpace(str6);
-                                    string[] values1 = str6.Split(' ');
-                                    if (values1.Length<9)
+                                    otherDateTime = string.Empty;
+                                    otherHostName = string.Empty;
+                                    otherLine = string.Empty;
+                                    otherRequestType = string.Empty;
+                                    otherUserName = string.Empty;
+                                    otherProcessNumber = string.Empty;
+                                    otherModuleNumber = string.Empty;
+                                    otherTotalNoLic = string.Empty;
+                                    otherNumberOfLicUsed = string.Empty;
+                                    otherLine = logLines[j].ToString();
+                                    otherLine = RemoveExtraSpace(otherLine);
+                                    string[] otherValues = otherLine.Split(' ');
+                                    if (otherValues.Length<9)
                                     {
                                         j = j + 1;
-                                        str6 = str6 + ' ' + Temparray[j].ToString();
-                                        str6 = RemoveExtraSpace(str6);
-                                        values1 = str6.Split(' ');
+                                        otherLine = otherLine + ' ' + logLines[j].ToString();
+                                        otherLine = RemoveExtraSpace(otherLine);
+                                        otherValues = otherLine.Split(' ');
 
                                     }
-                                    if (values1[0].Trim().Substring(2, 1) == "/")
+                                    if (otherValues[0].Trim().Substring(2, 1) == "/")
                                     {
-                                        str2 = values1[0].Trim().Substring(6, 2) + "." + values1[0].Trim().Substring(3, 2) + "." + values1[0].Trim().Substring(0, 2) + " " + values1[1].Trim();
-                                        str4 = values1[3].Trim();
-                                        str7 = values1[4].Trim();
-                                        str9 = values1[5].Trim();
-                                        str11 = values1[6].Trim();
-                                        str13 = values1[7].Trim();
-                                        str15 = values1[8].Trim();
-                                        strtime1 = values1[9].Trim();
+                                        otherDateTime = otherValues[0].Trim().Substring(6, 2) + "." + otherValues[0].Trim().Substring(3, 2) + "." + otherValues[0].Trim().Substring(0, 2) + " " + otherValues[1].Trim();
+                                        otherHostName = otherValues[3].Trim();
+                                        otherRequestType = otherValues[4].Trim();
+                                        otherUserName = otherValues[5].Trim();
+                                        otherProcessNumber = otherValues[6].Trim();
+                                        otherModuleNumber = otherValues[7].Trim();
+                                        otherTotalNoLic = otherValues[8].Trim();
+                                        otherNumberOfLicUsed = otherValues[9].Trim();
                                     }
                                     else
                                     {
-                                        str2 = values1[0].Trim() + " " + values1[1].Trim();
-                                        str4 = values1[2].Trim();
-                                        str7 = values1[3].Trim();
-                                        str9 = values1[4].Trim();
-                                        str11 = values1[5].Trim();
-                                        str13 = values1[6].Trim();
-                                        str15 = values1[7].Trim();
-                                        strtime1 = values1[8].Trim();
+                                        otherDateTime = otherValues[0].Trim() + " " + otherValues[1].Trim();
+                                        otherHostName = otherValues[2].Trim();
+                                        otherRequestType = otherValues[3].Trim();
+                                        otherUserName = otherValues[4].Trim();
+                                        otherProcessNumber = otherValues[5].Trim();
+                                        otherModuleNumber = otherValues[6].Trim();
+                                        otherTotalNoLic = otherValues[7].Trim();
+                                        otherNumberOfLicUsed = otherValues[8].Trim();
                                     }
                                     // Every comparison here has to hold before the later line
                                     // counts as the close of this session. If none matches before
-                                    // the end of the log, the session gets no dt3 row.
-                                    if (str4.Equals(str3) && str9.Equals(str5) && str11.Equals(str12) && str13.Equals(str14) && str7.Equals("0"))
+                                    // the end of the log, the session gets no finishedTable row.
+                                    if (otherHostName.Equals(hostName) && otherUserName.Equals(userName) && otherProcessNumber.Equals(processNumber) && otherModuleNumber.Equals(moduleNumber) && otherRequestType.Equals("0"))
                                     {
-                                        DataRow row1 = dt3.NewRow();
-                                        row1[0] = str1;
-                                        row1[1] = str2;
-                                        row1[2] = str3;
-                                        row1[3] = str5;
-                                        row1[4] = str12;
-                                        row1[5] = str14;
-                                        row1[6] = st16;
-                                        dt3.Rows.Add(row1);
+                                        DataRow finishedRow = finishedTable.NewRow();
+                                        finishedRow[0] = dateTime;
+                                        finishedRow[1] = otherDateTime;
+                                        finishedRow[2] = hostName;
+                                        finishedRow[3] = userName;
+                                        finishedRow[4] = processNumber;
+                                        finishedRow[5] = moduleNumber;
+                                        finishedRow[6] = totalNoLic;
+                                        finishedTable.Rows.Add(finishedRow);
                                         break;
                                     }
                                 }
@@ -229,24 +229,24 @@ namespace LicmanDLL
                         //user requested to send the complete log   
 
                         //this part is to just read the file and get the information of number of lic used for each feature
-                        i = Temparray.Count - 1;
+                        i = logLines.Count - 1;
                         // The scan runs from the newest line back to the oldest. The first line
                         // met for each feature is therefore its most recent entry, and that
                         // entry's last field gives the number of licenses the feature holds now.
                         for (; i >= 0; i--)
                         {
-                            str1 = string.Empty;
-                            str3 = string.Empty;
-                            str5 = string.Empty;
-                            str8 = string.Empty;
-                            str10 = string.Empty;
-                            str12 = string.Empty;
-                            str14 = string.Empty;
-                            st16 = string.Empty;
-                            strtime2 = string.Empty;
-                            str8 = Temparray[i].ToString();
-                            str8 = RemoveExtraSpace(str8);
-                            string[] values = str8.Split(' ');
+                            dateTime = string.Empty;
+                            hostName = string.Empty;
+                            userName = string.Empty;
+                            entryLine = string.Empty;
+                            requestType = string.Empty;
+                            processNumber = string.Empty;
+                            moduleNumber = string.Empty;
+                            totalNoLic = string.Empty;
+                            numberOfLicUsed = string.Empty;
+                            entryLine = logLines[i].ToString();
+                            entryLine = RemoveExtraSpace(entryLine);
+                            string[] values = entryLine.Split(' ');
                             // When walking backward, a short line is the tail of a wrapped record,
                             // so the line before it is placed in front. The index then steps back
                             // past that head line. A short first line, such as a header, has no
@@ -258,73 +258,73 @@ namespace LicmanDLL
                                     break;
                                 }
                                 i = i - 1;
-                                str8 = Temparray[i].ToString() + ' ' + str8;
-                                str8 = RemoveExtraSpace(str8);
-                                values = str8.Split(' ');
+                                entryLine = logLines[i].ToString() + ' ' + entryLine;
+                                entryLine = RemoveExtraSpace(entryLine);
+                                values = entryLine.Split(' ');
                             }
 
                             if (values[0].Trim().Substring(2, 1) == "/")
                             {
-                                str1 = values[0].Trim().Substring(6, 2) + "." + values[0].Trim().Substring(3, 2) + "." + values[0].Trim().Substring(0, 2) + " " + values[1].Trim();
-                                str3 = values[3].Trim();
-                                str10 = values[4].Trim();
-                                str5 = values[5].Trim();
-                                str12 = values[6].Trim();
-                                str14 = values[7].Trim();
-                                st16 = values[8].Trim();
-                                strtime2 = values[9].Trim();
+                                dateTime = values[0].Trim().Substring(6, 2) + "." + values[0].Trim().Substring(3, 2) + "." + values[0].Trim().Substring(0, 2) + " " + values[1].Trim();
+                                hostName = values[3].Trim();
+                                requestType = values[4].Trim();
+                                userName = values[5].Trim();
+                                processNumber = values[6].Trim();
+                                moduleNumber = values[7].Trim();
+                                totalNoLic = values[8].Trim();
+                                numberOfLicUsed = values[9].Trim();
                             }
                             else
                             {
-                                str1 = values[0].Trim() + " " + values[1].Trim();
-                                str3 = values[2].Trim();
-                                str10 = values[3].Trim();
-                                str5 = values[4].Trim();
-                                str12 = values[5].Trim();
-                                str14 = values[6].Trim();
-                                st16 = values[7].Trim();
-                                strtime2 = values[8].Trim();
+                                dateTime = values[0].Trim() + " " + values[1].Trim();
+                                hostName = values[2].Trim();
+                                requestType = values[3].Trim();
+                                userName = values[4].Trim();
+                                processNumber = values[5].Trim();
+                                moduleNumber = values[6].Trim();
+                                totalNoLic = values[7].Trim();
+                                numberOfLicUsed = values[8].Trim();
                             }
                            
                         
                             // Only the first hit per feature is kept, so older lines never
                             // overwrite the newest count. A non-numeric count makes
                             // Convert.ToInt32 throw, and the exception reaches the caller.
-                            if(!DictFeatReadInfo.ContainsKey(str14))
+                            if(!DictFeatReadInfo.ContainsKey(moduleNumber))
                             {
                                 clsFeatureInfo objFeatInfo = new clsFeatureInfo();
                                 objFeatInfo.RowNumber = i;
-                                objFeatInfo.NoOfLicUsed = Convert.ToInt32(strtime2);
-                                objFeatInfo.RowValue = str8;
-                                DictFeatReadInfo.Add(str14,objFeatInfo);
+                                objFeatInfo.NoOfLicUsed = Convert.ToInt32(numberOfLicUsed);
+                                objFeatInfo.RowValue = entryLine;
+                                DictFeatReadInfo.Add(moduleNumber,objFeatInfo);
                             }
                         }
 
-                        // Hashtable enumeration order is unspecified, so dt2 rows may be grouped
+                        // Hashtable enumeration order is unspecified, so heldTable rows may be grouped
                         // by feature in any order between runs.
-                        foreach (DictionaryEntry dfe  in DictFeatReadInfo)
+                        foreach (DictionaryEntry featureEntry  in DictFeatReadInfo)
                         {
                             //for each feature name
-                            clsFeatureInfo objFeatInfo=(clsFeatureInfo)dfe.Value;
+                            clsFeatureInfo objFeatInfo=(clsFeatureInfo)featureEntry.Value;
                             // For each feature, the walk goes backward from its newest line and
                             // collects checkout lines until it has as many as the recorded license
                             // count. Those rows are the licenses the feature still holds.
                             i = objFeatInfo.RowNumber;
-                            int KOUnit = 0;
+                            int heldCount = 0;
                             for (; i >= 0; i--)
                             {
-                                str1 = string.Empty;
-                                str3 = string.Empty;
-                                str5 = string.Empty;
-                                str8 = string.Empty;
-                                str10 = string.Empty;
-                                str12 = string.Empty;
-                                str14 = string.Empty;
-                                st16 = string.Empty;
-                                strtime2 = string.Empty;
-                                str8 = Temparray[i].ToString();
-                                str8 = RemoveExtraSpace(str8);
-                                string[] values = str8.Split(' ');
+                                dateTime = string.Empty;
+                                hostName = string.Empty;
+                                userName = string.Empty;
+                                entryLine = string.Empty;
+                                requestType = string.Empty;
+                                processNumber = string.Empty;
+                                moduleNumber = string.Empty;
+                                totalNoLic = string.Empty;
+                                numberOfLicUsed = string.Empty;
+                                entryLine = logLines[i].ToString();
+                                entryLine = RemoveExtraSpace(entryLine);
+                                string[] values = entryLine.Split(' ');
                                 if (values.Length < 9)
                                 {
                                     if (i == 0)
@@ -332,134 +332,134 @@ namespace LicmanDLL
                                         break;
                                     }
                                     i = i - 1;
-                                    str8 = Temparray[i].ToString() + ' ' + str8;
-                                    str8 = RemoveExtraSpace(str8);
-                                    values = str8.Split(' ');
+                                    entryLine = logLines[i].ToString() + ' ' + entryLine;
+                                    entryLine = RemoveExtraSpace(entryLine);
+                                    values = entryLine.Split(' ');
                                 }
 
                                 if (values[0].Trim().Substring(2, 1) == "/")
                                 {
-                                    str1 = values[0].Trim().Substring(6, 2) + "." + values[0].Trim().Substring(3, 2) + "." + values[0].Trim().Substring(0, 2) + " " + values[1].Trim();
-                                    str3 = values[3].Trim();
-                                    str10 = values[4].Trim();
-                                    str5 = values[5].Trim();
-                                    str12 = values[6].Trim();
-                                    str14 = values[7].Trim();
-                                    st16 = values[8].Trim();
-                                    strtime2 = values[9].Trim();
+                                    dateTime = values[0].Trim().Substring(6, 2) + "." + values[0].Trim().Substring(3, 2) + "." + values[0].Trim().Substring(0, 2) + " " + values[1].Trim();
+                                    hostName = values[3].Trim();
+                                    requestType = values[4].Trim();
+                                    userName = values[5].Trim();
+                                    processNumber = values[6].Trim();
+                                    moduleNumber = values[7].Trim();
+                                    totalNoLic = values[8].Trim();
+                                    numberOfLicUsed = values[9].Trim();
                                 }
                                 else
                                 {
-                                    str1 = values[0].Trim() + " " + values[1].Trim();
-                                    str3 = values[2].Trim();
-                                    str10 = values[3].Trim();
-                                    str5 = values[4].Trim();
-                                    str12 = values[5].Trim();
-                                    str14 = values[6].Trim();
-                                    st16 = values[7].Trim();
-                                    strtime2 = values[8].Trim();
+                                    dateTime = values[0].Trim() + " " + values[1].Trim();
+                                    hostName = values[2].Trim();
+                                    requestType = values[3].Trim();
+                                    userName = values[4].Trim();
+                                    processNumber = values[5].Trim();
+                                    moduleNumber = values[6].Trim();
+                                    totalNoLic = values[7].Trim();
+                                    numberOfLicUsed = values[8].Trim();
                                 }
 
                                 
-                                if (str14.Trim().Equals(dfe.Key.ToString()))
+                                if (moduleNumber.Trim().Equals(featureEntry.Key.ToString()))
                                 {
-                                    if (str10.Trim().Equals("1"))
+                                    if (requestType.Trim().Equals("1"))
                                     {
-                                        // startRowVal holds the indexes of checkout lines already
+                                        // pairedCheckoutRows holds the indexes of checkout lines already
                                         // paired with a later return. Those checkouts are no
                                         // longer held, so they are not counted.
-                                        if (!startRowVal.ContainsKey(i))
+                                        if (!pairedCheckoutRows.ContainsKey(i))
                                         {
                                             // This check comes before the row is added, so a
                                             // feature whose current count is zero contributes no
                                             // rows at all.
-                                            if (KOUnit.Equals(objFeatInfo.NoOfLicUsed))
+                                            if (heldCount.Equals(objFeatInfo.NoOfLicUsed))
                                             {
                                                 break;
                                             }
-                                            DataRow row = dt2.NewRow();
-                                            row[0] = str1;
-                                            row[1] = str3;
-                                            row[2] = str10;
-                                            row[3] = str5;
-                                            row[4] = str12;
-                                            row[5] = str14;
-                                            row[6] = st16;
-                                            row[7] = strtime2;
-                                            dt2.Rows.Add(row);
-                                            KOUnit = KOUnit + 1;
+                                            DataRow row = heldTable.NewRow();
+                                            row[0] = dateTime;
+                                            row[1] = hostName;
+                                            row[2] = requestType;
+                                            row[3] = userName;
+                                            row[4] = processNumber;
+                                            row[5] = moduleNumber;
+                                            row[6] = totalNoLic;
+                                            row[7] = numberOfLicUsed;
+                                            heldTable.Rows.Add(row);
+                                            heldCount = heldCount + 1;
                                             // The walk stops once the count is reached. Older
                                             // checkouts beyond that number are left out even if
                                             // they were never paired with a return.
-                                            if (KOUnit.Equals(objFeatInfo.NoOfLicUsed))
+                                            if (heldCount.Equals(objFeatInfo.NoOfLicUsed))
                                             {
                                                 break;
                                             }
 
                                         }
                                     }
-                                    else if (str10.Trim().Equals("0"))
+                                    else if (requestType.Trim().Equals("0"))
                                     {
                                         //decending order
                                         for (int j = i-1; j >= 0; j--)
                                         {
-                                            str1 = string.Empty;
-                                            str2 = string.Empty;
-                                            str4 = string.Empty;
-                                            str6 = string.Empty;
-                                            str7 = string.Empty;
-                                            str9 = string.Empty;
-                                            str11 = string.Empty;
-                                            str13 = string.Empty;
-                                            str15 = string.Empty;
-                                            str6 = Temparray[j].ToString();
-                                            str6 = RemoveExtraSpace(str6);
-                                            string[] values1 = str6.Split(' ');
+                                            dateTime = string.Empty;
+                                            otherDateTime = string.Empty;
+                                            otherHostName = string.Empty;
+                                            otherLine = string.Empty;
+                                            otherRequestType = string.Empty;
+                                            otherUserName = string.Empty;
+                                            otherProcessNumber = string.Empty;
+                                            otherModuleNumber = string.Empty;
+                                            otherTotalNoLic = string.Empty;
+                                            otherLine = logLines[j].ToString();
+                                            otherLine = RemoveExtraSpace(otherLine);
+                                            string[] otherValues = otherLine.Split(' ');
                                             // Same wrapped-record rule as above: the previous line
                                             // is the head, so it is prepended and j steps past it.
-                                            if (values1.Length<9)
+                                            if (otherValues.Length<9)
                                             {
                                                 if (j == 0)
                                                 {
                                                     break;
                                                 }
                                                 j = j - 1;
-                                                str6 = Temparray[j].ToString() + ' ' + str6;
-                                                str6 = RemoveExtraSpace(str6);
-                                                values1 = str6.Split(' ');
+                                                otherLine = logLines[j].ToString() + ' ' + otherLine;
+                                                otherLine = RemoveExtraSpace(otherLine);
+                                                otherValues = otherLine.Split(' ');
                                             }
-                                            if (values1[0].Trim().Substring(2, 1) == "/")
+                                            if (otherValues[0].Trim().Substring(2, 1) == "/")
                                             {
-                                                str2 = values1[0].Trim().Substring(6, 2) + "." + values1[0].Trim().Substring(3, 2) + "." + values1[0].Trim().Substring(0, 2) + " " + values1[1].Trim();
-                                                str4 = values1[3].Trim();
-                                                str7 = values1[4].Trim();
-                                                str9 = values1[5].Trim();
-                                                str11 = values1[6].Trim();
-                                                str13 = values1[7].Trim();
-                                                str15 = values1[8].Trim();
-                                                strtime1 = values1[9].Trim();
+                                                otherDateTime = otherValues[0].Trim().Substring(6, 2) + "." + otherValues[0].Trim().Substring(3, 2) + "." + otherValues[0].Trim().Substring(0, 2) + " " + otherValues[1].Trim();
+                                                otherHostName = otherValues[3].Trim();
+                                                otherRequestType = otherValues[4].Trim();
+                                                otherUserName = otherValues[5].Trim();
+                                                otherProcessNumber = otherValues[6].Trim();
+                                                otherModuleNumber = otherValues[7].Trim();
+                                                otherTotalNoLic = otherValues[8].Trim();
+                                                otherNumberOfLicUsed = otherValues[9].Trim();
                                             }
                                             else
                                             {
-                                                str2 = values1[0].Trim() + " " + values1[1].Trim();
-                                                str4 = values1[2].Trim();
-                                                str7 = values1[3].Trim();
-                                                str9 = values1[4].Trim();
-                                                str11 = values1[5].Trim();
-                                                str13 = values1[6].Trim();
-                                                str15 = values1[7].Trim();
-                                                strtime1 = values1[8].Trim();
+                                                otherDateTime = otherValues[0].Trim() + " " + otherValues[1].Trim();
+                                                otherHostName = otherValues[2].Trim();
+                                                otherRequestType = otherValues[3].Trim();
+                                                otherUserName = otherValues[4].Trim();
+                                                otherProcessNumber = otherValues[5].Trim();
+                                                otherModuleNumber = otherValues[6].Trim();
+                                                otherTotalNoLic = otherValues[7].Trim();
+                                                otherNumberOfLicUsed = otherValues[8].Trim();
                                             }
-                                            if (str4.Equals(str3) && str9.Equals(str5) && str11.Equals(str12) && str13.Equals(str14) && str7.Equals("1"))
+                                            if (otherHostName.Equals(hostName) && otherUserName.Equals(userName) && otherProcessNumber.Equals(processNumber) && otherModuleNumber.Equals(moduleNumber) && otherRequestType.Equals("1"))
                                             {
                                                 try
                                                 {
-                                                    // startRowVal is shared across all features, and its
+                                                    // pairedCheckoutRows is shared across all features, and its
                                                     // key is the line index. A second return that
                                                     // matches an already closed checkout makes Add
                                                     // throw, and the catch just ends the search for that
                                                     // return.
-                                                    startRowVal.Add(j, str6);
+                                                    pairedCheckoutRows.Add(j, otherLine);
                                                     break;
                                                 }
                                                 catch
@@ -474,34 +474,34 @@ namespace LicmanDLL
                             }
                         }
                     }
-                    // dt4 records the marker for the next call. LastRowId is the count of
-                    // non-empty lines read, and LastRowString is the last of them. Temparray
+                    // markerTable records the marker for the next call. LastRowId is the count of
+                    // non-empty lines read, and LastRowString is the last of them. logLines
                     // cannot be empty here because of the check above.
-                    DataRow brow = dt4.NewRow();
-                    brow[0] = CompleteLog;
-                    brow[1] = Convert.ToInt64(Temparray.Count);
-                    brow[2] = Temparray[Temparray.Count - 1].ToString();
+                    DataRow markerRow = markerTable.NewRow();
+                    markerRow[0] = CompleteLog;
+                    markerRow[1] = Convert.ToInt64(logLines.Count);
+                    markerRow[2] = logLines[logLines.Count - 1].ToString();
                     
-                    dt4.Rows.Add(brow);
+                    markerTable.Rows.Add(markerRow);
                 }
                 // The four tables are always created, so all four are added. With a blank FilePath
                 // they are plain tables with no columns and no rows.
-                if (dt!=null)
+                if (entriesTable!=null)
                 {
-                    ds.Tables.Add(dt);
+                    ds.Tables.Add(entriesTable);
                 }
-                if (dt2!=null)
+                if (heldTable!=null)
                 {
-                    ds.Tables.Add(dt2);
+                    ds.Tables.Add(heldTable);
 
                 }
-                if (dt3!=null)
+                if (finishedTable!=null)
                 {
-                    ds.Tables.Add(dt3);
+                    ds.Tables.Add(finishedTable);
                 }
-                if (dt4!=null)
+                if (markerTable!=null)
                 {
-                    ds.Tables.Add(dt4);
+                    ds.Tables.Add(markerTable);
                 }
                 return ds;
             }
@@ -522,44 +522,44 @@ namespace LicmanDLL
         }
 
         /// <summary>
-        /// This layout is shared by dt, which holds every parsed entry, and dt2, which holds the
+        /// This layout is shared by entriesTable, which holds every parsed entry, and heldTable, which holds the
         /// licenses still held. All columns are strings, so dates and counts are kept exactly as
         /// text from the log.
         /// </summary>
         private DataTable GetDataTableForOutPut1()
         {
             DataTable dt = new DataTable();
-            DataColumn column1 = new DataColumn("CurrentDateTime");
-            column1.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column1);
+            DataColumn dateTimeColumn = new DataColumn("CurrentDateTime");
+            dateTimeColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(dateTimeColumn);
 
-            DataColumn column2 = new DataColumn("HostName");
-            column2.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column2);
+            DataColumn hostNameColumn = new DataColumn("HostName");
+            hostNameColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(hostNameColumn);
 
-            DataColumn column3 = new DataColumn("RequestType");
-            column3.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column3);
+            DataColumn requestTypeColumn = new DataColumn("RequestType");
+            requestTypeColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(requestTypeColumn);
 
-            DataColumn column4 = new DataColumn("UserName");
-            column4.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column4);
+            DataColumn userNameColumn = new DataColumn("UserName");
+            userNameColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(userNameColumn);
 
-            DataColumn column5 = new DataColumn("ProcessNumber");
-            column5.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column5);
+            DataColumn processNumberColumn = new DataColumn("ProcessNumber");
+            processNumberColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(processNumberColumn);
 
-            DataColumn column6 = new DataColumn("ModuleNumber");
-            column6.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column6);
+            DataColumn moduleNumberColumn = new DataColumn("ModuleNumber");
+            moduleNumberColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(moduleNumberColumn);
 
-            DataColumn column7 = new DataColumn("TotalNoLic");
-            column7.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column7);
+            DataColumn totalNoLicColumn = new DataColumn("TotalNoLic");
+            totalNoLicColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(totalNoLicColumn);
 
-            DataColumn column8 = new DataColumn("NumberOfLicUsed");
-            column8.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column8);
+            DataColumn numberOfLicUsedColumn = new DataColumn("NumberOfLicUsed");
+            numberOfLicUsedColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(numberOfLicUsedColumn);
 
             return dt;
         }
@@ -571,33 +571,33 @@ namespace LicmanDLL
         private DataTable GetDataTableForOutPut3()
         {
             DataTable dt = new DataTable();
-            DataColumn column1 = new DataColumn("StartTime");
-            column1.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column1);
+            DataColumn startTimeColumn = new DataColumn("StartTime");
+            startTimeColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(startTimeColumn);
 
-            DataColumn column2 = new DataColumn("EndTime");
-            column2.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column2);
+            DataColumn endTimeColumn = new DataColumn("EndTime");
+            endTimeColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(endTimeColumn);
 
-            DataColumn column3 = new DataColumn("HostName");
-            column3.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column3);
+            DataColumn hostNameColumn = new DataColumn("HostName");
+            hostNameColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(hostNameColumn);
 
-            DataColumn column4 = new DataColumn("UserName");
-            column4.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column4);
+            DataColumn userNameColumn = new DataColumn("UserName");
+            userNameColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(userNameColumn);
 
-            DataColumn column5 = new DataColumn("ProcessNumber");
-            column5.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column5);
+            DataColumn processNumberColumn = new DataColumn("ProcessNumber");
+            processNumberColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(processNumberColumn);
 
-            DataColumn column6 = new DataColumn("ModuleNumber");
-            column6.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column6);
+            DataColumn moduleNumberColumn = new DataColumn("ModuleNumber");
+            moduleNumberColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(moduleNumberColumn);
 
-            DataColumn column7 = new DataColumn("TotalNoLic");
-            column7.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column7);
+            DataColumn totalNoLicColumn = new DataColumn("TotalNoLic");
+            totalNoLicColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(totalNoLicColumn);
 
             return dt;
         }
@@ -610,17 +610,17 @@ namespace LicmanDLL
         private DataTable GetDataTableForOutPut4()
         {
             DataTable dt = new DataTable();
-            DataColumn column1 = new DataColumn("Changed");
-            column1.DataType = System.Type.GetType("System.Boolean");
-            dt.Columns.Add(column1);
+            DataColumn changedColumn = new DataColumn("Changed");
+            changedColumn.DataType = System.Type.GetType("System.Boolean");
+            dt.Columns.Add(changedColumn);
 
-            DataColumn column2 = new DataColumn("LastRowId");
-            column2.DataType = System.Type.GetType("System.Int64");
-            dt.Columns.Add(column2);
+            DataColumn lastRowIdColumn = new DataColumn("LastRowId");
+            lastRowIdColumn.DataType = System.Type.GetType("System.Int64");
+            dt.Columns.Add(lastRowIdColumn);
 
-            DataColumn column3 = new DataColumn("LastRowString");
-            column3.DataType = System.Type.GetType("System.String");
-            dt.Columns.Add(column3);
+            DataColumn lastRowStringColumn = new DataColumn("LastRowString");
+            lastRowStringColumn.DataType = System.Type.GetType("System.String");
+            dt.Columns.Add(lastRowStringColumn);
 
             return dt;
         }
@@ -631,37 +631,37 @@ namespace LicmanDLL
         /// positions. A line shorter than 33 characters makes Substring throw, and the line is then
         /// returned unchanged.
         /// </summary>
-        private string RemoveExtraSpace(string Value)
+        private string RemoveExtraSpace(string rawLine)
         {
             try
             {
-                string var=Value;
+                string line=rawLine;
                
                // If the fixed-width column at characters 17 to 32 is all blank, the character at
                // index 18 is replaced with "EMPTY". This keeps a token in that slot, so the fields
                // after it do not shift left once spaces are collapsed.
-               if (var.Substring(17,16).Trim(' ')=="")
+               if (line.Substring(17,16).Trim(' ')=="")
                {
-                   var = var.Substring(0, 18) + "EMPTY" + var.Substring(19);
+                   line = line.Substring(0, 18) + "EMPTY" + line.Substring(19);
                 }
                 // Control characters 1 and 2 are turned into spaces so that they act as separators
                 // rather than parts of a token.
-                var = var.Replace(Convert.ToChar(1), ' ').Replace(Convert.ToChar(2),' ').Trim(' ');
+                line = line.Replace(Convert.ToChar(1), ' ').Replace(Convert.ToChar(2),' ').Trim(' ');
                 
                // A single replace pass can leave double spaces, for example when three spaces
                // become two, so the loop repeats until no tab or double space remains after index
                // 0.
-               while (var.LastIndexOf("  ") > 0 || var.LastIndexOf("\t") > 0)
+               while (line.LastIndexOf("  ") > 0 || line.LastIndexOf("\t") > 0)
                {
-                    var = var.Replace("\t", " ");
-                    var = var.Replace("  ", " ");
+                    line = line.Replace("\t", " ");
+                    line = line.Replace("  ", " ");
                }
 
-                return var;
+                return line;
             }
             catch
             {
-                return Value;
+                return rawLine;
             }
         }
 
