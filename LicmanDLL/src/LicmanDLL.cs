@@ -55,7 +55,7 @@ namespace LicmanDLL
                         fileLine = sr.ReadLine();
                         if (fileLine != null && fileLine != string.Empty)
                         {
-                            logLines.Add(fileLine.ToString());
+                            logLines.Add(fileLine);
                         }
                     }
                     sr.Close();
