@@ -4,7 +4,7 @@ Imports Microsoft.VisualBasic.DateAndTime
 
 ''' <summary>
 ''' Parses an RLM report log into DataTables. All working tables are rebuilt on each
-''' GetFeatureUsageAndDetailedLogTable call; dtbOutput3new and dtbOutput4new are the copies that
+''' GetFeatureUsageAndDetailedLogTable call; dtbDetailedSorted and dtbLogSorted are the copies that
 ''' get returned, sorted by file position.
 ''' </summary>
 Public Class RlmRptLog
@@ -13,13 +13,13 @@ Public Class RlmRptLog
     Private debugTime As Double
     Private mElapsedTime As Double
     Public log As String
-    Private dtbOutput1 As DataTable
-    Private dtbOutput2 As DataTable
-    Private dtbOutput3 As DataTable
-    Private dtbOutput4 As DataTable
-    Private dtbOutput5 As DataTable
-    Private dtbOutput3new As DataTable
-    Private dtbOutput4new As DataTable
+    Private dtbEvents As DataTable
+    Private dtbProducts As DataTable
+    Private dtbDetailed As DataTable
+    Private dtbLog As DataTable
+    Private dtbDenials As DataTable
+    Private dtbDetailedSorted As DataTable
+    Private dtbLogSorted As DataTable
     Private strServer As String = ""
     Public Shared dtSystemDefault As Date = DateSerial(2001, 1, 1)
 
@@ -85,91 +85,91 @@ Try
         Dim SoftwareArray As Array
         Dim BroadJumped As Boolean = False
 
-        dtbOutput1 = New DataTable
-        dtbOutput2 = New DataTable
-        dtbOutput3 = New DataTable
-        dtbOutput4 = New DataTable
-        dtbOutput5 = New DataTable
-        dtbOutput3new = New DataTable
-        dtbOutput4new = New DataTable
+        dtbEvents = New DataTable
+        dtbProducts = New DataTable
+        dtbDetailed = New DataTable
+        dtbLog = New DataTable
+        dtbDenials = New DataTable
+        dtbDetailedSorted = New DataTable
+        dtbLogSorted = New DataTable
 
-        Dim dataRow1 As DataRow
-        Dim dataRowFrom1 As New System.Collections.Generic.List(Of DataRow)  'used for processing dtbOutput1
+        Dim drLine As DataRow
+        Dim startShutdownRows As New System.Collections.Generic.List(Of DataRow)  'used for processing dtbEvents
         Dim dsTemp As New DataSet
-        dtbOutput1.Columns.Add(New DataColumn("Server", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("State", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Why", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Product", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Version", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("PoolNr", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("User", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Host", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Isv_Def", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Count", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Cur_Use", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Cur_Resuse", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Handle", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Share_Handle", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Process_Id", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Project", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Original_Product", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Original_Version", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("Last_Attempt", System.Type.GetType("System.String")))
-        dtbOutput1.Columns.Add(New DataColumn("DateAndTime", System.Type.GetType("System.DateTime")))
+        dtbEvents.Columns.Add(New DataColumn("Server", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("State", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Why", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Product", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Version", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("PoolNr", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("User", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Host", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Isv_Def", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Count", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Cur_Use", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Cur_Resuse", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Handle", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Share_Handle", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Process_Id", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Project", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Original_Product", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Original_Version", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Last_Attempt", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("DateAndTime", System.Type.GetType("System.DateTime")))
 
-        dtbOutput2.Columns.Add(New DataColumn("Server", System.Type.GetType("System.String")))
-        dtbOutput2.Columns.Add(New DataColumn("Name", System.Type.GetType("System.String")))
-        dtbOutput2.Columns.Add(New DataColumn("Version", System.Type.GetType("System.String")))
-        dtbOutput2.Columns.Add(New DataColumn("PoolNr", System.Type.GetType("System.String")))
-        dtbOutput2.Columns.Add(New DataColumn("Count", System.Type.GetType("System.String")))
-        dtbOutput2.Columns.Add(New DataColumn("NrReservations", System.Type.GetType("System.String")))
-        dtbOutput2.Columns.Add(New DataColumn("Soft_Limit", System.Type.GetType("System.String")))
-        dtbOutput2.Columns.Add(New DataColumn("HostId", System.Type.GetType("System.String")))
-        dtbOutput2.Columns.Add(New DataColumn("Contract", System.Type.GetType("System.String")))
-        dtbOutput2.Columns.Add(New DataColumn("Customer", System.Type.GetType("System.String")))
-        dtbOutput2.Columns.Add(New DataColumn("Issuer", System.Type.GetType("System.String")))
-        dtbOutput2.Columns.Add(New DataColumn("Line_Item", System.Type.GetType("System.String")))
-        dtbOutput2.Columns.Add(New DataColumn("DateAndTime", System.Type.GetType("System.DateTime")))
+        dtbProducts.Columns.Add(New DataColumn("Server", System.Type.GetType("System.String")))
+        dtbProducts.Columns.Add(New DataColumn("Name", System.Type.GetType("System.String")))
+        dtbProducts.Columns.Add(New DataColumn("Version", System.Type.GetType("System.String")))
+        dtbProducts.Columns.Add(New DataColumn("PoolNr", System.Type.GetType("System.String")))
+        dtbProducts.Columns.Add(New DataColumn("Count", System.Type.GetType("System.String")))
+        dtbProducts.Columns.Add(New DataColumn("NrReservations", System.Type.GetType("System.String")))
+        dtbProducts.Columns.Add(New DataColumn("Soft_Limit", System.Type.GetType("System.String")))
+        dtbProducts.Columns.Add(New DataColumn("HostId", System.Type.GetType("System.String")))
+        dtbProducts.Columns.Add(New DataColumn("Contract", System.Type.GetType("System.String")))
+        dtbProducts.Columns.Add(New DataColumn("Customer", System.Type.GetType("System.String")))
+        dtbProducts.Columns.Add(New DataColumn("Issuer", System.Type.GetType("System.String")))
+        dtbProducts.Columns.Add(New DataColumn("Line_Item", System.Type.GetType("System.String")))
+        dtbProducts.Columns.Add(New DataColumn("DateAndTime", System.Type.GetType("System.DateTime")))
 
-        dtbOutput3.Columns.Add(New DataColumn("Server", System.Type.GetType("System.String")))
-        dtbOutput3.Columns.Add(New DataColumn("Product", System.Type.GetType("System.String")))
-        dtbOutput3.Columns.Add(New DataColumn("Version", System.Type.GetType("System.String")))
-        dtbOutput3.Columns.Add(New DataColumn("User", System.Type.GetType("System.String")))
-        dtbOutput3.Columns.Add(New DataColumn("Host", System.Type.GetType("System.String")))
-        dtbOutput3.Columns.Add(New DataColumn("Handle", System.Type.GetType("System.String")))
-        dtbOutput3.Columns.Add(New DataColumn("Project", System.Type.GetType("System.String")))
-        dtbOutput3.Columns.Add(New DataColumn("DateAndTimeOut", System.Type.GetType("System.DateTime")))
-        dtbOutput3.Columns.Add(New DataColumn("DateAndTimeIn", System.Type.GetType("System.DateTime")))
-        dtbOutput3.Columns.Add(New DataColumn("Licenses", System.Type.GetType("System.String")))
+        dtbDetailed.Columns.Add(New DataColumn("Server", System.Type.GetType("System.String")))
+        dtbDetailed.Columns.Add(New DataColumn("Product", System.Type.GetType("System.String")))
+        dtbDetailed.Columns.Add(New DataColumn("Version", System.Type.GetType("System.String")))
+        dtbDetailed.Columns.Add(New DataColumn("User", System.Type.GetType("System.String")))
+        dtbDetailed.Columns.Add(New DataColumn("Host", System.Type.GetType("System.String")))
+        dtbDetailed.Columns.Add(New DataColumn("Handle", System.Type.GetType("System.String")))
+        dtbDetailed.Columns.Add(New DataColumn("Project", System.Type.GetType("System.String")))
+        dtbDetailed.Columns.Add(New DataColumn("DateAndTimeOut", System.Type.GetType("System.DateTime")))
+        dtbDetailed.Columns.Add(New DataColumn("DateAndTimeIn", System.Type.GetType("System.DateTime")))
+        dtbDetailed.Columns.Add(New DataColumn("Licenses", System.Type.GetType("System.String")))
 
-        dtbOutput4.Columns.Add(New DataColumn("Server", System.Type.GetType("System.String")))
-        dtbOutput4.Columns.Add(New DataColumn("Product", System.Type.GetType("System.String")))
-        dtbOutput4.Columns.Add(New DataColumn("Version", System.Type.GetType("System.String")))
-        dtbOutput4.Columns.Add(New DataColumn("Count", System.Type.GetType("System.String")))
-        dtbOutput4.Columns.Add(New DataColumn("Cur_Use", System.Type.GetType("System.String")))
-        dtbOutput4.Columns.Add(New DataColumn("Cur_Resuse", System.Type.GetType("System.String")))
-        dtbOutput4.Columns.Add(New DataColumn("DateAndTime", System.Type.GetType("System.DateTime")))
+        dtbLog.Columns.Add(New DataColumn("Server", System.Type.GetType("System.String")))
+        dtbLog.Columns.Add(New DataColumn("Product", System.Type.GetType("System.String")))
+        dtbLog.Columns.Add(New DataColumn("Version", System.Type.GetType("System.String")))
+        dtbLog.Columns.Add(New DataColumn("Count", System.Type.GetType("System.String")))
+        dtbLog.Columns.Add(New DataColumn("Cur_Use", System.Type.GetType("System.String")))
+        dtbLog.Columns.Add(New DataColumn("Cur_Resuse", System.Type.GetType("System.String")))
+        dtbLog.Columns.Add(New DataColumn("DateAndTime", System.Type.GetType("System.DateTime")))
 
-        dtbOutput5.Columns.Add(New DataColumn("Product", System.Type.GetType("System.String")))
-        dtbOutput5.Columns.Add(New DataColumn("Version", System.Type.GetType("System.String")))
-        dtbOutput5.Columns.Add(New DataColumn("User", System.Type.GetType("System.String")))
-        dtbOutput5.Columns.Add(New DataColumn("Host", System.Type.GetType("System.String")))
-        dtbOutput5.Columns.Add(New DataColumn("Count", System.Type.GetType("System.String")))
-        dtbOutput5.Columns.Add(New DataColumn("DateAndTime", System.Type.GetType("System.DateTime")))
+        dtbDenials.Columns.Add(New DataColumn("Product", System.Type.GetType("System.String")))
+        dtbDenials.Columns.Add(New DataColumn("Version", System.Type.GetType("System.String")))
+        dtbDenials.Columns.Add(New DataColumn("User", System.Type.GetType("System.String")))
+        dtbDenials.Columns.Add(New DataColumn("Host", System.Type.GetType("System.String")))
+        dtbDenials.Columns.Add(New DataColumn("Count", System.Type.GetType("System.String")))
+        dtbDenials.Columns.Add(New DataColumn("DateAndTime", System.Type.GetType("System.DateTime")))
 
-        dtbOutput1.Columns.Add(New DataColumn("Index", System.Type.GetType("System.Int64")))
-        dtbOutput3.Columns.Add(New DataColumn("Index", System.Type.GetType("System.Int64")))
-        dtbOutput4.Columns.Add(New DataColumn("Index", System.Type.GetType("System.Int64")))
+        dtbEvents.Columns.Add(New DataColumn("Index", System.Type.GetType("System.Int64")))
+        dtbDetailed.Columns.Add(New DataColumn("Index", System.Type.GetType("System.Int64")))
+        dtbLog.Columns.Add(New DataColumn("Index", System.Type.GetType("System.Int64")))
 
-        dtbOutput1.Columns.Add(New DataColumn("Roam_days", System.Type.GetType("System.Int64")))
-        dtbOutput1.Columns.Add(New DataColumn("Roam_handle", System.Type.GetType("System.String")))
+        dtbEvents.Columns.Add(New DataColumn("Roam_days", System.Type.GetType("System.Int64")))
+        dtbEvents.Columns.Add(New DataColumn("Roam_handle", System.Type.GetType("System.String")))
 
-        dtbOutput3.Columns.Add(New DataColumn("Roam_days", System.Type.GetType("System.Int64")))
+        dtbDetailed.Columns.Add(New DataColumn("Roam_days", System.Type.GetType("System.Int64")))
 
-        dtbOutput4.Columns.Add(New DataColumn("Cur_roam", System.Type.GetType("System.Int64")))
+        dtbLog.Columns.Add(New DataColumn("Cur_roam", System.Type.GetType("System.Int64")))
 
-        dtbOutput3new = dtbOutput3.Clone
-        dtbOutput4new = dtbOutput4.Clone
+        dtbDetailedSorted = dtbDetailed.Clone
+        dtbLogSorted = dtbLog.Clone
 
 
         orginalfileReader.BaseStream.Seek(0, SeekOrigin.Begin)
@@ -276,20 +276,20 @@ Try
                     iYear = iDate.Year.ToString
                     dtDateAndTime = iDate
 
-                    dataRow1 = dtbOutput1.NewRow
-                    dataRow1("Server") = strServer
-                    dataRow1("State") = "IN"
-                    dataRow1("Why") = "SHUTDOWN"
-                    dataRow1("DateAndTime") = dtDateAndTime
-                    ' Index is the row's position in dtbOutput1 at insertion, so it grows in file
+                    drLine = dtbEvents.NewRow
+                    drLine("Server") = strServer
+                    drLine("State") = "IN"
+                    drLine("Why") = "SHUTDOWN"
+                    drLine("DateAndTime") = dtDateAndTime
+                    ' Index is the row's position in dtbEvents at insertion, so it grows in file
                     ' order; it serves as the key in deletedIn and roamingInRows and as the sort
                     ' order of the returned tables.
-                    dataRow1("Index") = dtbOutput1.Rows.Count
-                    dtbOutput1.Rows.Add(dataRow1)
+                    drLine("Index") = dtbEvents.Rows.Count
+                    dtbEvents.Rows.Add(drLine)
                     ' START and SHUTDOWN rows are only needed to close checkouts in
-                    ' Gen_dtbOutput3; they are listed here so they can be dropped from dtbOutput1
+                    ' Gen_dtbDetailed; they are listed here so they can be dropped from dtbEvents
                     ' afterwards.
-                    dataRowFrom1.Add(dataRow1)
+                    startShutdownRows.Add(drLine)
 
                 ElseIf thisString.IndexOf("START") = 0 Then
 
@@ -304,14 +304,14 @@ Try
                     ' named by this START are closed there. On the first START dtDateAndTime is
                     ' still the default Date, so that row sorts before every checkout and closes
                     ' none.
-                    dataRow1 = dtbOutput1.NewRow
-                    dataRow1("Server") = strServer
-                    dataRow1("State") = "IN"
-                    dataRow1("Why") = "SHUTDOWN"
-                    dataRow1("DateAndTime") = dtDateAndTime
-                    dataRow1("Index") = dtbOutput1.Rows.Count
-                    dtbOutput1.Rows.Add(dataRow1)
-                    dataRowFrom1.Add(dataRow1)
+                    drLine = dtbEvents.NewRow
+                    drLine("Server") = strServer
+                    drLine("State") = "IN"
+                    drLine("Why") = "SHUTDOWN"
+                    drLine("DateAndTime") = dtDateAndTime
+                    drLine("Index") = dtbEvents.Rows.Count
+                    dtbEvents.Rows.Add(drLine)
+                    startShutdownRows.Add(drLine)
 
                 ElseIf thisString.IndexOf("REREAD") = 0 Then
                     iDateArray = splitter(thisString)
@@ -346,22 +346,22 @@ Try
                     Catch
                         strLine_Item2 = ""
                     End Try
-                    dataRow1 = dtbOutput2.NewRow
-                    dataRow1("Server") = strServer
-                    dataRow1("Name") = strName
-                    dataRow1("Version") = strVersion2
-                    dataRow1("PoolNr") = strPoolNr2
-                    dataRow1("Count") = strCount2
-                    dataRow1("NrReservations") = strNrReservations2
-                    dataRow1("Soft_Limit") = strSoft_Limit2
-                    dataRow1("HostId") = strHostId2
-                    dataRow1("Contract") = strContract2
-                    dataRow1("Customer") = strCustomer2
-                    dataRow1("Issuer") = strIssuer2
-                    dataRow1("Line_Item") = strLine_Item2
-                    dataRow1("DateAndTime") = iDate
+                    drLine = dtbProducts.NewRow
+                    drLine("Server") = strServer
+                    drLine("Name") = strName
+                    drLine("Version") = strVersion2
+                    drLine("PoolNr") = strPoolNr2
+                    drLine("Count") = strCount2
+                    drLine("NrReservations") = strNrReservations2
+                    drLine("Soft_Limit") = strSoft_Limit2
+                    drLine("HostId") = strHostId2
+                    drLine("Contract") = strContract2
+                    drLine("Customer") = strCustomer2
+                    drLine("Issuer") = strIssuer2
+                    drLine("Line_Item") = strLine_Item2
+                    drLine("DateAndTime") = iDate
 
-                    dtbOutput2.Rows.Add(dataRow1)
+                    dtbProducts.Rows.Add(drLine)
 
 
                 Else
@@ -370,7 +370,7 @@ Try
                         If thisString.IndexOf("OUT") = 0 OrElse thisString.IndexOf("IN") = 0 OrElse thisString.IndexOf("DENY") = 0 Then
 
                             ProductArray = splitter(thisString)
-                            dataRow1 = dtbOutput1.NewRow
+                            drLine = dtbEvents.NewRow
 
                             Dim roam_days As Integer = 0
                             Dim roam_handle As String = ("0")
@@ -410,7 +410,7 @@ Try
                                                     ' roam_days 0 and roam_handle "0". The handle goes
                                                     ' through CInt, so it is always a numeric string,
                                                     ' which CBool in the Log loop and the "0" comparison
-                                                    ' in Gen_dtbOutput3 rely on.
+                                                    ' in Gen_dtbDetailed rely on.
                                                     roam_handle = CStr(CInt(Val(ProductArray(21))))
                                                 Catch ex As Exception
 
@@ -519,57 +519,57 @@ Try
 
 
                                         End Select
-                                        Dim dataRow5 As DataRow
+                                        Dim drDenial As DataRow
 
-                                        dataRow5 = dtbOutput5.NewRow
-                                        dataRow5("Product") = strProduct
-                                        dataRow5("Version") = strVersion
-                                        dataRow5("User") = strUser
-                                        dataRow5("Host") = strHost
-                                        dataRow5("Count") = strCount
-                                        dataRow5("DateAndTime") = dtDateAndTime
-                                        dtbOutput5.Rows.Add(dataRow5)
+                                        drDenial = dtbDenials.NewRow
+                                        drDenial("Product") = strProduct
+                                        drDenial("Version") = strVersion
+                                        drDenial("User") = strUser
+                                        drDenial("Host") = strHost
+                                        drDenial("Count") = strCount
+                                        drDenial("DateAndTime") = dtDateAndTime
+                                        dtbDenials.Rows.Add(drDenial)
 
                                     Else
-                                        dataRow1 = Nothing
+                                        drLine = Nothing
                                     End If
 
                                 ' Reached when the first word only begins with OUT, IN or DENY,
                                 ' such as OUTX; no row is added for such a line.
                                 Case Else
-                                    dataRow1 = Nothing
+                                    drLine = Nothing
                             End Select
 
 
-                            If dataRow1 Is Nothing = False Then
+                            If drLine Is Nothing = False Then
 
-                                dataRow1("Server") = strServer
-                                dataRow1("State") = strState
-                                dataRow1("Why") = strWhy
-                                dataRow1("Product") = strProduct
-                                dataRow1("Version") = strVersion
-                                dataRow1("PoolNr") = strPoolNr
-                                dataRow1("User") = strUser
-                                dataRow1("Host") = strHost
-                                dataRow1("Isv_Def") = strIsv_def
-                                dataRow1("Count") = strCount
-                                dataRow1("Cur_Use") = strCur_Use
-                                dataRow1("Cur_Resuse") = strCur_Resuse
-                                dataRow1("Handle") = strHandle
-                                dataRow1("Share_Handle") = strShare_handle
-                                dataRow1("Process_Id") = strProcess_Id
-                                dataRow1("Project") = strProject
-                                dataRow1("Original_Product") = strOriginal_Product
-                                dataRow1("Original_Version") = strOriginal_Version
-                                dataRow1("Last_Attempt") = strLast_Attempt
-                                dataRow1("DateAndTime") = dtDateAndTime
+                                drLine("Server") = strServer
+                                drLine("State") = strState
+                                drLine("Why") = strWhy
+                                drLine("Product") = strProduct
+                                drLine("Version") = strVersion
+                                drLine("PoolNr") = strPoolNr
+                                drLine("User") = strUser
+                                drLine("Host") = strHost
+                                drLine("Isv_Def") = strIsv_def
+                                drLine("Count") = strCount
+                                drLine("Cur_Use") = strCur_Use
+                                drLine("Cur_Resuse") = strCur_Resuse
+                                drLine("Handle") = strHandle
+                                drLine("Share_Handle") = strShare_handle
+                                drLine("Process_Id") = strProcess_Id
+                                drLine("Project") = strProject
+                                drLine("Original_Product") = strOriginal_Product
+                                drLine("Original_Version") = strOriginal_Version
+                                drLine("Last_Attempt") = strLast_Attempt
+                                drLine("DateAndTime") = dtDateAndTime
 
-                                dataRow1("Index") = dtbOutput1.Rows.Count
-                                dataRow1("Roam_days") = roam_days
-                                dataRow1("Roam_handle") = roam_handle
+                                drLine("Index") = dtbEvents.Rows.Count
+                                drLine("Roam_days") = roam_days
+                                drLine("Roam_handle") = roam_handle
 
 
-                                dtbOutput1.Rows.Add(dataRow1)
+                                dtbEvents.Rows.Add(drLine)
                             End If
 
                             Continue While
@@ -620,18 +620,18 @@ Try
 
         ' START and SHUTDOWN rows count here, so a file with only a START line passes; this check
         ' runs after the resume position was saved.
-        If dtbOutput1.Rows.Count = 0 And dtbOutput2.Rows.Count = 0 Then
+        If dtbEvents.Rows.Count = 0 And dtbProducts.Rows.Count = 0 Then
             Throw New ApplicationException("The 'RLM Report Log' is empty")
         End If
 
         DebugLog(Now & " Debug log (ProcessRLM) RlmRptLog reading finished 3")
 
 
-        ' Both lists must be sorted by time, because Gen_dtbOutput3 scans InRows forward only,
+        ' Both lists must be sorted by time, because Gen_dtbDetailed scans InRows forward only,
         ' starting where the previous checkout's search began.
-        Dim InRows() As DataRow = dtbOutput1.Select("State = 'IN'", "DateAndTime ASC")
-        Dim OutRows() As DataRow = dtbOutput1.Select("State = 'OUT'", "DateAndTime ASC")
-        Dim ProductRows() As DataRow = dtbOutput2.Select("", "DateAndTime ASC")
+        Dim InRows() As DataRow = dtbEvents.Select("State = 'IN'", "DateAndTime ASC")
+        Dim OutRows() As DataRow = dtbEvents.Select("State = 'OUT'", "DateAndTime ASC")
+        Dim ProductRows() As DataRow = dtbProducts.Select("", "DateAndTime ASC")
 
         Dim roamingInRows As New Collection
 
@@ -639,7 +639,7 @@ Try
         ' Without OUT rows no Detailed rows are built and no roaming returns are generated; IN
         ' rows then appear only in the Log.
         If OutRows.Count <> 0 Then
-            Gen_dtbOutput3(dtbOutput3, OutRows, InRows, roamingInRows)
+            Gen_dtbDetailed(dtbDetailed, OutRows, InRows, roamingInRows)
         End If
 
         DebugLog(Now & " Debug log (ProcessRLM) RlmRptLog reading finished 4")
@@ -647,13 +647,13 @@ Try
 
         Dim oRowIn As DataRow
         Dim NewRow As DataRow
-        ' InRows now also holds the IN rows Gen_dtbOutput3 generated for roaming periods that
+        ' InRows now also holds the IN rows Gen_dtbDetailed generated for roaming periods that
         ' ended inside the log.
         For Each oRowIn In InRows
             ' SHUTDOWN rows close checkouts but are not usage events, so they get no Log row.
             If Not oRowIn("Why") = "SHUTDOWN" Then
 
-                NewRow = AddTo_dtbOutput4(oRowIn, ProductRows)
+                NewRow = AddTo_dtbLog(oRowIn, ProductRows)
                 NewRow("Cur_roam") = 0
 
                 ' -1 marks an IN that ends a roaming period: a real IN is found by its Index key,
@@ -667,7 +667,7 @@ Try
         For Each oRowIn In OutRows
             ' Rows with a nonzero roam handle get neither a Log row nor a Detailed row.
             If CBool(oRowIn("Roam_handle")) = False Then
-                NewRow = AddTo_dtbOutput4(oRowIn, ProductRows)
+                NewRow = AddTo_dtbLog(oRowIn, ProductRows)
                 NewRow("Cur_roam") = 0
                 ' Roaming checkouts count +1 here and their returns -1 above; Gen_Cur_roam turns
                 ' these into running totals.
@@ -677,33 +677,33 @@ Try
             End If
         Next
 
-        Gen_Cur_roam(dtbOutput4)
+        Gen_Cur_roam(dtbLog)
 
 
         ' InRows now holds Detailed rows and OutRows Log rows, both ordered by Index, that is by
         ' file position; generated returns carry the Index given to them in Gen_Cur_roam.
-        InRows = dtbOutput3.Select("", "Index")
-        OutRows = dtbOutput4.Select("", "Index")
+        InRows = dtbDetailed.Select("", "Index")
+        OutRows = dtbLog.Select("", "Index")
 
         For Each row As DataRow In InRows
-            dtbOutput3new.ImportRow(row)
+            dtbDetailedSorted.ImportRow(row)
         Next
 
         For Each row As DataRow In OutRows
-            dtbOutput4new.ImportRow(row)
+            dtbLogSorted.ImportRow(row)
         Next
 
-        For Each dtrRow As DataRow In dataRowFrom1
-            dtbOutput1.Rows.Remove(dtrRow)
+        For Each dtrRow As DataRow In startShutdownRows
+            dtbEvents.Rows.Remove(dtrRow)
         Next
-        dtbOutput1.Columns.Remove("Index")
+        dtbEvents.Columns.Remove("Index")
         ' Index was only needed for keys and ordering and is not part of the returned tables.
-        dtbOutput3new.Columns.Remove("Index")
-        dtbOutput4new.Columns.Remove("Index")
+        dtbDetailedSorted.Columns.Remove("Index")
+        dtbLogSorted.Columns.Remove("Index")
 
-        dsTemp.Tables.Add(dtbOutput3new)
-        dsTemp.Tables.Add(dtbOutput4new)
-        dsTemp.Tables.Add(dtbOutput5)
+        dsTemp.Tables.Add(dtbDetailedSorted)
+        dsTemp.Tables.Add(dtbLogSorted)
+        dsTemp.Tables.Add(dtbDenials)
 
         ' This order, Detailed, Log, Denials, follows from the Add calls above.
         dsTemp.Tables(0).TableName = "Detailed"
@@ -763,7 +763,7 @@ End Try
     ''' returns for roaming periods are appended to it; roamingInRows collects the IN rows that end
     ''' roaming periods.
     ''' </summary>
-    Private Sub Gen_dtbOutput3(ByVal dtbOutput3 As DataTable, ByRef OutRows() As DataRow, ByRef InRows() As DataRow, ByVal roamingInRows As Collection)
+    Private Sub Gen_dtbDetailed(ByVal dtbDetailed As DataTable, ByRef OutRows() As DataRow, ByRef InRows() As DataRow, ByVal roamingInRows As Collection)
         Dim OutRow, InRow As DataRow
         Dim NewRow As DataRow
         ' InCount is taken before any generated rows are appended, so the scan covers only INs
@@ -780,8 +780,8 @@ End Try
             ' Only checkouts with roam handle "0" get a Detailed row.
             If Not OutRow("Roam_handle") <> "0" Then
 
-                NewRow = dtbOutput3.NewRow
-                AddDataTo_drwOutput3(NewRow, OutRow)
+                NewRow = dtbDetailed.NewRow
+                AddDataTo_drwDetailed(NewRow, OutRow)
                 NewRow("DateAndTimeOut") = OutRow("DateAndTime")
                 NewRow("Roam_days") = OutRow("Roam_days")
                 If NewRow("Roam_days") <> 0 Then roamingNewRows.Add(NewRow)
@@ -832,7 +832,7 @@ End Try
                         End If
                     End If
                 Next
-                dtbOutput3.Rows.Add(NewRow)
+                dtbDetailed.Rows.Add(NewRow)
             End If
         Next
         ' INs that closed nothing, for example returns of checkouts made before the resume row,
@@ -841,10 +841,10 @@ End Try
 
             If Not InRow("Why") = "SHUTDOWN" Then
                 If deletedIn.Contains(CStr(InRow("Index".ToString))) = False Then
-                    NewRow = dtbOutput3.NewRow
-                    AddDataTo_drwOutput3(NewRow, InRow)
+                    NewRow = dtbDetailed.NewRow
+                    AddDataTo_drwDetailed(NewRow, InRow)
                     NewRow("DateAndTimeIn") = InRow("DateAndTime")
-                    dtbOutput3.Rows.Add(NewRow)
+                    dtbDetailed.Rows.Add(NewRow)
                 End If
             End If
         Next
@@ -885,10 +885,10 @@ End Try
                 ' Only periods that end within the log get a generated IN; later ones keep the
                 ' computed DateAndTimeIn but produce no Log row.
                 If tempDateAndTime2 <= tempDateAndTime3 Then
-                    ' The row takes its columns from dtbOutput1 but is never added to it. Cur_Use
+                    ' The row takes its columns from dtbEvents but is never added to it. Cur_Use
                     ' "0" is replaced in Gen_Cur_roam by the previous running count minus one, or
                     ' by -1 when no roaming row of that key came before.
-                    NewRow = dtbOutput1.NewRow
+                    NewRow = dtbEvents.NewRow
                     NewRow("Server") = OutRow("Server")
                     NewRow("State") = ("IN")
                     NewRow("Why") = ("")
@@ -918,9 +918,9 @@ End Try
     ''' the running roaming count per server, product and version; rows with 0 stay 0. Two roaming
     ''' OUTs followed by one return give 1, 2, 1.
     ''' </summary>
-    Private Sub Gen_Cur_roam(ByVal dtbOutput4 As DataTable)
+    Private Sub Gen_Cur_roam(ByVal dtbLog As DataTable)
         Dim actRow As DataRow
-        Dim selArray() As DataRow = dtbOutput4.Select("", "DateAndTime ASC")
+        Dim selArray() As DataRow = dtbLog.Select("", "DateAndTime ASC")
         Dim lastIndex As Integer
         Dim checkIndex As Integer
         Dim selRow As DataRow
@@ -980,24 +980,24 @@ End Try
     ''' <summary>
     ''' Reports a row under Original_Product and Original_Version when those are set and non-empty.
     ''' </summary>
-    Private Sub AddDataTo_drwOutput3(ByVal drwOutput3 As DataRow, ByVal Row As DataRow)
-        drwOutput3("Server") = Row("Server")
+    Private Sub AddDataTo_drwDetailed(ByVal drwDetailed As DataRow, ByVal Row As DataRow)
+        drwDetailed("Server") = Row("Server")
         If (IsDBNull(Row("Original_Product")) OrElse Row("Original_Product") = "") Then
-            drwOutput3("Product") = Row("Product")
+            drwDetailed("Product") = Row("Product")
         Else
-            drwOutput3("Product") = Row("Original_Product")
+            drwDetailed("Product") = Row("Original_Product")
         End If
         If (IsDBNull(Row("Original_Version")) OrElse Row("Original_Version") = "") Then
-            drwOutput3("Version") = Row("Version")
+            drwDetailed("Version") = Row("Version")
         Else
-            drwOutput3("Version") = Row("Original_Version")
+            drwDetailed("Version") = Row("Original_Version")
         End If
-        drwOutput3("User") = Row("User")
-        drwOutput3("Host") = Row("Host")
-        drwOutput3("Handle") = Row("Handle")
-        drwOutput3("Project") = Row("Project")
-        drwOutput3("Index") = Row("Index")
-        drwOutput3("Licenses") = Row("Count")
+        drwDetailed("User") = Row("User")
+        drwDetailed("Host") = Row("Host")
+        drwDetailed("Handle") = Row("Handle")
+        drwDetailed("Project") = Row("Project")
+        drwDetailed("Index") = Row("Index")
+        drwDetailed("Licenses") = Row("Count")
     End Sub
 
 
@@ -1005,42 +1005,42 @@ End Try
     ''' Adds a Log row; Count comes from the last PRODUCT row with the same name dated at or before
     ''' the event, or "" if there is none.
     ''' </summary>
-    Private Function AddTo_dtbOutput4(ByVal Row As DataRow, ByVal productRows As DataRow()) As DataRow
-        Dim drOut4 As DataRow
+    Private Function AddTo_dtbLog(ByVal Row As DataRow, ByVal productRows As DataRow()) As DataRow
+        Dim drLog As DataRow
         Dim drProd As DataRow = Nothing
-        drOut4 = dtbOutput4.NewRow
-        drOut4("Server") = Row("Server")
+        drLog = dtbLog.NewRow
+        drLog("Server") = Row("Server")
         If (IsDBNull(Row("Original_Product")) OrElse Row("Original_Product") = "") Then
-            drOut4("Product") = Row("Product")
+            drLog("Product") = Row("Product")
         Else
-            drOut4("Product") = Row("Original_Product")
+            drLog("Product") = Row("Original_Product")
         End If
         If (IsDBNull(Row("Original_Version")) OrElse Row("Original_Version") = "") Then
-            drOut4("Version") = Row("Version")
+            drLog("Version") = Row("Version")
         Else
-            drOut4("Version") = Row("Original_Version")
+            drLog("Version") = Row("Original_Version")
         End If
         ' productRows is sorted by time, so the loop stops at the first definition after the event
         ' and keeps the last matching one before it.
         For Each prRw As DataRow In productRows
             If prRw("DateAndTime") > Row("DateAndTime") Then
                 Exit For
-            ElseIf prRw("Name") = drOut4("Product") Then
+            ElseIf prRw("Name") = drLog("Product") Then
                 drProd = prRw
             End If
 
         Next
         If drProd Is Nothing = False Then
-            drOut4("Count") = drProd("Count")
+            drLog("Count") = drProd("Count")
         Else
-            drOut4("Count") = ""
+            drLog("Count") = ""
         End If
-        drOut4("Cur_Use") = Row("Cur_Use")
-        drOut4("Cur_Resuse") = Row("Cur_Resuse")
-        drOut4("DateAndTime") = Row("DateAndTime")
-        drOut4("Index") = Row("Index")
-        dtbOutput4.Rows.Add(drOut4)
-        Return drOut4
+        drLog("Cur_Use") = Row("Cur_Use")
+        drLog("Cur_Resuse") = Row("Cur_Resuse")
+        drLog("DateAndTime") = Row("DateAndTime")
+        drLog("Index") = Row("Index")
+        dtbLog.Rows.Add(drLog)
+        Return drLog
     End Function
 
     ''' <summary>
