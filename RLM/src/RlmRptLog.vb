@@ -282,7 +282,7 @@ Try
                     drLine("Why") = "SHUTDOWN"
                     drLine("DateAndTime") = dtDateAndTime
                     ' Index is the row's position in dtbEvents at insertion, so it grows in file
-                    ' order; it serves as the key in deletedIn and roamingInRows and as the sort
+                    ' order; it serves as the key in usedInRows and roamingInRows and as the sort
                     ' order of the returned tables.
                     drLine("Index") = dtbEvents.Rows.Count
                     dtbEvents.Rows.Add(drLine)
@@ -771,10 +771,10 @@ End Try
         Dim InCount As Long = InRows.Length - 1
         Dim i As Long = 0
         Dim j As Long
-        Dim tempDateAndTime As Date
-        Dim tempDateAndTime2 As Date
+        Dim dtOut As Date
+        Dim dtIn As Date
         Dim found As Boolean
-        Dim deletedIn As New Collection
+        Dim usedInRows As New Collection
         Dim roamingNewRows As New Collection
         For Each OutRow In OutRows
             ' Only checkouts with roam handle "0" get a Detailed row.
@@ -812,13 +812,13 @@ End Try
                             End If
                         Else
                             ' Each IN closes at most one checkout, because once used its Index
-                            ' goes into deletedIn. The first unused IN with the same product,
+                            ' goes into usedInRows. The first unused IN with the same product,
                             ' version, user, host and handle wins; if none matches, DateAndTimeIn
                             ' stays empty.
-                            If deletedIn.Contains(CStr(InRow("Index".ToString))) = False Then
+                            If usedInRows.Contains(CStr(InRow("Index".ToString))) = False Then
                                 If InRow("Product") = NewRow("Product") AndAlso InRow("Version") = NewRow("Version") AndAlso InRow("User") = NewRow("User") AndAlso InRow("Host") = NewRow("Host") AndAlso InRow("Handle") = NewRow("Handle") Then
                                     NewRow("DateAndTimeIn") = InRow("DateAndTime")
-                                    deletedIn.Add(InRow, InRow("Index").ToString)
+                                    usedInRows.Add(InRow, InRow("Index").ToString)
                                     If NewRow("Roam_days") <> 0 Then
                                         ' Keyed by Index so the Log loop in GetFeatureUsageAndDetailedLogTable can
                                         ' mark this IN with Cur_roam -1.
@@ -840,7 +840,7 @@ End Try
         For Each InRow In InRows
 
             If Not InRow("Why") = "SHUTDOWN" Then
-                If deletedIn.Contains(CStr(InRow("Index".ToString))) = False Then
+                If usedInRows.Contains(CStr(InRow("Index".ToString))) = False Then
                     NewRow = dtbDetailed.NewRow
                     AddDataTo_drwDetailed(NewRow, InRow)
                     NewRow("DateAndTimeIn") = InRow("DateAndTime")
@@ -852,39 +852,39 @@ End Try
 
         ' The latest event time in the log, the later of the last OUT and the last IN, taken
         ' before any generated returns are appended. Last throws on an empty array.
-        tempDateAndTime = OutRows.Last.Item("DateAndTime")
-        tempDateAndTime2 = InRows.Last.Item("DateAndTime")
+        dtOut = OutRows.Last.Item("DateAndTime")
+        dtIn = InRows.Last.Item("DateAndTime")
 
-        Dim tempDateAndTime3 As Date
-        tempDateAndTime3 = IIf(tempDateAndTime2 > tempDateAndTime, tempDateAndTime2, tempDateAndTime)
+        Dim dtLastEvent As Date
+        dtLastEvent = IIf(dtIn > dtOut, dtIn, dtOut)
 
         For Each OutRow In roamingNewRows
-            tempDateAndTime = OutRow("DateAndTimeOut")
+            dtOut = OutRow("DateAndTimeOut")
             Try
                 ' DateAndTimeIn is DBNull when no IN matched; the cast then throws, and a checkout
                 ' dated after dtSystemDefault takes the Else branch.
-                tempDateAndTime2 = OutRow("DateAndTimeIn")
+                dtIn = OutRow("DateAndTimeIn")
             Catch ex As Exception
-                tempDateAndTime2 = dtSystemDefault
+                dtIn = dtSystemDefault
             End Try
 
-            If tempDateAndTime2 > tempDateAndTime Then
+            If dtIn > dtOut Then
                 ' Roam days count started days: out at 10:00 and in 1 day 23 hours later gives
                 ' Days 1, so 2.
-                OutRow("Roam_days") = tempDateAndTime2.Subtract(tempDateAndTime).Days + 1
+                OutRow("Roam_days") = dtIn.Subtract(dtOut).Days + 1
             Else
                 ' Without a return, the period ends at the midnight after out time plus roam days:
                 ' out at 14:30 with 3 roam days ends at 24:00 three days later. An out time of
                 ' exactly 00:00 gets a full extra 24 hours.
-                tempDateAndTime2 = tempDateAndTime.AddDays(OutRow("Roam_days"))
-                Dim tempTimeSpan As New TimeSpan(24, 0, 0)
-                tempTimeSpan = tempTimeSpan - tempDateAndTime2.TimeOfDay
-                tempDateAndTime2 = tempDateAndTime2.Add(tempTimeSpan)
-                OutRow("DateAndTimeIn") = tempDateAndTime2
+                dtIn = dtOut.AddDays(OutRow("Roam_days"))
+                Dim untilMidnight As New TimeSpan(24, 0, 0)
+                untilMidnight = untilMidnight - dtIn.TimeOfDay
+                dtIn = dtIn.Add(untilMidnight)
+                OutRow("DateAndTimeIn") = dtIn
 
                 ' Only periods that end within the log get a generated IN; later ones keep the
                 ' computed DateAndTimeIn but produce no Log row.
-                If tempDateAndTime2 <= tempDateAndTime3 Then
+                If dtIn <= dtLastEvent Then
                     ' The row takes its columns from dtbEvents but is never added to it. Cur_Use
                     ' "0" is replaced in Gen_Cur_roam by the previous running count minus one, or
                     ' by -1 when no roaming row of that key came before.
@@ -922,15 +922,15 @@ End Try
         Dim actRow As DataRow
         Dim selArray() As DataRow = dtbLog.Select("", "DateAndTime ASC")
         Dim lastIndex As Integer
-        Dim checkIndex As Integer
-        Dim selRow As DataRow
-        Dim roamingNewRows As New Collection
-        Dim secondeRowDeleted_indx As New Collection
+        Dim roamTotal As Integer
+        Dim prevRoamingRow As DataRow
+        Dim lastRoamingRows As New Collection
+        Dim roamTotals As New Collection
         For Each actRow In selArray
             If Not IsDBNull(actRow("Cur_roam")) Then
                 If actRow("Cur_roam") <> 0 Then
-                    Dim porduct_version As String
-                    porduct_version = actRow("Server") + " " + actRow("Product") + " " + actRow("Version")
+                    Dim serverProductVersion As String
+                    serverProductVersion = actRow("Server") + " " + actRow("Product") + " " + actRow("Version")
                     ' A generated return takes the Index of the row just before it in time, so the
                     ' sort by Index places it right after that row.
                     If actRow("Index") = -1 Then
@@ -938,38 +938,38 @@ End Try
                         Try
                             ' The Collection indexer throws on a missing key, which is taken to
                             ' mean there is no earlier roaming row for this key.
-                            selRow = roamingNewRows(porduct_version)
+                            prevRoamingRow = lastRoamingRows(serverProductVersion)
                         Catch ex As Exception
-                            selRow = Nothing
+                            prevRoamingRow = Nothing
                         End Try
-                        If selRow Is Nothing Then
+                        If prevRoamingRow Is Nothing Then
                             actRow("Cur_use") = actRow("Cur_roam").ToString
                         Else
                             ' The generated row has no use counts of its own, so they follow from
                             ' the last roaming row of the same key.
-                            actRow("Cur_use") = (Val(selRow("Cur_use")) + actRow("Cur_roam")).ToString
-                            actRow("Cur_resuse") = selRow("Cur_resuse").ToString
+                            actRow("Cur_use") = (Val(prevRoamingRow("Cur_use")) + actRow("Cur_roam")).ToString
+                            actRow("Cur_resuse") = prevRoamingRow("Cur_resuse").ToString
 
                         End If
                     End If
                     ' Remove throws when the key is absent; the Add in Finally runs either way, so
                     ' the map always holds the latest row per key.
                     Try
-                        roamingNewRows.Remove(porduct_version)
+                        lastRoamingRows.Remove(serverProductVersion)
                     Catch ex As Exception
                     Finally
-                        roamingNewRows.Add(actRow, porduct_version)
+                        lastRoamingRows.Add(actRow, serverProductVersion)
                     End Try
-                    ' secondeRowDeleted_indx holds the running total per key, which is added to
+                    ' roamTotals holds the running total per key, which is added to
                     ' this row's +1 or -1.
-                    If secondeRowDeleted_indx.Contains(porduct_version) Then
-                        checkIndex = secondeRowDeleted_indx(porduct_version)
-                        secondeRowDeleted_indx.Remove(porduct_version)
+                    If roamTotals.Contains(serverProductVersion) Then
+                        roamTotal = roamTotals(serverProductVersion)
+                        roamTotals.Remove(serverProductVersion)
                     Else
-                        checkIndex = 0
+                        roamTotal = 0
                     End If
-                    actRow("Cur_roam") += CInt(checkIndex)
-                    secondeRowDeleted_indx.Add(actRow("Cur_roam"), porduct_version)
+                    actRow("Cur_roam") += CInt(roamTotal)
+                    roamTotals.Add(actRow("Cur_roam"), serverProductVersion)
                 End If
             End If
             lastIndex = actRow("Index")
