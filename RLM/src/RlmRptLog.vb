@@ -36,13 +36,13 @@ Public Class RlmRptLog
         ' FileShare.ReadWrite lets the log be opened while another process still has it open for
         ' writing.
         Dim inputstream As New FileStream(strFullpath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-        Dim orginalfileReader As New StreamReader(inputstream)
+        Dim fileReader As New StreamReader(inputstream)
         Dim intCurrentRow As Integer = 0
 
 Try
 
         Dim thisString As String = ""
-        Dim thisVerStr As String = Nothing
+        Dim thisRawString As String = Nothing
         Dim strState As String = ""
         Dim strWhy As String = ""
         Dim strProduct As String = ""
@@ -63,27 +63,27 @@ Try
         Dim strLast_Attempt As String = ""
         strServer = ""
         Dim strName As String = ""
-        Dim strVersion2 As String = ""
-        Dim strPoolNr2 As String = ""
-        Dim strCount2 As String = ""
-        Dim strNrReservations2 As String = ""
-        Dim strSoft_Limit2 As String = ""
-        Dim strHostId2 As String = ""
-        Dim strContract2 As String = ""
-        Dim strCustomer2 As String = ""
-        Dim strIssuer2 As String = ""
-        Dim strLine_Item2 As String = ""
+        Dim strProdVersion As String = ""
+        Dim strProdPoolNr As String = ""
+        Dim strProdCount As String = ""
+        Dim strProdNrReservations As String = ""
+        Dim strProdSoft_Limit As String = ""
+        Dim strProdHostId As String = ""
+        Dim strProdContract As String = ""
+        Dim strProdCustomer As String = ""
+        Dim strProdIssuer As String = ""
+        Dim strProdLine_Item As String = ""
 
         Dim intFormat As Integer = 0
         Dim DblVersion As Double = 0
         Dim dtDateAndTime As Date = Nothing
-        Dim iDate As Date = Nothing
-        Dim iYear As String = ""
+        Dim dtLastDate As Date = Nothing
+        Dim strYear As String = ""
         Dim TempArray As Array
-        Dim iDateArray As Array
-        Dim ProductArray As Array
+        Dim RereadArray As Array
+        Dim CheckoutArray As Array
         Dim SoftwareArray As Array
-        Dim BroadJumped As Boolean = False
+        Dim bFormatRejected As Boolean = False
 
         dtbEvents = New DataTable
         dtbProducts = New DataTable
@@ -172,7 +172,7 @@ Try
         dtbLogSorted = dtbLog.Clone
 
 
-        orginalfileReader.BaseStream.Seek(0, SeekOrigin.Begin)
+        fileReader.BaseStream.Seek(0, SeekOrigin.Begin)
 
         Dim bFirstRowFound As Boolean = False
         Dim bProceed As Boolean = True
@@ -191,13 +191,13 @@ Try
         DebugLog(Now & " Debug log (ProcessRLM) RlmRptLog bRLMCompleteLog:" & bRLMCompleteLog)
         DebugLog(Now & " Debug log (ProcessRLM) RlmRptLog bProceed:" & bProceed)
 
-        While orginalfileReader.Peek > -1
+        While fileReader.Peek > -1
             intCurrentRow = intCurrentRow + 1
 
-            thisVerStr = New String(orginalfileReader.ReadLine.ToCharArray)
-            Dim tempLength As Integer = (thisVerStr).Length
+            thisRawString = New String(fileReader.ReadLine.ToCharArray)
+            Dim lineLength As Integer = (thisRawString).Length
 
-            thisString = thisVerStr
+            thisString = thisRawString
             If intCurrentRow < 100 Then DebugLog(thisString)
 
 
@@ -212,7 +212,7 @@ Try
 
 
 
-            If tempLength > 0 Then
+            If lineLength > 0 Then
 
                 If bFirstRowFound = False Then
 
@@ -238,8 +238,8 @@ Try
             bProceedLogArea = bProceed AndAlso (bRLMCompleteLog Or RLMLastRowID < intCurrentRow)
 
 
-            If tempLength > 0 Then
-                Dim ThisChar As Char = thisVerStr.Chars(0)
+            If lineLength > 0 Then
+                Dim ThisChar As Char = thisRawString.Chars(0)
 
                 ' The field positions used below depend on single separators, because splitter
                 ' yields an empty field for every extra space. A pair of spaces only at index 0
@@ -261,10 +261,10 @@ Try
                     ' only for the comparison with 2.
                     DblVersion = CDbl(thisString.Substring(thisString.IndexOf("version") + 7, 4).Trim)
                     ' Any other format, or a version below 2, skips all further parsing; the
-                    ' DataSet then holds only the Error table added at AbortBroadJump.
+                    ' DataSet then holds only the Error table added at FormatRejected.
                     If Not ((intFormat = 0 OrElse intFormat = 1 OrElse intFormat = 2) AndAlso DblVersion >= 2) Then
-                        BroadJumped = True
-                        GoTo AbortBroadJump
+                        bFormatRejected = True
+                        GoTo FormatRejected
                     End If
 
 
@@ -272,9 +272,9 @@ Try
                     TempArray = splitter(thisString)
                     ' SHUTDOWN lines carry month/day and time without a year, so the year comes
                     ' from the last START or timestamp line.
-                    iDate = CDate(TempArray(3).ToString & "/" & iYear & " " & TempArray(4).ToString)
-                    iYear = iDate.Year.ToString
-                    dtDateAndTime = iDate
+                    dtLastDate = CDate(TempArray(3).ToString & "/" & strYear & " " & TempArray(4).ToString)
+                    strYear = dtLastDate.Year.ToString
+                    dtDateAndTime = dtLastDate
 
                     drLine = dtbEvents.NewRow
                     drLine("Server") = strServer
@@ -297,8 +297,8 @@ Try
                     strServer = TempArray(1).ToString
                     ' START lines carry a full date, which sets the year for the undated lines
                     ' that follow.
-                    iDate = CDate(TempArray(2).ToString & " " & TempArray(3).ToString)
-                    iYear = iDate.Year.ToString
+                    dtLastDate = CDate(TempArray(2).ToString & " " & TempArray(3).ToString)
+                    strYear = dtLastDate.Year.ToString
                     ' The START also records a SHUTDOWN row, dated with dtDateAndTime, the last
                     ' event time seen before the restart, so checkouts left open on the server
                     ' named by this START are closed there. On the first START dtDateAndTime is
@@ -314,52 +314,52 @@ Try
                     startShutdownRows.Add(drLine)
 
                 ElseIf thisString.IndexOf("REREAD") = 0 Then
-                    iDateArray = splitter(thisString)
-                    ' REREAD only moves iDate, which dates the PRODUCT rows that follow and format
+                    RereadArray = splitter(thisString)
+                    ' REREAD only moves dtLastDate, which dates the PRODUCT rows that follow and format
                     ' 1 checkout times; the year is left as it is.
-                    iDate = CDate(iDateArray(3).ToString & "/" & iYear & " " & iDateArray(4).ToString)
+                    dtLastDate = CDate(RereadArray(3).ToString & "/" & strYear & " " & RereadArray(4).ToString)
 
                 ElseIf thisString.IndexOf("PRODUCT") = 0 Then
                     SoftwareArray = splitter(thisString)
                     strName = SoftwareArray(1).ToString
-                    strVersion2 = SoftwareArray(2).ToString
-                    strPoolNr2 = SoftwareArray(3).ToString
-                    strCount2 = SoftwareArray(4).ToString
-                    strNrReservations2 = SoftwareArray(5).ToString
-                    strSoft_Limit2 = SoftwareArray(6).ToString
-                    strHostId2 = SoftwareArray(7).ToString
-                    strContract2 = SoftwareArray(8).ToString
+                    strProdVersion = SoftwareArray(2).ToString
+                    strProdPoolNr = SoftwareArray(3).ToString
+                    strProdCount = SoftwareArray(4).ToString
+                    strProdNrReservations = SoftwareArray(5).ToString
+                    strProdSoft_Limit = SoftwareArray(6).ToString
+                    strProdHostId = SoftwareArray(7).ToString
+                    strProdContract = SoftwareArray(8).ToString
                     ' Fields 9 to 11 are optional; fields 1 to 8 are not, and a shorter PRODUCT
                     ' line ends the run in the Error table.
                     Try
-                        strCustomer2 = SoftwareArray(9).ToString
+                        strProdCustomer = SoftwareArray(9).ToString
                     Catch
-                        strCustomer2 = ""
+                        strProdCustomer = ""
                     End Try
                     Try
-                        strIssuer2 = SoftwareArray(10).ToString
+                        strProdIssuer = SoftwareArray(10).ToString
                     Catch
-                        strIssuer2 = ""
+                        strProdIssuer = ""
                     End Try
                     Try
-                        strLine_Item2 = SoftwareArray(11).ToString
+                        strProdLine_Item = SoftwareArray(11).ToString
                     Catch
-                        strLine_Item2 = ""
+                        strProdLine_Item = ""
                     End Try
                     drLine = dtbProducts.NewRow
                     drLine("Server") = strServer
                     drLine("Name") = strName
-                    drLine("Version") = strVersion2
-                    drLine("PoolNr") = strPoolNr2
-                    drLine("Count") = strCount2
-                    drLine("NrReservations") = strNrReservations2
-                    drLine("Soft_Limit") = strSoft_Limit2
-                    drLine("HostId") = strHostId2
-                    drLine("Contract") = strContract2
-                    drLine("Customer") = strCustomer2
-                    drLine("Issuer") = strIssuer2
-                    drLine("Line_Item") = strLine_Item2
-                    drLine("DateAndTime") = iDate
+                    drLine("Version") = strProdVersion
+                    drLine("PoolNr") = strProdPoolNr
+                    drLine("Count") = strProdCount
+                    drLine("NrReservations") = strProdNrReservations
+                    drLine("Soft_Limit") = strProdSoft_Limit
+                    drLine("HostId") = strProdHostId
+                    drLine("Contract") = strProdContract
+                    drLine("Customer") = strProdCustomer
+                    drLine("Issuer") = strProdIssuer
+                    drLine("Line_Item") = strProdLine_Item
+                    drLine("DateAndTime") = dtLastDate
 
                     dtbProducts.Rows.Add(drLine)
 
@@ -369,68 +369,68 @@ Try
 
                         If thisString.IndexOf("OUT") = 0 OrElse thisString.IndexOf("IN") = 0 OrElse thisString.IndexOf("DENY") = 0 Then
 
-                            ProductArray = splitter(thisString)
+                            CheckoutArray = splitter(thisString)
                             drLine = dtbEvents.NewRow
 
                             Dim roam_days As Integer = 0
                             Dim roam_handle As String = ("0")
 
 
-                            Select Case ProductArray(0)
+                            Select Case CheckoutArray(0)
                                 Case "OUT"
                                     Select Case intFormat
 
                                         Case 0, 2
-                                            strState = ProductArray(0).ToString                         'case0/2
+                                            strState = CheckoutArray(0).ToString                        'case0/2
                                             strWhy = Nothing                                            's
-                                            strProduct = ProductArray(1).ToString                       'p
-                                            strVersion = ProductArray(2).ToString                       'v
-                                            strPoolNr = ProductArray(3).ToString                        'pn
-                                            strUser = ProductArray(4).ToString                          'u
-                                            strHost = ProductArray(5).ToString                          'h
-                                            strIsv_def = ProductArray(6).ToString                       'none
-                                            strCount = ProductArray(7).ToString                         'cnt
-                                            strCur_Use = ProductArray(8).ToString                       'cu
-                                            strCur_Resuse = ProductArray(9).ToString                    'cur
-                                            strHandle = ProductArray(10).ToString                       'ha
-                                            strShare_handle = ProductArray(11).ToString                 'sh
-                                            strProcess_Id = ProductArray(12).ToString                   'pi
-                                            strProject = ProductArray(13).ToString                      'prj
-                                            strOriginal_Product = ProductArray(14).ToString             'none
-                                            strOriginal_Version = ProductArray(15).ToString             'none
+                                            strProduct = CheckoutArray(1).ToString                      'p
+                                            strVersion = CheckoutArray(2).ToString                      'v
+                                            strPoolNr = CheckoutArray(3).ToString                       'pn
+                                            strUser = CheckoutArray(4).ToString                         'u
+                                            strHost = CheckoutArray(5).ToString                         'h
+                                            strIsv_def = CheckoutArray(6).ToString                      'none
+                                            strCount = CheckoutArray(7).ToString                        'cnt
+                                            strCur_Use = CheckoutArray(8).ToString                      'cu
+                                            strCur_Resuse = CheckoutArray(9).ToString                   'cur
+                                            strHandle = CheckoutArray(10).ToString                      'ha
+                                            strShare_handle = CheckoutArray(11).ToString                'sh
+                                            strProcess_Id = CheckoutArray(12).ToString                  'pi
+                                            strProject = CheckoutArray(13).ToString                     'prj
+                                            strOriginal_Product = CheckoutArray(14).ToString            'none
+                                            strOriginal_Version = CheckoutArray(15).ToString            'none
                                             strLast_Attempt = Nothing                                   'none
-                                            ' With iYear "yyyy" and a field "mm/dd", the text
+                                            ' With strYear "yyyy" and a field "mm/dd", the text
                                             ' parsed is "yyyy-mm-dd" followed by the time field;
                                             ' the year is never on the line itself.
-                                            dtDateAndTime = Convert.ToDateTime(iYear & "-" & ProductArray(16).ToString.Replace("/", "-") & " " & ProductArray(17).ToString)
+                                            dtDateAndTime = Convert.ToDateTime(strYear & "-" & CheckoutArray(16).ToString.Replace("/", "-") & " " & CheckoutArray(17).ToString)
                                             If intFormat = 2 Then
                                                 Try
-                                                    roam_days = Val(ProductArray(20))
+                                                    roam_days = Val(CheckoutArray(20))
                                                     ' A format 2 line without fields 20 and 21 keeps
                                                     ' roam_days 0 and roam_handle "0". The handle goes
                                                     ' through CInt, so it is always a numeric string,
                                                     ' which CBool in the Log loop and the "0" comparison
                                                     ' in Gen_dtbDetailed rely on.
-                                                    roam_handle = CStr(CInt(Val(ProductArray(21))))
+                                                    roam_handle = CStr(CInt(Val(CheckoutArray(21))))
                                                 Catch ex As Exception
 
                                                 End Try
                                             End If
 
                                         Case 1
-                                            strState = ProductArray(0).ToString                         'case1
+                                            strState = CheckoutArray(0).ToString                        'case1
                                             strWhy = Nothing                                            's
-                                            strProduct = ProductArray(1).ToString                       'p
-                                            strVersion = ProductArray(2).ToString                       'v
+                                            strProduct = CheckoutArray(1).ToString                      'p
+                                            strVersion = CheckoutArray(2).ToString                      'v
                                             strPoolNr = Nothing                                         'pn
-                                            strUser = ProductArray(3).ToString                          'u
-                                            strHost = ProductArray(4).ToString                          'h
-                                            strIsv_def = ProductArray(5).ToString                       'none
-                                            strCount = ProductArray(6).ToString                         'cnt
+                                            strUser = CheckoutArray(3).ToString                         'u
+                                            strHost = CheckoutArray(4).ToString                         'h
+                                            strIsv_def = CheckoutArray(5).ToString                      'none
+                                            strCount = CheckoutArray(6).ToString                        'cnt
                                             strCur_Use = Nothing                                        'cu
                                             strCur_Resuse = Nothing                                     'cur
-                                            strHandle = ProductArray(7).ToString                        'ha
-                                            strShare_handle = ProductArray(8).ToString                  'sh
+                                            strHandle = CheckoutArray(7).ToString                       'ha
+                                            strShare_handle = CheckoutArray(8).ToString                 'sh
                                             strProcess_Id = Nothing                                     'pi
                                             strProject = Nothing                                        'prj
                                             strOriginal_Product = Nothing                               'none
@@ -439,7 +439,7 @@ Try
                                             ' Format 1 times carry hours and minutes only; the
                                             ' date is that of the last START, REREAD or timestamp
                                             ' line, and ":00" supplies the seconds.
-                                            dtDateAndTime = Convert.ToDateTime(iDate.Date & " " & ProductArray(9).ToString & ":00")
+                                            dtDateAndTime = Convert.ToDateTime(dtLastDate.Date & " " & CheckoutArray(9).ToString & ":00")
                                     End Select
 
 
@@ -447,65 +447,65 @@ Try
                                     Select Case intFormat
 
                                         Case 0, 2
-                                            strState = ProductArray(0).ToString                         'case0
-                                            strWhy = ProductArray(1).ToString                           's
-                                            strProduct = ProductArray(2).ToString                       'p
-                                            strVersion = ProductArray(3).ToString                       'v
+                                            strState = CheckoutArray(0).ToString                        'case0
+                                            strWhy = CheckoutArray(1).ToString                          's
+                                            strProduct = CheckoutArray(2).ToString                      'p
+                                            strVersion = CheckoutArray(3).ToString                      'v
                                             strPoolNr = Nothing                                         'pn
-                                            strUser = ProductArray(4).ToString                          'u
-                                            strHost = ProductArray(5).ToString                          'h
-                                            strIsv_def = ProductArray(6).ToString                       'none
-                                            strCount = ProductArray(7).ToString                         'cnt
-                                            strCur_Use = ProductArray(8).ToString                       'cu
-                                            strCur_Resuse = ProductArray(9).ToString                    'cur
-                                            strHandle = ProductArray(10).ToString                       'ha
+                                            strUser = CheckoutArray(4).ToString                         'u
+                                            strHost = CheckoutArray(5).ToString                         'h
+                                            strIsv_def = CheckoutArray(6).ToString                      'none
+                                            strCount = CheckoutArray(7).ToString                        'cnt
+                                            strCur_Use = CheckoutArray(8).ToString                      'cu
+                                            strCur_Resuse = CheckoutArray(9).ToString                   'cur
+                                            strHandle = CheckoutArray(10).ToString                      'ha
                                             strShare_handle = Nothing                                   'sh
                                             strProcess_Id = Nothing                                     'pi
                                             strProject = Nothing                                        'prj
                                             strOriginal_Product = Nothing                               'none
                                             strOriginal_Version = Nothing                               'none
                                             strLast_Attempt = Nothing                                   'none
-                                            dtDateAndTime = Convert.ToDateTime(iYear & "-" & ProductArray(11).ToString.Replace("/", "-") & " " & ProductArray(12).ToString)
+                                            dtDateAndTime = Convert.ToDateTime(strYear & "-" & CheckoutArray(11).ToString.Replace("/", "-") & " " & CheckoutArray(12).ToString)
 
                                         Case 1
-                                            strState = ProductArray(0).ToString                         'case1
-                                            strWhy = ProductArray(1).ToString                           's
+                                            strState = CheckoutArray(0).ToString                        'case1
+                                            strWhy = CheckoutArray(1).ToString                          's
                                             strProduct = Nothing                                        'p
                                             strVersion = Nothing                                        'v
                                             strPoolNr = Nothing                                         'pn
                                             strUser = Nothing                                           'u
                                             strHost = Nothing                                           'h
                                             strIsv_def = Nothing                                        'none
-                                            strCount = ProductArray(2).ToString                         'cnt
+                                            strCount = CheckoutArray(2).ToString                        'cnt
                                             strCur_Use = Nothing                                        'cu
                                             strCur_Resuse = Nothing                                     'cur
-                                            strHandle = ProductArray(3).ToString                        'ha
+                                            strHandle = CheckoutArray(3).ToString                       'ha
                                             strShare_handle = Nothing                                   'sh
                                             strProcess_Id = Nothing                                     'pi
                                             strProject = Nothing                                        'prj
                                             strOriginal_Product = Nothing                               'none
                                             strOriginal_Version = Nothing                               'none
                                             strLast_Attempt = Nothing                                   'none
-                                            dtDateAndTime = Convert.ToDateTime(iDate.Date & " " & ProductArray(4).ToString & ":00")
+                                            dtDateAndTime = Convert.ToDateTime(dtLastDate.Date & " " & CheckoutArray(4).ToString & ":00")
                                     End Select
 
 
                                 Case "DENY"
                                     ' A denial whose field 8 is "0" gets neither a Denials row nor a row of
                                     ' its own.
-                                    If ProductArray(8).ToString = "0" = False Then
+                                    If CheckoutArray(8).ToString = "0" = False Then
                                         Select Case intFormat
 
                                             Case 0, 1, 2
-                                                strState = ProductArray(0).ToString                         'case 1
-                                                strWhy = ProductArray(7).ToString                           's
-                                                strProduct = ProductArray(1).ToString                       'p
-                                                strVersion = ProductArray(2).ToString                       'v
+                                                strState = CheckoutArray(0).ToString                        'case 1
+                                                strWhy = CheckoutArray(7).ToString                          's
+                                                strProduct = CheckoutArray(1).ToString                      'p
+                                                strVersion = CheckoutArray(2).ToString                      'v
                                                 strPoolNr = Nothing                                         'pn
-                                                strUser = ProductArray(3).ToString                          'u
-                                                strHost = ProductArray(4).ToString                          'h
-                                                strIsv_def = ProductArray(5).ToString                       'none
-                                                strCount = ProductArray(6).ToString                         'cnt
+                                                strUser = CheckoutArray(3).ToString                         'u
+                                                strHost = CheckoutArray(4).ToString                         'h
+                                                strIsv_def = CheckoutArray(5).ToString                      'none
+                                                strCount = CheckoutArray(6).ToString                        'cnt
                                                 strCur_Use = Nothing                                        'cu
                                                 strCur_Resuse = Nothing                                     'cur
                                                 strHandle = Nothing                                         'ha
@@ -514,8 +514,8 @@ Try
                                                 strProject = Nothing                                        'prj
                                                 strOriginal_Product = Nothing                               'none
                                                 strOriginal_Version = Nothing                               'none
-                                                strLast_Attempt = ProductArray(8).ToString                  'none
-                                                dtDateAndTime = Convert.ToDateTime(iYear & "-" & ProductArray(9).ToString.Replace("/", "-") & " " & ProductArray(10).ToString)
+                                                strLast_Attempt = CheckoutArray(8).ToString                 'none
+                                                dtDateAndTime = Convert.ToDateTime(strYear & "-" & CheckoutArray(9).ToString.Replace("/", "-") & " " & CheckoutArray(10).ToString)
 
 
                                         End Select
@@ -577,12 +577,12 @@ Try
                     End If
 
                     ' Any other line is tried as a timestamp whose first two fields form a date; a
-                    ' failed parse is ignored and keeps the previous iDate and iYear. Checkout
+                    ' failed parse is ignored and keeps the previous dtLastDate and strYear. Checkout
                     ' lines before the resume row also reach this point.
                     TempArray = splitter(thisString)
                     Try
-                        iDate = CDate(TempArray(0).ToString & " " & TempArray(1).ToString)
-                        iYear = iDate.Year.ToString
+                        dtLastDate = CDate(TempArray(0).ToString & " " & TempArray(1).ToString)
+                        strYear = dtLastDate.Year.ToString
                     Catch ex As Exception
 
                     End Try
@@ -598,7 +598,7 @@ Try
         DebugLog(Now & " Debug log (ProcessRLM) RlmRptLog bProceed:" & bProceed)
         DebugLog(Now & " Debug log (ProcessRLM) RlmRptLog bRLMCompleteLog:" & bRLMCompleteLog)
 
-        orginalfileReader.Close()
+        fileReader.Close()
         inputstream.Close()
 
         '' save next start position
@@ -612,7 +612,7 @@ Try
             ' ByRef values are written before the emptiness check below, so they persist even when
             ' that check ends the run in the Error table.
             RLMLastRowID = intCurrentRow
-            strRLMLastRowString = thisVerStr
+            strRLMLastRowString = thisRawString
         End If
 
         DebugLog(Now & " Debug log (ProcessRLM) RlmRptLog reading finished 2")
@@ -712,12 +712,12 @@ Try
 
         DebugLog(Now & " Debug log (ProcessRLM) RlmRptLog reading finished 5")
 
-AbortBroadJump:
+FormatRejected:
 
-        If BroadJumped Then
+        If bFormatRejected Then
             ' The jump bypasses the Close calls after the read loop, so the streams are closed
             ' here.
-            orginalfileReader.Close()
+            fileReader.Close()
             inputstream.Close()
             Dim ErrorsTable As DataTable
             Dim ErrorRow As DataRow
@@ -745,7 +745,7 @@ Catch ex As Exception
     ErrorRow = ErrorsTable.NewRow()
     ErrorRow("ErrorText") = ex
     ErrorsTable.Rows.Add(ErrorRow)
-    orginalfileReader.Close()
+    fileReader.Close()
     inputstream.Close()
 
     mElapsedTime = CInt(Timer - debugTime)
