@@ -194,8 +194,8 @@ Try
         While fileReader.Peek > -1
             intCurrentRow = intCurrentRow + 1
 
-            thisRawString = New String(fileReader.ReadLine.ToCharArray)
-            Dim lineLength As Integer = (thisRawString).Length
+            thisRawString = fileReader.ReadLine
+            Dim lineLength As Integer = thisRawString.Length
 
             thisString = thisRawString
             If intCurrentRow < 100 Then DebugLog(thisString)
@@ -239,7 +239,6 @@ Try
 
 
             If lineLength > 0 Then
-                Dim ThisChar As Char = thisRawString.Chars(0)
 
                 ' The field positions used below depend on single separators, because splitter
                 ' yields an empty field for every extra space. A pair of spaces only at index 0
@@ -373,7 +372,7 @@ Try
                             drLine = dtbEvents.NewRow
 
                             Dim roam_days As Integer = 0
-                            Dim roam_handle As String = ("0")
+                            Dim roam_handle As String = "0"
 
 
                             Select Case CheckoutArray(0)
@@ -606,7 +605,7 @@ Try
             ' The resume row was never found, so row 0 is saved; with RLMLastRowID = 0 the next
             ' run reads the whole file from the top, and the saved text is not compared.
             RLMLastRowID = 0
-            strRLMLastRowString = CStr("FENROTOR World Re-read this log")
+            strRLMLastRowString = "FENROTOR World Re-read this log"
         Else
             ' The row count and the text of the last line read become the next resume point. These
             ' ByRef values are written before the emptiness check below, so they persist even when
@@ -815,7 +814,7 @@ End Try
                             ' goes into usedInRows. The first unused IN with the same product,
                             ' version, user, host and handle wins; if none matches, DateAndTimeIn
                             ' stays empty.
-                            If usedInRows.Contains(CStr(InRow("Index".ToString))) = False Then
+                            If usedInRows.Contains(CStr(InRow("Index"))) = False Then
                                 If InRow("Product") = NewRow("Product") AndAlso InRow("Version") = NewRow("Version") AndAlso InRow("User") = NewRow("User") AndAlso InRow("Host") = NewRow("Host") AndAlso InRow("Handle") = NewRow("Handle") Then
                                     NewRow("DateAndTimeIn") = InRow("DateAndTime")
                                     usedInRows.Add(InRow, InRow("Index").ToString)
@@ -840,7 +839,7 @@ End Try
         For Each InRow In InRows
 
             If Not InRow("Why") = "SHUTDOWN" Then
-                If usedInRows.Contains(CStr(InRow("Index".ToString))) = False Then
+                If usedInRows.Contains(CStr(InRow("Index"))) = False Then
                     NewRow = dtbDetailed.NewRow
                     AddDataTo_drwDetailed(NewRow, InRow)
                     NewRow("DateAndTimeIn") = InRow("DateAndTime")
@@ -890,14 +889,14 @@ End Try
                     ' by -1 when no roaming row of that key came before.
                     NewRow = dtbEvents.NewRow
                     NewRow("Server") = OutRow("Server")
-                    NewRow("State") = ("IN")
-                    NewRow("Why") = ("")
+                    NewRow("State") = "IN"
+                    NewRow("Why") = ""
                     NewRow("Product") = OutRow("Product")
                     NewRow("Version") = OutRow("Version")
                     NewRow("User") = OutRow("User")
                     NewRow("Host") = OutRow("Host")
                     NewRow("Cur_Use") = "0"
-                    NewRow("Cur_Resuse") = ("0")
+                    NewRow("Cur_Resuse") = "0"
                     NewRow("Handle") = OutRow("Handle")
                     NewRow("DateAndTime") = OutRow("DateAndTimeIn")
                     NewRow("Index") = -1
@@ -968,7 +967,7 @@ End Try
                     Else
                         roamTotal = 0
                     End If
-                    actRow("Cur_roam") += CInt(roamTotal)
+                    actRow("Cur_roam") += roamTotal
                     roamTotals.Add(actRow("Cur_roam"), serverProductVersion)
                 End If
             End If
