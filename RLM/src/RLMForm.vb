@@ -12,7 +12,7 @@ Public Class RLMForm
     ''' Every path through this handler ends the process with End, including after errors, so the
     ''' Windows message loop never runs.
     ''' </summary>
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub RLMForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             Try
                 ' The registry value -1 (VB True) turns the debug log on. A missing or non-numeric
@@ -149,9 +149,9 @@ Public Class RLMForm
                 ' The mode is compared case-insensitively. Any mode other than IMPORT or SERVICE
                 ' ends the process without reading anything.
                 If args(1).ToUpper = "IMPORT" Then             'RLM is loaded with the first (2nd) command line argument "IMPORT" (or possibly "SERVICE").
-                    rlm("IMPORT")
+                    ProcessRLM("IMPORT")
                 ElseIf args(1).ToUpper = "SERVICE" Then   'RLM is loaded with the first (2nd) command line argument "SERVICE".
-                    rlm("SERVICE")
+                    ProcessRLM("SERVICE")
                 Else
                     End
                 End If
@@ -168,14 +168,14 @@ Public Class RLMForm
     End Sub
 
     ''' <summary>
-    ''' rlm reads licence-server usage logs and writes feature usage, completed checkouts and the
+    ''' ProcessRLM reads licence-server usage logs and writes feature usage, completed checkouts and the
     ''' open-checkout list to the configured database. IMPORT reads the single file from the command
     ''' line from the start. SERVICE reads each file listed in RLMlicenses and resumes from its
     ''' stored position.
     ''' </summary>
-    Public Sub rlm(ByVal arg As String)
+    Public Sub ProcessRLM(ByVal sMode As String)
         Dim dtFeatureUsage, dtDetailedLogTable, dtDetailedLogTableTmp As DataTable
-        Dim dtDetailedLogTableModified As DataTable
+        Dim dtDetailedLogTableReturns As DataTable
         Dim dtDetailedLogTablePrev As DataTable
         Dim dtDetailedLogTablePrevTmp As DataTable
         Dim dtStart As Date
@@ -239,7 +239,7 @@ Public Class RLMForm
         dtDetailedLogTablePrevTmp.Columns.Add("Licenses")
         dtDetailedLogTablePrevTmp.Columns.Add("CheckedOutDateOrg", Type.GetType("System.DateTime"))
         dtDetailedLogTablePrevTmp.Columns.Add("LicenseSystem")
-        dtDetailedLogTableModified = dtDetailedLogTablePrevTmp.Clone
+        dtDetailedLogTableReturns = dtDetailedLogTablePrevTmp.Clone
         dtDetailedLogTableTmp = dtDetailedLogTablePrevTmp.Clone
         dtDetailedLogTablePrev = dtDetailedLogTablePrevTmp.Clone
 
@@ -265,9 +265,9 @@ Public Class RLMForm
         connSettings.loadConfigDoc(confDocLocal)
 
         Dim connectionNode As System.Xml.XmlNode = confDocLocal.SelectSingleNode("configuration/connectionStrings")
-        Dim sConnStr As String
-        Dim sConnectionString As String
-        Dim sConnectionStringServer As String
+        Dim sMdbPath As String
+        Dim sSqlLoginConnStr As String
+        Dim sWindowsLoginConnStr As String
         Dim defaultConnName As String
         Dim cmd As SqlClient.SqlCommand
         Dim sqlTrans As SqlClient.SqlTransaction
@@ -278,13 +278,13 @@ Public Class RLMForm
             ' get the connection string from App.config and parse it to retrieve the individual parameters
             For Each xmlConnElement As System.Xml.XmlNode In connectionNode
                 If xmlConnElement.Attributes("name").Value = "FENROTOR_FlexReport_Config.My.MySettings.FENROTORFlexReport_NET_ConnectionString" Then
-                    sConnStr = xmlConnElement.Attributes("connectionString").Value
+                    sMdbPath = xmlConnElement.Attributes("connectionString").Value
                     ' The Access path is the text after ";Data Source=" (13 characters), with
                     ' surrounding quotes trimmed. Example: "Provider=…;Data Source=""C:\db.mdb"""
-                    ' gives C:\db.mdb. A non-empty sConnStr is what selects Access for the rest of
-                    ' rlm.
-                    sConnStr = sConnStr.Substring(sConnStr.IndexOf(";Data Source=") + 13).Trim("""")
-                    sConnStrDb = sConnStr
+                    ' gives C:\db.mdb. A non-empty sMdbPath is what selects Access for the rest of
+                    ' ProcessRLM.
+                    sMdbPath = sMdbPath.Substring(sMdbPath.IndexOf(";Data Source=") + 13).Trim("""")
+                    sConnStrDb = sMdbPath
                     Exit For
                 End If
             Next
@@ -292,19 +292,19 @@ Public Class RLMForm
             ' get the connection string from App.config and parse it to retrieve the individual parameters
             For Each xmlConnElement As System.Xml.XmlNode In connectionNode
                 If xmlConnElement.Attributes("name").Value = "ConnectionStringServer" Then
-                    sConnectionString = xmlConnElement.Attributes("connectionString").Value
+                    sSqlLoginConnStr = xmlConnElement.Attributes("connectionString").Value
                     ' sConnStrDb is only used for the masked debug line. MultipleActiveResultSets
                     ' is appended when absent, so several readers can be open on one connection at
                     ' once. The append expects the stored string to end with ';'.
-                    sConnStrDb = sConnectionString.Replace("MultipleActiveResultSets=True;", "")
-                    If Not sConnectionString.Contains("MultipleActiveResultSets") Then
-                        sConnectionString = sConnectionString & "MultipleActiveResultSets=True;"
+                    sConnStrDb = sSqlLoginConnStr.Replace("MultipleActiveResultSets=True;", "")
+                    If Not sSqlLoginConnStr.Contains("MultipleActiveResultSets") Then
+                        sSqlLoginConnStr = sSqlLoginConnStr & "MultipleActiveResultSets=True;"
                     End If
                     ' The connection is opened once as a test. A failure becomes an
-                    ' ApplicationException, which leaves rlm before any log is read and is logged
-                    ' by Form1_Load.
+                    ' ApplicationException, which leaves ProcessRLM before any log is read and is logged
+                    ' by RLMForm_Load.
                     Try
-                        Using connection As New SqlClient.SqlConnection(sConnectionString)
+                        Using connection As New SqlClient.SqlConnection(sSqlLoginConnStr)
                             connection.Open()
                         End Using
                     Catch ex As Exception
@@ -316,13 +316,13 @@ Public Class RLMForm
             ' get the connection string from App.config and parse it to retrieve the individual parameters
             For Each xmlConnElement As System.Xml.XmlNode In connectionNode
                 If xmlConnElement.Attributes("name").Value = "Connectionstring" Then
-                    sConnectionStringServer = xmlConnElement.Attributes("connectionString").Value
-                    sConnStrDb = sConnectionStringServer.Replace("MultipleActiveResultSets=True;", "")
-                    If Not sConnectionStringServer.Contains("MultipleActiveResultSets") Then
-                        sConnectionStringServer = sConnectionStringServer & "MultipleActiveResultSets=True;"
+                    sWindowsLoginConnStr = xmlConnElement.Attributes("connectionString").Value
+                    sConnStrDb = sWindowsLoginConnStr.Replace("MultipleActiveResultSets=True;", "")
+                    If Not sWindowsLoginConnStr.Contains("MultipleActiveResultSets") Then
+                        sWindowsLoginConnStr = sWindowsLoginConnStr & "MultipleActiveResultSets=True;"
                     End If
                     Try
-                        Using connection As New SqlClient.SqlConnection(sConnectionStringServer)
+                        Using connection As New SqlClient.SqlConnection(sWindowsLoginConnStr)
                             connection.Open()
                         End Using
                     Catch ex As Exception
@@ -341,30 +341,30 @@ Public Class RLMForm
 
         dtStart = Now
 
-        DebugLog(Now & " RLM arg: " & arg)
+        DebugLog(Now & " RLM arg: " & sMode)
         Try
-            ' sl starts at 1 so IMPORT runs the loop exactly once.
-            Dim sl As Integer = 1
+            ' entryCount starts at 1 so IMPORT runs the loop exactly once.
+            Dim entryCount As Integer = 1
 
-            If arg = "SERVICE" Then ' input from RLM server is read from a log file modified by this program
+            If sMode = "SERVICE" Then ' input from RLM server is read from a log file modified by this program
                 ' RLMlicenses is a multi-string registry value with one entry per log. Each entry
                 ' has seven tab-separated fields: port@server, server, port, full log path, ignore
                 ' flag ("TRUE" in any case), last row id and last row string. Example:
                 ' "5054@lic1<TAB>lic1<TAB>5054<TAB>C:\logs\rlm.log<TAB>False<TAB>120<TAB>…".
                 rlmLicenses = My.Computer.Registry.GetValue(sRegLoc, "RLMlicenses", Nothing)
                 If rlmLicenses IsNot Nothing Then
-                    sl = rlmLicenses.Length
-                    DebugLog(Now & " RLM sl: " & sl.ToString)
+                    entryCount = rlmLicenses.Length
+                    DebugLog(Now & " RLM sl: " & entryCount.ToString)
                 End If
             End If
 
             ' OrElse stops IMPORT from evaluating rlmLicenses, which is only filled in SERVICE
             ' mode.
-            If arg = "IMPORT" OrElse (arg = "SERVICE" And rlmLicenses IsNot Nothing And sl > 0) Then
-                For i As Integer = 0 To sl - 1
+            If sMode = "IMPORT" OrElse (sMode = "SERVICE" And rlmLicenses IsNot Nothing And entryCount > 0) Then
+                For i As Integer = 0 To entryCount - 1
 
                     Try
-                        If arg = "SERVICE" Then ' reading from logfile modified by this RLM program
+                        If sMode = "SERVICE" Then ' reading from logfile modified by this RLM program
                             aSplit = rlmLicenses(i).Split(Chr(9))
                             ' With fewer than seven fields, the log entry is written and then
                             ' indexing past the array throws, so the inner catch skips this entry
@@ -457,7 +457,7 @@ Public Class RLMForm
                                             For Each dr As DataRow In dsFeatureData.Tables("Detailed").Rows
                                                 ' A row with both an in and an out time counts as a
                                                 ' completed checkout. A row with only an in time
-                                                ' goes to dtDetailedLogTableModified. Handles are
+                                                ' goes to dtDetailedLogTableReturns. Handles are
                                                 ' parsed as hexadecimal, so "1a" becomes 26. A
                                                 ' handle that is not hex throws, which skips the
                                                 ' rest of this entry and leaves its registry
@@ -489,7 +489,7 @@ Public Class RLMForm
                                                     drNew.Item("LicenseSystem") = "RLM"
                                                     dtDetailedLogTable.Rows.Add(drNew)
                                                 ElseIf Not IsDBNull(dr.Item("DateAndTimeIn")) And IsDBNull(dr.Item("DateAndTimeOut")) Then
-                                                    drNew = dtDetailedLogTableModified.NewRow()
+                                                    drNew = dtDetailedLogTableReturns.NewRow()
                                                     drNew.Item("PortAtServer") = sPort & "@" & dr.Item("Server").ToString
                                                     drNew.Item("Port") = sPort
                                                     If RLMServer = "" Then
@@ -505,7 +505,7 @@ Public Class RLMForm
                                                     drNew.Item("LicHandle") = Integer.Parse(dr.Item("Handle").ToString, System.Globalization.NumberStyles.HexNumber)
                                                     drNew.Item("Licenses") = CInt(dr.Item("Licenses"))
                                                     drNew.Item("LicenseSystem") = "RLM"
-                                                    dtDetailedLogTableModified.Rows.Add(drNew)
+                                                    dtDetailedLogTableReturns.Rows.Add(drNew)
                                                 End If
                                             Next
                                         End If
@@ -621,7 +621,7 @@ Public Class RLMForm
                             End If
                         End If
 
-                        If arg = "SERVICE" Then
+                        If sMode = "SERVICE" Then
                             ' The entry is rebuilt with its original seven fields, and the
                             ' registry holds the updated row id and row string, so the next
                             ' SERVICE run resumes where this one stopped. The whole array is
@@ -647,31 +647,31 @@ Public Class RLMForm
         ' The backends are checked in a fixed order: Access, then ConnectionStringServer, then
         ' Connectionstring. Every later branch uses the same order, so exactly one backend is used
         ' per run.
-        If sConnStr <> String.Empty Then
+        If sMdbPath <> String.Empty Then
             'get mdb Connection
-            cnn1 = MDB_OpenDB(sConnStr)
+            cnn1 = MDB_OpenDB(sMdbPath)
             OleDbCmd = New OleDb.OleDbCommand
             OleDbCmd.Connection = cnn1
         Else
 
-            If sConnectionString <> String.Empty Then
+            If sSqlLoginConnStr <> String.Empty Then
                 'get SQL Connection
-                sqlConn = SQLServer_OpenDB(sConnectionString)
-            ElseIf sConnectionStringServer <> String.Empty Then
-                sqlConn = SQLServer_OpenDB(sConnectionStringServer)
+                sqlConn = SQLServer_OpenDB(sSqlLoginConnStr)
+            ElseIf sWindowsLoginConnStr <> String.Empty Then
+                sqlConn = SQLServer_OpenDB(sWindowsLoginConnStr)
             End If
             cmd.Connection = sqlConn
         End If
 
         DebugLog(Now & " RLM AppendToMDB 2a")
         Try
-            If sConnStr <> String.Empty And (dtDetailedLogTable IsNot Nothing Or dtFeatureUsage IsNot Nothing) Then
+            If sMdbPath <> String.Empty And (dtDetailedLogTable IsNot Nothing Or dtFeatureUsage IsNot Nothing) Then
                 ' The open checkouts saved by the previous run replace the empty clone. If loading
                 ' fails, the empty clone stays, so the comparison below adds nothing.
                 dtDetailedLogTablePrev = MDBGetLogTablePrev(cnn1)
-            ElseIf sConnectionString <> String.Empty And (dtDetailedLogTable IsNot Nothing Or dtFeatureUsage IsNot Nothing) Then
+            ElseIf sSqlLoginConnStr <> String.Empty And (dtDetailedLogTable IsNot Nothing Or dtFeatureUsage IsNot Nothing) Then
                 dtDetailedLogTablePrev = SQLServer_GetLogTablePrev(sqlConn)
-            ElseIf sConnectionStringServer <> String.Empty And (dtDetailedLogTable IsNot Nothing Or dtFeatureUsage IsNot Nothing) Then
+            ElseIf sWindowsLoginConnStr <> String.Empty And (dtDetailedLogTable IsNot Nothing Or dtFeatureUsage IsNot Nothing) Then
                 dtDetailedLogTablePrev = SQLServer_GetLogTablePrev(sqlConn)
             End If
         Catch ex As Exception
@@ -740,19 +740,19 @@ Public Class RLMForm
             ' checkouts from an older run.
             If Not dtDetailedLogTablePrevTmp Is Nothing AndAlso dtDetailedLogTablePrevTmp.Rows.Count > 0 Then
                 DebugLog(Now & " RLM PutLogTablePrev append count: " & dtDetailedLogTablePrevTmp.Rows.Count.ToString)
-                If sConnStr <> String.Empty Then
+                If sMdbPath <> String.Empty Then
                     MDBPutLogTablePrev(cnn1, dtDetailedLogTablePrevTmp, "RLM")
-                ElseIf sConnectionString <> String.Empty Then
+                ElseIf sSqlLoginConnStr <> String.Empty Then
                     SQLServer_PutLogTablePrev(sqlConn, sqlTrans, dtDetailedLogTablePrevTmp, "RLM")
-                ElseIf sConnectionStringServer <> String.Empty Then
+                ElseIf sWindowsLoginConnStr <> String.Empty Then
                     SQLServer_PutLogTablePrev(sqlConn, sqlTrans, dtDetailedLogTablePrevTmp, "RLM")
                 End If
             Else
-                If sConnStr <> String.Empty Then
+                If sMdbPath <> String.Empty Then
                     MDBClearLogTablePrev(cnn1, "RLM")
-                ElseIf sConnectionString <> String.Empty Then
+                ElseIf sSqlLoginConnStr <> String.Empty Then
                     SQLServer_ClearLogTablePrev(sqlConn, "RLM")
-                ElseIf sConnectionStringServer <> String.Empty Then
+                ElseIf sWindowsLoginConnStr <> String.Empty Then
                     SQLServer_ClearLogTablePrev(sqlConn, "RLM")
                 End If
             End If
@@ -769,23 +769,23 @@ Public Class RLMForm
         End If
 
         Try
-            If sConnStr <> String.Empty Then
+            If sMdbPath <> String.Empty Then
                 ' dtDetailedLogTable is passed for both the all-rows and the detailed-rows
                 ' parameter.
                 AppendToMDB(cnn1, dtStart, lmstatError, dtDetailedLogTable, dtDetailedLogTable, dtFeatureUsage)
-            ElseIf sConnectionString <> String.Empty Then
+            ElseIf sSqlLoginConnStr <> String.Empty Then
                 AppendToSQLServer(sqlConn, dtStart, lmstatError, dtDetailedLogTable, dtDetailedLogTable, dtFeatureUsage)
-            ElseIf sConnectionStringServer <> String.Empty Then
+            ElseIf sWindowsLoginConnStr <> String.Empty Then
                 AppendToSQLServer(sqlConn, dtStart, lmstatError, dtDetailedLogTable, dtDetailedLogTable, dtFeatureUsage)
             End If
         Catch ex As Exception
             ErrLog(Now() & " Error in RLM AppendTo1: " & ex.ToString)
         End Try
-        If sConnStr <> String.Empty Then
+        If sMdbPath <> String.Empty Then
             MDB_CloseDB(cnn1)
-        ElseIf sConnectionString <> String.Empty Then
+        ElseIf sSqlLoginConnStr <> String.Empty Then
             SQLServer_CloseDB(sqlConn)
-        ElseIf sConnectionStringServer <> String.Empty Then
+        ElseIf sWindowsLoginConnStr <> String.Empty Then
             SQLServer_CloseDB(sqlConn)
         End If
 
@@ -814,12 +814,12 @@ Public Class RLMForm
 
             Dim dvFeatureUsage As New DataView(dtFeatureUsage)
             dvFeatureUsage.Sort = "PortAtServer,Feature"
-            Dim dvDetailedLogTablePrev As New DataView(dtDetailedLogTableTmp)
+            Dim dvDetailedLogTableTmp As New DataView(dtDetailedLogTableTmp)
             Dim dvDetailedLogTableAll As New DataView(dtDetailedLogTableAll)
             Dim drv As DataRowView
             Dim drv2 As DataRowView
             Dim linger As Integer
-            Dim sPort As String
+            Dim sServerName As String
 
             ' Add the feature usage log entries here
             For Each drv In dvFeatureUsage
@@ -838,14 +838,13 @@ Public Class RLMForm
                         Next
                     End If
                     ' The text between '@' and the first ',' of PortAtServer is taken. Example:
-                    ' "5054@lic1,lic2" gives "lic1", so sPort holds the server part here, not the
-                    ' port.
-                    sPort = drv.Item("PortAtServer").ToString.Split("@")(1).Split(",")(0)
+                    ' "5054@lic1,lic2" gives "lic1", the server part, not the port.
+                    sServerName = drv.Item("PortAtServer").ToString.Split("@")(1).Split(",")(0)
                     dTimeStamp = drv.Item("DateTime")
                     If drv.Item("AvailableLicences").ToString <> "" Then
-                        MDB_AddToLog(cnn1, sPort, dTimeStamp, drv.Item("Feature").ToString, drv.Item("AvailableLicences"), drv.Item("UsedLicences"), linger)
+                        MDB_AddToLog(cnn1, sServerName, dTimeStamp, drv.Item("Feature").ToString, drv.Item("AvailableLicences"), drv.Item("UsedLicences"), linger)
                     Else
-                        MDB_AddToLog(cnn1, sPort, dTimeStamp, drv.Item("Feature").ToString, 0, drv.Item("UsedLicences"), 0)
+                        MDB_AddToLog(cnn1, sServerName, dTimeStamp, drv.Item("Feature").ToString, 0, drv.Item("UsedLicences"), 0)
                     End If
                 End If
             Next
@@ -855,7 +854,7 @@ Public Class RLMForm
 
             Try
                 ' Cycle through the users
-                For Each drv In dvDetailedLogTablePrev
+                For Each drv In dvDetailedLogTableTmp
                     ' Null or empty licence counts are set to 0 in the underlying row before the
                     ' insert.
                     If IsDBNull(drv.Item("Licenses")) Or drv.Item("Licenses").ToString = "" Then drv.Item("Licenses") = 0
@@ -913,14 +912,14 @@ Public Class RLMForm
         Try
             Dim dvFeatureUsage As New DataView(dtFeatureUsage)
             dvFeatureUsage.Sort = "PortAtServer,Feature"
-            Dim dvDetailedLogTablePrev As New DataView(dtDetailedLogTableTmp)
+            Dim dvDetailedLogTableTmp As New DataView(dtDetailedLogTableTmp)
             Dim dvDetailedLogTableAll As New DataView(dtDetailedLogTableAll)
 
             Dim drv As DataRowView
             Dim drv2 As DataRowView
 
             Dim linger As Integer
-            Dim sPort As String
+            Dim sServerName As String
 
             ' Adds the feature usage log
             For Each drv In dvFeatureUsage
@@ -935,20 +934,20 @@ Public Class RLMForm
                 End If
                 ' The text between '@' and the first ',' is taken. Example: "5054@lic1,lic2" gives
                 ' "lic1".
-                sPort = drv.Item("PortAtServer").ToString.Split("@")(1).Split(",")(0)
+                sServerName = drv.Item("PortAtServer").ToString.Split("@")(1).Split(",")(0)
                 dTimeStamp = drv.Item("DateTime")
                 If drv.Item("AvailableLicences").ToString <> "" Then
-                    SQLServer_AddToLog(sqlConn, sPort, dTimeStamp, drv.Item("Feature").ToString, drv.Item("AvailableLicences"), drv.Item("UsedLicences"), linger)
+                    SQLServer_AddToLog(sqlConn, sServerName, dTimeStamp, drv.Item("Feature").ToString, drv.Item("AvailableLicences"), drv.Item("UsedLicences"), linger)
                 Else
-                    SQLServer_AddToLog(sqlConn, sPort, dTimeStamp, drv.Item("Feature").ToString, 0, drv.Item("UsedLicences"), 0)
+                    SQLServer_AddToLog(sqlConn, sServerName, dTimeStamp, drv.Item("Feature").ToString, 0, drv.Item("UsedLicences"), 0)
                 End If
             Next
 
-            Dim hideColumns As Boolean
+            Dim bUserDetailsEmpty As Boolean
             Dim sqlCmd As System.Data.SqlClient.SqlCommand
-            Dim serv As Boolean
-            Dim feat As Boolean
-            Dim host As Boolean
+            Dim bServerNamesEmpty As Boolean
+            Dim bAppNameEmpty As Boolean
+            Dim bHostDetailsEmpty As Boolean
 
             ' Add the detailed logging entries here
             sqlCmd = New SqlClient.SqlCommand
@@ -963,16 +962,16 @@ Public Class RLMForm
             ' insert in this transaction.
             Try
                 sqlCmd.CommandText = "SELECT TOP(1) * FROM tblUserDetails"
-                hideColumns = sqlCmd.ExecuteScalar Is Nothing
+                bUserDetailsEmpty = sqlCmd.ExecuteScalar Is Nothing
                 sqlCmd.CommandText = "SELECT TOP(1) * FROM tblHostDetails"
-                host = sqlCmd.ExecuteScalar Is Nothing
+                bHostDetailsEmpty = sqlCmd.ExecuteScalar Is Nothing
                 sqlCmd.CommandText = "SELECT TOP(1) * FROM tblAppName"
-                feat = sqlCmd.ExecuteScalar Is Nothing
+                bAppNameEmpty = sqlCmd.ExecuteScalar Is Nothing
                 sqlCmd.CommandText = "SELECT TOP(1) * FROM tblServerNames"
-                serv = sqlCmd.ExecuteScalar Is Nothing
+                bServerNamesEmpty = sqlCmd.ExecuteScalar Is Nothing
 
                 ' Cycle through the users
-                For Each drv In dvDetailedLogTablePrev
+                For Each drv In dvDetailedLogTableTmp
                     ' Null or empty licence counts are set to 0 in the underlying row before the
                     ' insert.
                     If IsDBNull(drv.Item("Licenses")) Or drv.Item("Licenses").ToString = "" Then drv.Item("Licenses") = 0
@@ -990,7 +989,7 @@ Public Class RLMForm
                                                        drv.Item("Feature").ToString, drv.Item("UserName").ToString, _
                                                        drv.Item("UserHost").ToString, drv.Item("SnapShotDate"), _
                                                        New Date(1970, 1, 1, 0, 0, 0), drv.Item("CheckedOutDate"), _
-                                                       drv.Item("LicHandle").ToString, drv.Item("Licenses"), hideColumns, host, feat, serv)
+                                                       drv.Item("LicHandle").ToString, drv.Item("Licenses"), bUserDetailsEmpty, bHostDetailsEmpty, bAppNameEmpty, bServerNamesEmpty)
                             Else
                                 ' A non-RLM row gets whatever dTimeStamp last held, either the
                                 ' last feature row's DateTime or the SnapShotDate of an earlier
@@ -999,7 +998,7 @@ Public Class RLMForm
                                                        drv.Item("Feature").ToString, drv.Item("UserName").ToString, _
                                                        drv.Item("UserHost").ToString, dTimeStamp, _
                                                        New Date(1970, 1, 1, 0, 0, 0), drv.Item("CheckedOutDate"), _
-                                                       drv.Item("LicHandle").ToString, drv.Item("Licenses"), hideColumns, host, feat, serv)
+                                                       drv.Item("LicHandle").ToString, drv.Item("Licenses"), bUserDetailsEmpty, bHostDetailsEmpty, bAppNameEmpty, bServerNamesEmpty)
                             End If
                         Else
                             If drv.Item("LicenseSystem").ToString = "RLM" Then
@@ -1007,13 +1006,13 @@ Public Class RLMForm
                                                        drv.Item("Feature").ToString, drv.Item("UserName").ToString, _
                                                        drv.Item("UserHost").ToString, drv.Item("SnapShotDate"), _
                                                        drv.Item("LingerDate"), drv.Item("CheckedOutDate"), _
-                                                       drv.Item("LicHandle").ToString, drv.Item("Licenses"), hideColumns, host, feat, serv)
+                                                       drv.Item("LicHandle").ToString, drv.Item("Licenses"), bUserDetailsEmpty, bHostDetailsEmpty, bAppNameEmpty, bServerNamesEmpty)
                             Else
                                 SQLServer_AddDetailedUserLog(sqlConn, sqlCmd, drv.Item("Server").ToString, _
                                                        drv.Item("Feature").ToString, drv.Item("UserName").ToString, _
                                                        drv.Item("UserHost").ToString, dTimeStamp, _
                                                        drv.Item("LingerDate"), drv.Item("CheckedOutDate"), _
-                                                       drv.Item("LicHandle").ToString, drv.Item("Licenses"), hideColumns, host, feat, serv)
+                                                       drv.Item("LicHandle").ToString, drv.Item("Licenses"), bUserDetailsEmpty, bHostDetailsEmpty, bAppNameEmpty, bServerNamesEmpty)
                             End If
                         End If
                     End If
@@ -1116,24 +1115,24 @@ Public Class RLMForm
                     End If
                 Next
 
-                Dim sHostSttausbar As String
+                Dim sPingResult As String
                 If bHostSuccess Then
-                    sHostSttausbar = "OK"
+                    sPingResult = "OK"
                 Else
-                    sHostSttausbar = "ERR"
+                    sPingResult = "ERR"
                 End If
 
                 If Not IsNothing(cnn1) Then
                     MDB_AddTo_tblPingedHosts(cnn1, drv.Item("Server").ToString, drv.Item("Feature").ToString, _
                                     drv.Item("UserName").ToString, drv.Item("UserHost").ToString, _
                                     drv.Item("CheckedOutDate"), drv.Item("LingerDate"), _
-                                    drv.Item("LicHandle"), Now(), sHostSttausbar)
+                                    drv.Item("LicHandle"), Now(), sPingResult)
 
                 ElseIf Not IsNothing(sqlConn) Then
                     SQLServer_AddTo_tblPingedHosts(sqlConn, drv.Item("Server").ToString, drv.Item("Feature").ToString, _
                                     drv.Item("UserName").ToString, drv.Item("UserHost").ToString, _
                                     drv.Item("CheckedOutDate"), drv.Item("LingerDate"), _
-                                    drv.Item("LicHandle"), Now(), sHostSttausbar)
+                                    drv.Item("LicHandle"), Now(), sPingResult)
                 End If
             Next
 
