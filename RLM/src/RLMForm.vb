@@ -365,7 +365,7 @@ Public Class RLMForm
 
                     Try
                         If sMode = "SERVICE" Then ' reading from logfile modified by this RLM program
-                            aSplit = rlmLicenses(i).Split(Chr(9))
+                            aSplit = rlmLicenses(i).Split(ControlChars.Tab)
                             ' With fewer than seven fields, the log entry is written and then
                             ' indexing past the array throws, so the inner catch skips this entry
                             ' and it is not written back. Any fields after the seventh are
@@ -479,11 +479,11 @@ Public Class RLMForm
                                                     ' usage rows build their key the same way, so the
                                                     ' linger lookup can match them.
                                                     drNew.Item("Feature") = dr.Item("Product").ToString & " " & dr.Item("Version").ToString
-                                                    drNew.Item("SnapShotDate") = CType(dr.Item("DateAndTimeIn"), Date)
+                                                    drNew.Item("SnapShotDate") = dr.Item("DateAndTimeIn")
                                                     drNew.Item("UserName") = dr.Item("User").ToString
                                                     drNew.Item("UserHost") = dr.Item("Host").ToString
                                                     drNew.Item("Display") = ""
-                                                    drNew.Item("CheckedOutDate") = CType(dr.Item("DateAndTimeOut"), Date)
+                                                    drNew.Item("CheckedOutDate") = dr.Item("DateAndTimeOut")
                                                     drNew.Item("LicHandle") = Integer.Parse(dr.Item("Handle").ToString, System.Globalization.NumberStyles.HexNumber)
                                                     drNew.Item("Licenses") = CInt(dr.Item("Licenses"))
                                                     drNew.Item("LicenseSystem") = "RLM"
@@ -498,7 +498,7 @@ Public Class RLMForm
                                                         drNew.Item("Server") = RLMServer
                                                     End If
                                                     drNew.Item("Feature") = dr.Item("Product").ToString & " " & dr.Item("Version").ToString
-                                                    drNew.Item("SnapShotDate") = CType(dr.Item("DateAndTimeIn"), Date)
+                                                    drNew.Item("SnapShotDate") = dr.Item("DateAndTimeIn")
                                                     drNew.Item("UserName") = dr.Item("User").ToString
                                                     drNew.Item("UserHost") = dr.Item("Host").ToString
                                                     drNew.Item("Display") = ""
@@ -570,7 +570,7 @@ Public Class RLMForm
                                                     drNew.Item("UserName") = dr.Item("User").ToString
                                                     drNew.Item("UserHost") = dr.Item("Host").ToString
                                                     drNew.Item("Display") = ""
-                                                    drNew.Item("CheckedOutDate") = CType(dr.Item("DateAndTimeOut"), Date)
+                                                    drNew.Item("CheckedOutDate") = dr.Item("DateAndTimeOut")
                                                     drNew.Item("LicHandle") = Integer.Parse(dr.Item("Handle").ToString, System.Globalization.NumberStyles.HexNumber)
                                                     drNew.Item("Licenses") = CInt(dr.Item("Licenses"))
                                                     drNew.Item("LicenseSystem") = "RLM"
@@ -585,11 +585,11 @@ Public Class RLMForm
                                                         drNew.Item("Server") = RLMServer
                                                     End If
                                                     drNew.Item("Feature") = dr.Item("Product").ToString & " " & dr.Item("Version").ToString
-                                                    drNew.Item("SnapShotDate") = CType(dr.Item("DateAndTimeIn"), Date)
+                                                    drNew.Item("SnapShotDate") = dr.Item("DateAndTimeIn")
                                                     drNew.Item("UserName") = dr.Item("User").ToString
                                                     drNew.Item("UserHost") = dr.Item("Host").ToString
                                                     drNew.Item("Display") = ""
-                                                    drNew.Item("CheckedOutDate") = CType(dr.Item("DateAndTimeOut"), Date)
+                                                    drNew.Item("CheckedOutDate") = dr.Item("DateAndTimeOut")
                                                     drNew.Item("LicHandle") = Integer.Parse(dr.Item("Handle").ToString, System.Globalization.NumberStyles.HexNumber)
                                                     drNew.Item("Licenses") = CInt(dr.Item("Licenses"))
                                                     drNew.Item("LicenseSystem") = "RLM"
@@ -628,7 +628,7 @@ Public Class RLMForm
                             ' written after each entry, so progress on earlier entries is kept
                             ' even if a later entry fails. An entry that throws before this line
                             ' keeps its old position.
-                            rlmLicenses(i) = RLMPortServer & Chr(9) & RLMServer & Chr(9) & sRLMPort & Chr(9) & RLMFullPath & Chr(9) & aSplit(4) & Chr(9) & RLMLastRowID.ToString & Chr(9) & strRLMLastRowString
+                            rlmLicenses(i) = RLMPortServer & vbTab & RLMServer & vbTab & sRLMPort & vbTab & RLMFullPath & vbTab & aSplit(4) & vbTab & RLMLastRowID.ToString & vbTab & strRLMLastRowString
                             Microsoft.Win32.Registry.SetValue(sRegLoc, "RLMlicenses", rlmLicenses)
                         End If
                     Catch ex As Exception
