@@ -1021,11 +1021,11 @@ End Try
         End If
         ' productRows is sorted by time, so the loop stops at the first definition after the event
         ' and keeps the last matching one before it.
-        For Each prRw As DataRow In productRows
-            If prRw("DateAndTime") > Row("DateAndTime") Then
+        For Each productRow As DataRow In productRows
+            If productRow("DateAndTime") > Row("DateAndTime") Then
                 Exit For
-            ElseIf prRw("Name") = drLog("Product") Then
-                drProd = prRw
+            ElseIf productRow("Name") = drLog("Product") Then
+                drProd = productRow
             End If
 
         Next
