@@ -864,20 +864,20 @@ namespace GroupAdminWildCard_DLL
                                 //External User DataInsertion
                                 if (bFetchUser)
                                 {
-									// This local strQuery holds the existence-count query, while
-									// this.strQuery, the field, holds the insert that runs when
-									// the count is zero. An empty local value means there is
+									// strCountQuery holds the existence-count query, while
+									// strQuery, the field, holds the insert that runs when
+									// the count is zero. An empty strCountQuery means there is
 									// nothing to insert.
-									string strQuery = string.Empty;
+									string strCountQuery = string.Empty;
 									if (drowTemp["ItemType"].ToString() == "Feature")
 									{
-										strQuery = "SELECT COUNT(AppName) FROM tblAppGroupsJunction WHERE AppName=@ItemName AND AppGroupName=@ItemGroup";
-										this.strQuery = "INSERT INTO tblAppGroupsJunction (AppName,AppGroupName) VALUES(@ItemName,@ItemGroup)";
+										strCountQuery = "SELECT COUNT(AppName) FROM tblAppGroupsJunction WHERE AppName=@ItemName AND AppGroupName=@ItemGroup";
+										strQuery = "INSERT INTO tblAppGroupsJunction (AppName,AppGroupName) VALUES(@ItemName,@ItemGroup)";
 									}
 									else if (drowTemp["ItemType"].ToString() == "Server")
 									{
-										strQuery = "SELECT COUNT(ServerName) FROM tblServerGroupsJunction WHERE ServerName=@ItemName AND ServerGroupName=@ItemGroup";
-										this.strQuery = "INSERT INTO tblServerGroupsJunction (ServerName,ServerGroupName) VALUES(@ItemName,@ItemGroup)";
+										strCountQuery = "SELECT COUNT(ServerName) FROM tblServerGroupsJunction WHERE ServerName=@ItemName AND ServerGroupName=@ItemGroup";
+										strQuery = "INSERT INTO tblServerGroupsJunction (ServerName,ServerGroupName) VALUES(@ItemName,@ItemGroup)";
 									}
 									else if (drowTemp["ItemType"].ToString() == "User")
 									{
@@ -892,12 +892,12 @@ namespace GroupAdminWildCard_DLL
 										// SQL text, while the names are passed as parameters.
 										if (objGroupId != null && !objGroupId.Equals(DBNull.Value) && !objGroupId.Equals(0))
 										{
-											strQuery = "SELECT COUNT(UserName) FROM tblUserNameGroup WHERE UserName=@ItemName AND GroupId=" + (int)objGroupId + "";
-											this.strQuery = "INSERT INTO tblUserNameGroup (UserName,GroupId) VALUES(@ItemName," + (int)objGroupId + ")";
+											strCountQuery = "SELECT COUNT(UserName) FROM tblUserNameGroup WHERE UserName=@ItemName AND GroupId=" + (int)objGroupId + "";
+											strQuery = "INSERT INTO tblUserNameGroup (UserName,GroupId) VALUES(@ItemName," + (int)objGroupId + ")";
 										}
 										else
 										{
-											strQuery = string.Empty;
+											strCountQuery = string.Empty;
 										}
 									}
 									else if (drowTemp["ItemType"].ToString() == "Host" || drowTemp["ItemType"].ToString() == "HostIPv4" || drowTemp["ItemType"].ToString() == "HostIPv6")
@@ -919,22 +919,22 @@ namespace GroupAdminWildCard_DLL
 										{
 											if (objHGroupId != null && !objHGroupId.Equals(DBNull.Value) && !objHGroupId.Equals(0))
 											{
-												strQuery = "SELECT COUNT(HostName) FROM tblUserNameHostGroup WHERE HostName=@ItemName AND HostGroupId=" + (int)objHGroupId + "";
-												this.strQuery = "INSERT INTO tblUserNameHostGroup (HostName,HostGroupId) VALUES(@ItemName," + (int)objHGroupId + ")";
+												strCountQuery = "SELECT COUNT(HostName) FROM tblUserNameHostGroup WHERE HostName=@ItemName AND HostGroupId=" + (int)objHGroupId + "";
+												strQuery = "INSERT INTO tblUserNameHostGroup (HostName,HostGroupId) VALUES(@ItemName," + (int)objHGroupId + ")";
 											}
 											else
 											{
-												strQuery = string.Empty;
+												strCountQuery = string.Empty;
 											}
 										}
 										else
 										{
-											strQuery = string.Empty;
+											strCountQuery = string.Empty;
 										}
 									}
-									if (strQuery != string.Empty)
+									if (strCountQuery != string.Empty)
 									{
-										cmdVarQuery = dbVarDb.GetSqlStringCommand(strQuery);
+										cmdVarQuery = dbVarDb.GetSqlStringCommand(strCountQuery);
 										cmdVarQuery.CommandTimeout = 0;
 										dbVarDb.AddInParameter(cmdVarQuery, "@ItemName", DbType.String, strItem);
 										// @ItemGroup is also supplied to queries that do not
@@ -947,7 +947,7 @@ namespace GroupAdminWildCard_DLL
 										// group pair.
 										if (objCount.Equals(DBNull.Value) || objCount.Equals(0))
 										{
-											cmdVarQuery = dbVarDb.GetSqlStringCommand(this.strQuery);
+											cmdVarQuery = dbVarDb.GetSqlStringCommand(strQuery);
 											cmdVarQuery.CommandTimeout = 0;
 											dbVarDb.AddInParameter(cmdVarQuery, "@ItemName", DbType.String, strItem);
 											dbVarDb.AddInParameter(cmdVarQuery, "@ItemGroup", DbType.String, drowTemp["ItemGroup"].ToString());
@@ -955,7 +955,7 @@ namespace GroupAdminWildCard_DLL
 										}
 										else
 										{
-											this.strQuery = string.Empty;
+											strQuery = string.Empty;
 										}
 									}
                                 }
