@@ -116,21 +116,21 @@ namespace GroupAdminWildCard_DLL
             {
                 DebugLog("GroupAdminWildcardProcess started");
 
-                DataSet strsetTempWild = null;
-                System.Data.Common.DbCommand cmdVarQuery;
-                Database dbVarDb = DatabaseFactory.CreateDatabase();
+                DataSet dsWildcards = null;
+                System.Data.Common.DbCommand cmdQuery;
+                Database db = DatabaseFactory.CreateDatabase();
                 DebugLog("GroupAdminWildcardProcess db created");
 
                 strQuery = "SELECT ItemType,Wildcard,ItemGroup FROM tblWildcard";
-                cmdVarQuery = dbVarDb.GetSqlStringCommand(strQuery);
+                cmdQuery = db.GetSqlStringCommand(strQuery);
                 // A CommandTimeout of 0 means no timeout in ADO.NET, so long scans and inserts are
                 // never cut off by the client.
-                cmdVarQuery.CommandTimeout = 0;
-                strsetTempWild = dbVarDb.ExecuteDataSet(cmdVarQuery);
-                DebugLog("GroupAdminWildcardProcess strQuery executed, count=" + strsetTempWild.Tables[0].Rows.Count.ToString());
-                if (strsetTempWild.Tables[0].Rows.Count > 0)
+                cmdQuery.CommandTimeout = 0;
+                dsWildcards = db.ExecuteDataSet(cmdQuery);
+                DebugLog("GroupAdminWildcardProcess strQuery executed, count=" + dsWildcards.Tables[0].Rows.Count.ToString());
+                if (dsWildcards.Tables[0].Rows.Count > 0)
                 {
-                    foreach (DataRow drowTemp in strsetTempWild.Tables[0].Rows)
+                    foreach (DataRow drowWildcard in dsWildcards.Tables[0].Rows)
                     {
                         // Split form of the pattern. Runs of literal text and single "*" entries
                         // alternate, and consecutive stars are collapsed into one entry. For
@@ -146,7 +146,7 @@ namespace GroupAdminWildCard_DLL
                         // and above.
                         int iNoOfStar = 0;
 
-                        strWildcard = drowTemp["Wildcard"].ToString().Trim();
+                        strWildcard = drowWildcard["Wildcard"].ToString().Trim();
 
                         if (!strWildcard.Equals(string.Empty))
                         {
@@ -261,40 +261,40 @@ namespace GroupAdminWildCard_DLL
 							// Chooses the name source for the item type. For HostIPv4 and HostIPv6
 							// the address column is matched, and HostName is also fetched because
 							// memberships are stored by host name.
-							if (drowTemp["ItemType"].ToString() == "Feature")
+							if (drowWildcard["ItemType"].ToString() == "Feature")
 							{
 								strQuery = "SELECT AppName AS ItemName FROM tblAppName";
 							}
-							else if (drowTemp["ItemType"].ToString() == "Server")
+							else if (drowWildcard["ItemType"].ToString() == "Server")
 							{
 								strQuery = "SELECT ServerName AS ItemName FROM tblServerNames";
 							}
-							else if (drowTemp["ItemType"].ToString() == "User")
+							else if (drowWildcard["ItemType"].ToString() == "User")
 							{
 								strQuery = "SELECT UserName AS ItemName FROM tblUserDetails";
 							}
-							else if (drowTemp["ItemType"].ToString() == "Host" || drowTemp["ItemType"].ToString() == "HostIPv4" || drowTemp["ItemType"].ToString() == "HostIPv6")
+							else if (drowWildcard["ItemType"].ToString() == "Host" || drowWildcard["ItemType"].ToString() == "HostIPv4" || drowWildcard["ItemType"].ToString() == "HostIPv6")
 							{
-								string strHostMemeber = drowTemp["ItemType"].ToString().Trim() == "Host" ? "HostName" : drowTemp["ItemType"].ToString().Trim();
-								if (drowTemp["ItemType"].ToString() == "HostIPv4" || drowTemp["ItemType"].ToString() == "HostIPv6")
+								string strHostColumn = drowWildcard["ItemType"].ToString().Trim() == "Host" ? "HostName" : drowWildcard["ItemType"].ToString().Trim();
+								if (drowWildcard["ItemType"].ToString() == "HostIPv4" || drowWildcard["ItemType"].ToString() == "HostIPv6")
 								{
-									strQuery = "SELECT " + strHostMemeber + " AS ItemName,HostName FROM tblHostDetails";
+									strQuery = "SELECT " + strHostColumn + " AS ItemName,HostName FROM tblHostDetails";
 								}
 								else
 								{
-									strQuery = "SELECT " + strHostMemeber + " AS ItemName FROM tblHostDetails";
+									strQuery = "SELECT " + strHostColumn + " AS ItemName FROM tblHostDetails";
 								}
 							}
 
-                            cmdVarQuery = dbVarDb.GetSqlStringCommand(strQuery);
-                            cmdVarQuery.CommandTimeout = 0;
-                            foreach (DataRow dr_Temp in dbVarDb.ExecuteDataSet(cmdVarQuery).Tables[0].Rows)
+                            cmdQuery = db.GetSqlStringCommand(strQuery);
+                            cmdQuery.CommandTimeout = 0;
+                            foreach (DataRow drowItem in db.ExecuteDataSet(cmdQuery).Tables[0].Rows)
                             {
                                 strItem = string.Empty;
                                 bFetchUser = false;
                                 // Names are trimmed before matching, so leading and trailing
                                 // spaces never affect a match.
-                                strItem = dr_Temp["ItemName"].ToString().Trim();
+                                strItem = drowItem["ItemName"].ToString().Trim();
 
                                 switch (iCase)
                                 {
@@ -869,23 +869,23 @@ namespace GroupAdminWildCard_DLL
 									// the count is zero. An empty strCountQuery means there is
 									// nothing to insert.
 									string strCountQuery = string.Empty;
-									if (drowTemp["ItemType"].ToString() == "Feature")
+									if (drowWildcard["ItemType"].ToString() == "Feature")
 									{
 										strCountQuery = "SELECT COUNT(AppName) FROM tblAppGroupsJunction WHERE AppName=@ItemName AND AppGroupName=@ItemGroup";
 										strQuery = "INSERT INTO tblAppGroupsJunction (AppName,AppGroupName) VALUES(@ItemName,@ItemGroup)";
 									}
-									else if (drowTemp["ItemType"].ToString() == "Server")
+									else if (drowWildcard["ItemType"].ToString() == "Server")
 									{
 										strCountQuery = "SELECT COUNT(ServerName) FROM tblServerGroupsJunction WHERE ServerName=@ItemName AND ServerGroupName=@ItemGroup";
 										strQuery = "INSERT INTO tblServerGroupsJunction (ServerName,ServerGroupName) VALUES(@ItemName,@ItemGroup)";
 									}
-									else if (drowTemp["ItemType"].ToString() == "User")
+									else if (drowWildcard["ItemType"].ToString() == "User")
 									{
 										string strGroupId = "SELECT GroupId FROM tblGroups WHERE GroupName=@ItemGroup";
-										cmdVarQuery = dbVarDb.GetSqlStringCommand(strGroupId);
-										cmdVarQuery.CommandTimeout = 0;
-										dbVarDb.AddInParameter(cmdVarQuery, "@ItemGroup", DbType.String, drowTemp["ItemGroup"].ToString());
-										object objGroupId = dbVarDb.ExecuteScalar(cmdVarQuery);
+										cmdQuery = db.GetSqlStringCommand(strGroupId);
+										cmdQuery.CommandTimeout = 0;
+										db.AddInParameter(cmdQuery, "@ItemGroup", DbType.String, drowWildcard["ItemGroup"].ToString());
+										object objGroupId = db.ExecuteScalar(cmdQuery);
 										// The group id is cast to int, which assumes the id column
 										// is an integer. A missing group, a NULL id or an id of 0
 										// means no membership is written. The id is built into the
@@ -900,27 +900,27 @@ namespace GroupAdminWildCard_DLL
 											strCountQuery = string.Empty;
 										}
 									}
-									else if (drowTemp["ItemType"].ToString() == "Host" || drowTemp["ItemType"].ToString() == "HostIPv4" || drowTemp["ItemType"].ToString() == "HostIPv6")
+									else if (drowWildcard["ItemType"].ToString() == "Host" || drowWildcard["ItemType"].ToString() == "HostIPv4" || drowWildcard["ItemType"].ToString() == "HostIPv6")
 									{
 										string strHostGroupId = "SELECT HostGroupId FROM tblHostGroups WHERE HostGroupName=@ItemGroup";
-										cmdVarQuery = dbVarDb.GetSqlStringCommand(strHostGroupId);
-										cmdVarQuery.CommandTimeout = 0;
-										dbVarDb.AddInParameter(cmdVarQuery, "@ItemGroup", DbType.String, drowTemp["ItemGroup"].ToString());
-										object objHGroupId = dbVarDb.ExecuteScalar(cmdVarQuery);
-										if (drowTemp["ItemType"].ToString() == "HostIPv4" || drowTemp["ItemType"].ToString() == "HostIPv6")
+										cmdQuery = db.GetSqlStringCommand(strHostGroupId);
+										cmdQuery.CommandTimeout = 0;
+										db.AddInParameter(cmdQuery, "@ItemGroup", DbType.String, drowWildcard["ItemGroup"].ToString());
+										object objHostGroupId = db.ExecuteScalar(cmdQuery);
+										if (drowWildcard["ItemType"].ToString() == "HostIPv4" || drowWildcard["ItemType"].ToString() == "HostIPv6")
 										{
 											// IP-based host patterns store the membership by host
 											// name, so the matched address is replaced with the
 											// row's HostName. If the host name is empty, no insert
 											// is made.
-											strItem = dr_Temp["HostName"].ToString().Trim();
+											strItem = drowItem["HostName"].ToString().Trim();
 										}
 										if (!String.IsNullOrEmpty(strItem))
 										{
-											if (objHGroupId != null && !objHGroupId.Equals(DBNull.Value) && !objHGroupId.Equals(0))
+											if (objHostGroupId != null && !objHostGroupId.Equals(DBNull.Value) && !objHostGroupId.Equals(0))
 											{
-												strCountQuery = "SELECT COUNT(HostName) FROM tblUserNameHostGroup WHERE HostName=@ItemName AND HostGroupId=" + (int)objHGroupId + "";
-												strQuery = "INSERT INTO tblUserNameHostGroup (HostName,HostGroupId) VALUES(@ItemName," + (int)objHGroupId + ")";
+												strCountQuery = "SELECT COUNT(HostName) FROM tblUserNameHostGroup WHERE HostName=@ItemName AND HostGroupId=" + (int)objHostGroupId + "";
+												strQuery = "INSERT INTO tblUserNameHostGroup (HostName,HostGroupId) VALUES(@ItemName," + (int)objHostGroupId + ")";
 											}
 											else
 											{
@@ -934,24 +934,24 @@ namespace GroupAdminWildCard_DLL
 									}
 									if (strCountQuery != string.Empty)
 									{
-										cmdVarQuery = dbVarDb.GetSqlStringCommand(strCountQuery);
-										cmdVarQuery.CommandTimeout = 0;
-										dbVarDb.AddInParameter(cmdVarQuery, "@ItemName", DbType.String, strItem);
+										cmdQuery = db.GetSqlStringCommand(strCountQuery);
+										cmdQuery.CommandTimeout = 0;
+										db.AddInParameter(cmdQuery, "@ItemName", DbType.String, strItem);
 										// @ItemGroup is also supplied to queries that do not
 										// reference it. Both the count and the insert receive the
 										// same parameter set.
-										dbVarDb.AddInParameter(cmdVarQuery, "@ItemGroup", DbType.String, drowTemp["ItemGroup"].ToString());
-										object objCount = dbVarDb.ExecuteScalar(cmdVarQuery);
+										db.AddInParameter(cmdQuery, "@ItemGroup", DbType.String, drowWildcard["ItemGroup"].ToString());
+										object objCount = db.ExecuteScalar(cmdQuery);
 										// The row is inserted only when the count is 0 or NULL.
 										// This keeps repeated runs idempotent for each name and
 										// group pair.
 										if (objCount.Equals(DBNull.Value) || objCount.Equals(0))
 										{
-											cmdVarQuery = dbVarDb.GetSqlStringCommand(strQuery);
-											cmdVarQuery.CommandTimeout = 0;
-											dbVarDb.AddInParameter(cmdVarQuery, "@ItemName", DbType.String, strItem);
-											dbVarDb.AddInParameter(cmdVarQuery, "@ItemGroup", DbType.String, drowTemp["ItemGroup"].ToString());
-											dbVarDb.ExecuteNonQuery(cmdVarQuery);
+											cmdQuery = db.GetSqlStringCommand(strQuery);
+											cmdQuery.CommandTimeout = 0;
+											db.AddInParameter(cmdQuery, "@ItemName", DbType.String, strItem);
+											db.AddInParameter(cmdQuery, "@ItemGroup", DbType.String, drowWildcard["ItemGroup"].ToString());
+											db.ExecuteNonQuery(cmdQuery);
 										}
 										else
 										{
