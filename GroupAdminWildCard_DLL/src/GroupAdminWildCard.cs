@@ -135,13 +135,13 @@ namespace GroupAdminWildCard_DLL
                         // Split form of the pattern. Runs of literal text and single "*" entries
                         // alternate, and consecutive stars are collapsed into one entry. For
                         // example, "ab**c?d*" becomes ["ab","*","c?d","*"] with iNoOfStar = 2.
-                        List<string> strarrayWildcard = new List<string>();
+                        List<string> lstWildcardParts = new List<string>();
                         string strWord = string.Empty;
-                        string strWordSecondPosition = string.Empty;
+                        string strLastChar = string.Empty;
                         strWildcard = string.Empty;
-                        bool bFetchUser = false;
+                        bool bMatched = false;
                         strWildcardName = string.Empty;
-                        // Counts the "*" entries in strarrayWildcard after collapsing. The
+                        // Counts the "*" entries in lstWildcardParts after collapsing. The
                         // matching branches below pick their strategy from this count: 1, 2, or 3
                         // and above.
                         int iNoOfStar = 0;
@@ -163,21 +163,21 @@ namespace GroupAdminWildCard_DLL
                                         // A '*' is added only if the previous entry is not already
                                         // "*". This keeps stars and words alternating, which the
                                         // index arithmetic below depends on.
-                                        if (!(strarrayWildcard.Count > 0 && (strarrayWildcard[(strarrayWildcard.Count - 1)].Equals("*"))))
+                                        if (!(lstWildcardParts.Count > 0 && (lstWildcardParts[(lstWildcardParts.Count - 1)].Equals("*"))))
                                         {
                                             if (!strWord.Equals(string.Empty))
                                             {
-                                                strarrayWildcard.Add(strWord);
+                                                lstWildcardParts.Add(strWord);
                                                 strWord = string.Empty;
                                             }
-                                            strarrayWildcard.Add(Convert.ToString(strWildcard[i]));
+                                            lstWildcardParts.Add(Convert.ToString(strWildcard[i]));
                                             iNoOfStar += 1;
                                         }
                                         else if (!strWord.Equals(string.Empty))
                                         {
-                                            strarrayWildcard.Add(strWord);
+                                            lstWildcardParts.Add(strWord);
                                             strWord = string.Empty;
-                                            strarrayWildcard.Add(Convert.ToString(strWildcard[i]));
+                                            lstWildcardParts.Add(Convert.ToString(strWildcard[i]));
                                             iNoOfStar += 1;
                                         }
 
@@ -188,18 +188,18 @@ namespace GroupAdminWildCard_DLL
                                     }
                                     // Remembers the last character of the pattern, used for the
                                     // trailing-token check after the loop.
-                                    strWordSecondPosition = Convert.ToString(strWildcard[i]);
+                                    strLastChar = Convert.ToString(strWildcard[i]);
                                 }
 
                                 // Flushes the literal text that follows the last star. A trailing
                                 // star produces no extra entry, so the list then ends with "*".
                                 if (!strWord.Trim().Equals(string.Empty))
                                 {
-                                    strarrayWildcard.Add(strWord);
+                                    lstWildcardParts.Add(strWord);
                                 }
-                                else if (!strWordSecondPosition.Trim().Equals(string.Empty) && (!strarrayWildcard[(strarrayWildcard.Count - 1)].Equals("*")))
+                                else if (!strLastChar.Trim().Equals(string.Empty) && (!lstWildcardParts[(lstWildcardParts.Count - 1)].Equals("*")))
                                 {
-                                    strarrayWildcard.Add(strWordSecondPosition);
+                                    lstWildcardParts.Add(strLastChar);
                                 }
                             }//Implementation of a case statement,if wildcard contains only '?' before or after a string then case-2.
                             else if (strWildcard.Contains("?"))
@@ -215,21 +215,21 @@ namespace GroupAdminWildCard_DLL
                                 {
                                     if (strWildcard[i].Equals(Convert.ToChar("*")))
                                     {
-                                        if (!(strarrayWildcard.Count > 0 && (strarrayWildcard[(strarrayWildcard.Count - 1)].Equals("*"))))
+                                        if (!(lstWildcardParts.Count > 0 && (lstWildcardParts[(lstWildcardParts.Count - 1)].Equals("*"))))
                                         {
                                             if (!strWord.Equals(string.Empty))
                                             {
-                                                strarrayWildcard.Add(strWord);
+                                                lstWildcardParts.Add(strWord);
                                                 strWord = string.Empty;
                                             }
-                                            strarrayWildcard.Add(Convert.ToString(strWildcard[i]));
+                                            lstWildcardParts.Add(Convert.ToString(strWildcard[i]));
                                             iNoOfStar += 1;
                                         }
                                         else if (!strWord.Equals(string.Empty))
                                         {
-                                            strarrayWildcard.Add(strWord);
+                                            lstWildcardParts.Add(strWord);
                                             strWord = string.Empty;
-                                            strarrayWildcard.Add(Convert.ToString(strWildcard[i]));
+                                            lstWildcardParts.Add(Convert.ToString(strWildcard[i]));
                                             iNoOfStar += 1;
                                         }
 
@@ -238,16 +238,16 @@ namespace GroupAdminWildCard_DLL
                                     {
                                         strWord += strWildcard[i].ToString();
                                     }
-                                    strWordSecondPosition = Convert.ToString(strWildcard[i]);
+                                    strLastChar = Convert.ToString(strWildcard[i]);
                                 }
 
                                 if (!strWord.Trim().Equals(string.Empty))
                                 {
-                                    strarrayWildcard.Add(strWord);
+                                    lstWildcardParts.Add(strWord);
                                 }
-                                else if (!strWordSecondPosition.Trim().Equals(string.Empty) && (!strarrayWildcard[(strarrayWildcard.Count - 1)].Equals("*")))
+                                else if (!strLastChar.Trim().Equals(string.Empty) && (!lstWildcardParts[(lstWildcardParts.Count - 1)].Equals("*")))
                                 {
-                                    strarrayWildcard.Add(strWordSecondPosition);
+                                    lstWildcardParts.Add(strLastChar);
                                 }
 
 
@@ -291,7 +291,7 @@ namespace GroupAdminWildCard_DLL
                             foreach (DataRow drowItem in db.ExecuteDataSet(cmdQuery).Tables[0].Rows)
                             {
                                 strItem = string.Empty;
-                                bFetchUser = false;
+                                bMatched = false;
                                 // Names are trimmed before matching, so leading and trailing
                                 // spaces never affect a match.
                                 strItem = drowItem["ItemName"].ToString().Trim();
@@ -306,7 +306,7 @@ namespace GroupAdminWildCard_DLL
                                         // Only non-empty names are tested. A name that starts with
                                         // the raw pattern text is also skipped, because IndexOf
                                         // returns 0 for it.
-                                        if (!(strItem != string.Empty && strItem.IndexOf(strWildcard, 0, System.StringComparison.CurrentCultureIgnoreCase) != 0 && strarrayWildcard.Count > 0 && strItem.Length >= 0))
+                                        if (!(strItem != string.Empty && strItem.IndexOf(strWildcard, 0, System.StringComparison.CurrentCultureIgnoreCase) != 0 && lstWildcardParts.Count > 0 && strItem.Length >= 0))
                                         {
 
                                         }
@@ -321,88 +321,88 @@ namespace GroupAdminWildCard_DLL
                                                 // characters at the start or end of the name. The
                                                 // check is position-wise when the part contains '?',
                                                 // and case-insensitive otherwise.
-                                                if ((strarrayWildcard[0]).Equals("*"))
+                                                if ((lstWildcardParts[0]).Equals("*"))
                                                 {
-                                                    if (((strarrayWildcard[(strarrayWildcard.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains(Convert.ToChar("?")))
                                                     {
-                                                        string strWordTemp = string.Empty;
-                                                        if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                        string strItemPart = string.Empty;
+                                                        if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
                                                         {
-                                                            strWordTemp = strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length);
-                                                            bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[(strarrayWildcard.Count - 1)]));
+                                                            strItemPart = strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length);
+                                                            bMatched = StringCheckMethod(strItemPart, (lstWildcardParts[(lstWildcardParts.Count - 1)]));
                                                         }
 
                                                     }
-                                                    else if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                    else if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
                                                     {
-                                                            if (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                            if (string.Compare(strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length), (lstWildcardParts[(lstWildcardParts.Count - 1)]), true) == 0)
                                                             {
-                                                                bFetchUser = true;
+                                                                bMatched = true;
                                                             }
                                                     }
                                                 }
-                                                else if ((strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
+                                                else if ((lstWildcardParts[(lstWildcardParts.Count - 1)]).Equals("*"))
                                                 {
-                                                    if (((strarrayWildcard[0])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[0])).Contains(Convert.ToChar("?")))
                                                     {
-                                                        string strWordTemp = string.Empty;
-                                                        if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                        string strItemPart = string.Empty;
+                                                        if (strItem.Length >= (lstWildcardParts[0]).Length)
                                                         {
-                                                            strWordTemp = strItem.Substring(0, (strarrayWildcard[0]).Length);
-                                                            bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[0]));
+                                                            strItemPart = strItem.Substring(0, (lstWildcardParts[0]).Length);
+                                                            bMatched = StringCheckMethod(strItemPart, (lstWildcardParts[0]));
                                                         }
 
                                                     }
-                                                    else if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                    else if (strItem.Length >= (lstWildcardParts[0]).Length)
                                                     {
-                                                            if (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0)
+                                                            if (string.Compare(strItem.Substring(0, (lstWildcardParts[0]).Length), (lstWildcardParts[0]), true) == 0)
                                                             {
-                                                                bFetchUser = true;
+                                                                bMatched = true;
                                                             }
                                                     }
 
                                                 }
                                                 else
                                                 {
-                                                    if (((strarrayWildcard[0])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[0])).Contains(Convert.ToChar("?")))
                                                     {
-                                                        string strWordTemp = string.Empty;
-                                                        if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                        string strItemPart = string.Empty;
+                                                        if (strItem.Length >= (lstWildcardParts[0]).Length)
                                                         {
-                                                            strWordTemp = strItem.Substring(0, (strarrayWildcard[0]).Length);
-                                                            bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[0]));
+                                                            strItemPart = strItem.Substring(0, (lstWildcardParts[0]).Length);
+                                                            bMatched = StringCheckMethod(strItemPart, (lstWildcardParts[0]));
                                                         }
 
                                                     }
-                                                    else if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                    else if (strItem.Length >= (lstWildcardParts[0]).Length)
                                                     {
-                                                            if (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0)
+                                                            if (string.Compare(strItem.Substring(0, (lstWildcardParts[0]).Length), (lstWildcardParts[0]), true) == 0)
                                                             {
-                                                                bFetchUser = true;
+                                                                bMatched = true;
                                                             }
                                                     }
 
                                                     // For "prefix*suffix", the suffix is checked only
-                                                    // after the prefix has matched. bFetchUser is reset
+                                                    // after the prefix has matched. bMatched is reset
                                                     // first so that only the suffix result counts.
-                                                    if (bFetchUser)
+                                                    if (bMatched)
                                                     {
-                                                        bFetchUser = false;
-                                                        if (((strarrayWildcard[(strarrayWildcard.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                        bMatched = false;
+                                                        if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains(Convert.ToChar("?")))
                                                         {
-                                                            string strWordTemp = string.Empty;
-                                                            if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                            string strItemPart = string.Empty;
+                                                            if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
                                                             {
-                                                                strWordTemp = strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length);
-                                                                bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[(strarrayWildcard.Count - 1)]));
+                                                                strItemPart = strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length);
+                                                                bMatched = StringCheckMethod(strItemPart, (lstWildcardParts[(lstWildcardParts.Count - 1)]));
                                                             }
 
                                                         }
-                                                        else if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                        else if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
                                                         {
-                                                                if (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                                if (string.Compare(strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length), (lstWildcardParts[(lstWildcardParts.Count - 1)]), true) == 0)
                                                                 {
-                                                                    bFetchUser = true;
+                                                                    bMatched = true;
                                                                 }
                                                         }
                                                     }
@@ -417,115 +417,115 @@ namespace GroupAdminWildCard_DLL
                                                 // anywhere in the name. Note that string.Contains
                                                 // here is case-sensitive, while the prefix and
                                                 // suffix comparisons ignore case.
-                                                if (((strarrayWildcard[0])).Equals("*") && ((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                if (((lstWildcardParts[0])).Equals("*") && ((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    if (((strarrayWildcard[1])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[1])).Contains(Convert.ToChar("?")))
                                                     {
-                                                        bFetchUser = ContainStringCheckMethod(strItem, (strarrayWildcard[1]), 0);
+                                                        bMatched = ContainStringCheckMethod(strItem, (lstWildcardParts[1]), 0);
                                                     }
-                                                    else if (strItem.Length >= (strarrayWildcard[1]).Length)
+                                                    else if (strItem.Length >= (lstWildcardParts[1]).Length)
                                                     {
-                                                        if (strItem.Contains(strarrayWildcard[1]))
+                                                        if (strItem.Contains(lstWildcardParts[1]))
                                                         {
-                                                            bFetchUser = true;
+                                                            bMatched = true;
                                                         }
                                                     }
                                                 }
-                                                else if (((strarrayWildcard[0])).Equals("*") && !(strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
+                                                else if (((lstWildcardParts[0])).Equals("*") && !(lstWildcardParts[(lstWildcardParts.Count - 1)]).Equals("*"))
                                                 {
-                                                    if (((strarrayWildcard[1])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[1])).Contains(Convert.ToChar("?")))
                                                     {
-                                                        bFetchUser = ContainStringCheckMethod(strItem, (strarrayWildcard[1]), 0);
+                                                        bMatched = ContainStringCheckMethod(strItem, (lstWildcardParts[1]), 0);
                                                     }
-                                                    else if (strItem.Length >= (strarrayWildcard[1]).Length)
+                                                    else if (strItem.Length >= (lstWildcardParts[1]).Length)
                                                     {
-                                                        if (strItem.Contains(strarrayWildcard[1]))
+                                                        if (strItem.Contains(lstWildcardParts[1]))
                                                         {
-                                                            bFetchUser = true;
+                                                            bMatched = true;
                                                         }
                                                     }
 
-                                                    if (bFetchUser)
+                                                    if (bMatched)
                                                     {
-                                                        bFetchUser = false;
-                                                        if (((strarrayWildcard[(strarrayWildcard.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                        bMatched = false;
+                                                        if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains(Convert.ToChar("?")))
                                                         {
-                                                            string strWordTemp = string.Empty;
-                                                            if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                            string strItemPart = string.Empty;
+                                                            if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
                                                             {
-                                                                strWordTemp = strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length);
-                                                                bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[(strarrayWildcard.Count - 1)]));
+                                                                strItemPart = strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length);
+                                                                bMatched = StringCheckMethod(strItemPart, (lstWildcardParts[(lstWildcardParts.Count - 1)]));
                                                             }
 
                                                         }
-                                                        else if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                        else if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
                                                         {
-                                                                if (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                                if (string.Compare(strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length), (lstWildcardParts[(lstWildcardParts.Count - 1)]), true) == 0)
                                                                 {
-                                                                    bFetchUser = true;
+                                                                    bMatched = true;
                                                                 }
                                                         }
                                                     }
 
                                                 }
-                                                else if (!(strarrayWildcard[0]).Equals("*"))
+                                                else if (!(lstWildcardParts[0]).Equals("*"))
                                                 {
-                                                    if (((strarrayWildcard[0])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[0])).Contains(Convert.ToChar("?")))
                                                     {
-                                                        string strWordTemp = string.Empty;
-                                                        if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                        string strItemPart = string.Empty;
+                                                        if (strItem.Length >= (lstWildcardParts[0]).Length)
                                                         {
-                                                            strWordTemp = strItem.Substring(0, (strarrayWildcard[0]).Length);
-                                                            bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[0]));
+                                                            strItemPart = strItem.Substring(0, (lstWildcardParts[0]).Length);
+                                                            bMatched = StringCheckMethod(strItemPart, (lstWildcardParts[0]));
                                                         }
 
                                                     }
-                                                    else if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                    else if (strItem.Length >= (lstWildcardParts[0]).Length)
                                                     {
-                                                            if (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0)
+                                                            if (string.Compare(strItem.Substring(0, (lstWildcardParts[0]).Length), (lstWildcardParts[0]), true) == 0)
                                                             {
-                                                                bFetchUser = true;
+                                                                bMatched = true;
                                                             }
                                                     }
 
-                                                    if (bFetchUser)
+                                                    if (bMatched)
                                                     {
-                                                        bFetchUser = false;
+                                                        bMatched = false;
                                                         // For "prefix*middle*", index 2 is the middle word
                                                         // that must occur somewhere in the name.
-                                                        if (((strarrayWildcard[2])).Contains(Convert.ToChar("?")))
+                                                        if (((lstWildcardParts[2])).Contains(Convert.ToChar("?")))
                                                         {
-                                                            bFetchUser = ContainStringCheckMethod(strItem, (strarrayWildcard[2]), 0);
+                                                            bMatched = ContainStringCheckMethod(strItem, (lstWildcardParts[2]), 0);
                                                         }
-                                                        else if (strItem.Length >= (strarrayWildcard[2]).Length)
+                                                        else if (strItem.Length >= (lstWildcardParts[2]).Length)
                                                         {
-                                                            if (strItem.Contains(strarrayWildcard[2]))
+                                                            if (strItem.Contains(lstWildcardParts[2]))
                                                             {
-                                                                bFetchUser = true;
+                                                                bMatched = true;
                                                             }
                                                         }
                                                     }
 
                                                     // For "prefix*middle*suffix" the suffix, the last entry,
                                                     // must also end the name.
-                                                    if (bFetchUser && !(strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
+                                                    if (bMatched && !(lstWildcardParts[(lstWildcardParts.Count - 1)]).Equals("*"))
                                                     {
-                                                        bFetchUser = false;
-                                                        if (((strarrayWildcard[(strarrayWildcard.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                        bMatched = false;
+                                                        if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains(Convert.ToChar("?")))
                                                         {
-                                                            string strWordTemp = string.Empty;
-                                                            if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                            string strItemPart = string.Empty;
+                                                            if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
                                                             {
-                                                                strWordTemp = strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length);
-                                                                bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[(strarrayWildcard.Count - 1)]));
+                                                                strItemPart = strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length);
+                                                                bMatched = StringCheckMethod(strItemPart, (lstWildcardParts[(lstWildcardParts.Count - 1)]));
                                                             }
 
                                                         }
-                                                        else if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                        else if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
                                                         {
-                                                                if (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                                if (string.Compare(strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length), (lstWildcardParts[(lstWildcardParts.Count - 1)]), true) == 0)
                                                                 {
-                                                                    bFetchUser = true;
+                                                                    bMatched = true;
                                                                 }
                                                         }
                                                     }
@@ -533,129 +533,129 @@ namespace GroupAdminWildCard_DLL
                                             }//case-1_3
                                             else if (iNoOfStar >= 3)
                                             {
-                                                // With three or more stars, ipos is set to the index
+                                                // With three or more stars, iFirstWord is set to the index
                                                 // of the first word still to be searched with
                                                 // Contains. Words then sit at every second index.
-                                                // For example, in ["*","a","*","b","*"] ipos is 1
+                                                // For example, in ["*","a","*","b","*"] iFirstWord is 1
                                                 // and the words tested are "a" and "b". It stays -1
                                                 // when a required prefix or suffix fails, and the
                                                 // name is then rejected.
-                                                int ipos = -1;
-                                                if (((strarrayWildcard[0])).Equals("*") && ((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                int iFirstWord = -1;
+                                                if (((lstWildcardParts[0])).Equals("*") && ((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    ipos = 1;
+                                                    iFirstWord = 1;
                                                 }
-                                                else if (!((strarrayWildcard[0])).Equals("*") && !((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                else if (!((lstWildcardParts[0])).Equals("*") && !((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    if (((strarrayWildcard[0])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[0])).Contains(Convert.ToChar("?")))
                                                     {
-                                                        string strWordTemp = string.Empty;
-                                                        if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                        string strItemPart = string.Empty;
+                                                        if (strItem.Length >= (lstWildcardParts[0]).Length)
                                                         {
-                                                            strWordTemp = strItem.Substring(0, (strarrayWildcard[0]).Length);
-                                                            bFetchUser = StringCheckMethod(strWordTemp, (strarrayWildcard[0]));
+                                                            strItemPart = strItem.Substring(0, (lstWildcardParts[0]).Length);
+                                                            bMatched = StringCheckMethod(strItemPart, (lstWildcardParts[0]));
                                                         }
                                                     }
-                                                    else if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                    else if (strItem.Length >= (lstWildcardParts[0]).Length)
                                                     {
-                                                            if (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0)
+                                                            if (string.Compare(strItem.Substring(0, (lstWildcardParts[0]).Length), (lstWildcardParts[0]), true) == 0)
                                                             {
-                                                                bFetchUser = true;
+                                                                bMatched = true;
                                                             }
                                                     }
 
-                                                    if (bFetchUser)
+                                                    if (bMatched)
                                                     {
-                                                        ipos = -1;
-                                                        if (((strarrayWildcard[(strarrayWildcard.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                        iFirstWord = -1;
+                                                        if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains(Convert.ToChar("?")))
                                                         {
-                                                            string strWordTemp = string.Empty;
-                                                            if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                            string strItemPart = string.Empty;
+                                                            if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
                                                             {
-                                                                strWordTemp = strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length);
-                                                                if (StringCheckMethod(strWordTemp, (strarrayWildcard[(strarrayWildcard.Count - 1)])))
+                                                                strItemPart = strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length);
+                                                                if (StringCheckMethod(strItemPart, (lstWildcardParts[(lstWildcardParts.Count - 1)])))
                                                                 {
                                                                     // Both ends are anchored, so the scan starts at
                                                                     // index 2, the first inner word. The loop also
                                                                     // re-tests the suffix entry with Contains, which the
                                                                     // earlier check already satisfies.
-                                                                    ipos = 2;
+                                                                    iFirstWord = 2;
                                                                 }
                                                             }
                                                         }
-                                                        else if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                        else if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
                                                         {
-                                                                if (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                                if (string.Compare(strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length), (lstWildcardParts[(lstWildcardParts.Count - 1)]), true) == 0)
                                                                 {
-                                                                    ipos = 2;
+                                                                    iFirstWord = 2;
                                                                 }
                                                         }
                                                     }
                                                 }
-                                                else if (((strarrayWildcard[0])).Equals("*") && !((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                else if (((lstWildcardParts[0])).Equals("*") && !((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    if (((strarrayWildcard[(strarrayWildcard.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains(Convert.ToChar("?")))
                                                     {
-                                                        string strWordTemp = string.Empty;
-                                                        if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                        string strItemPart = string.Empty;
+                                                        if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
                                                         {
-                                                            strWordTemp = strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length);
-                                                            if (StringCheckMethod(strWordTemp, (strarrayWildcard[(strarrayWildcard.Count - 1)])))
+                                                            strItemPart = strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length);
+                                                            if (StringCheckMethod(strItemPart, (lstWildcardParts[(lstWildcardParts.Count - 1)])))
                                                             {
-                                                                ipos = 1;
+                                                                iFirstWord = 1;
                                                             }
                                                         }
                                                     }
-                                                    else if (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length)
+                                                    else if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
                                                     {
-                                                            if (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                            if (string.Compare(strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length), (lstWildcardParts[(lstWildcardParts.Count - 1)]), true) == 0)
                                                             {
-                                                                ipos = 1;
+                                                                iFirstWord = 1;
                                                             }
                                                     }
                                                 }
-                                                else if (!((strarrayWildcard[0])).Equals("*") && ((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                else if (!((lstWildcardParts[0])).Equals("*") && ((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    if (((strarrayWildcard[0])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[0])).Contains(Convert.ToChar("?")))
                                                     {
-                                                        string strWordTemp = string.Empty;
-                                                        if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                        string strItemPart = string.Empty;
+                                                        if (strItem.Length >= (lstWildcardParts[0]).Length)
                                                         {
-                                                            strWordTemp = strItem.Substring(0, (strarrayWildcard[0]).Length);
-                                                            if (StringCheckMethod(strWordTemp, (strarrayWildcard[0])))
+                                                            strItemPart = strItem.Substring(0, (lstWildcardParts[0]).Length);
+                                                            if (StringCheckMethod(strItemPart, (lstWildcardParts[0])))
                                                             {
-                                                                ipos = 0;
+                                                                iFirstWord = 0;
                                                             }
                                                         }
                                                     }
-                                                    else if (strItem.Length >= (strarrayWildcard[0]).Length)
+                                                    else if (strItem.Length >= (lstWildcardParts[0]).Length)
                                                     {
-                                                            if (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0)
+                                                            if (string.Compare(strItem.Substring(0, (lstWildcardParts[0]).Length), (lstWildcardParts[0]), true) == 0)
                                                             {
-                                                                ipos = 0;
+                                                                iFirstWord = 0;
                                                             }
                                                     }
                                                 }
 
-                                                if (ipos >= 0)
+                                                if (iFirstWord >= 0)
                                                 {
                                                     // Every word only has to occur somewhere in the
                                                     // name. Their order and overlap are not checked, so
                                                     // "*b*a*" also matches a name like "ab".
-                                                    for (int i = ipos; i <= ((strarrayWildcard.Count - 1)); i += 2)
+                                                    for (int i = iFirstWord; i <= ((lstWildcardParts.Count - 1)); i += 2)
                                                     {
-                                                        if (((strarrayWildcard[i]).Contains(Convert.ToChar("?"))))
+                                                        if (((lstWildcardParts[i]).Contains(Convert.ToChar("?"))))
                                                         {
-                                                            bFetchUser = ContainStringCheckMethod(strItem, (strarrayWildcard[i]), 0);
-                                                            if (!bFetchUser) break;
+                                                            bMatched = ContainStringCheckMethod(strItem, (lstWildcardParts[i]), 0);
+                                                            if (!bMatched) break;
                                                         }
-                                                        else if (strItem.Contains(strarrayWildcard[i]))
+                                                        else if (strItem.Contains(lstWildcardParts[i]))
                                                         {
-                                                            bFetchUser = true;
+                                                            bMatched = true;
                                                         }
                                                         else
                                                         {
-                                                            bFetchUser = false;
+                                                            bMatched = false;
                                                             break;
                                                         }
 
@@ -664,7 +664,7 @@ namespace GroupAdminWildCard_DLL
                                                 }
                                                 else
                                                 {
-                                                    bFetchUser = false;
+                                                    bMatched = false;
                                                 }
 
 
@@ -698,11 +698,11 @@ namespace GroupAdminWildCard_DLL
                                                     // breaks out of the loop immediately.
                                                     if (((strWildcard[i]).Equals(Convert.ToChar("?")) || ((strItem[i]).Equals(strWildcard[i]))))
                                                     {
-                                                        bFetchUser = true;
+                                                        bMatched = true;
                                                     }
                                                     else if (!((strWildcard[i]).Equals(Convert.ToChar("?"))))
                                                     {
-                                                        bFetchUser = false;
+                                                        bMatched = false;
                                                         break;
                                                     }
                                                 }
@@ -715,7 +715,7 @@ namespace GroupAdminWildCard_DLL
                                     //if wildcard contains only '*'
                                     case 3:
 
-                                        if (!(strItem != string.Empty && strarrayWildcard.Count > 0 && strItem.Length >= 0))
+                                        if (!(strItem != string.Empty && lstWildcardParts.Count > 0 && strItem.Length >= 0))
                                         {
 
                                         }
@@ -724,23 +724,23 @@ namespace GroupAdminWildCard_DLL
                                             //case-3_1
                                             if (iNoOfStar == 1)
                                             {
-                                                if ((strarrayWildcard[0]).Equals("*"))
+                                                if ((lstWildcardParts[0]).Equals("*"))
                                                 {
                                                     // Case-insensitive suffix match for "*suffix". The
                                                     // length guard comes first so that Substring never
                                                     // gets a negative start. A pattern of stars alone
                                                     // leaves just "*" in the list and matches every name.
-                                                    if (strarrayWildcard.Count == 1 || ((strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)))
+                                                    if (lstWildcardParts.Count == 1 || ((strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length) && (string.Compare(strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length), (lstWildcardParts[(lstWildcardParts.Count - 1)]), true) == 0)))
                                                     {
-                                                        bFetchUser = true;
+                                                        bMatched = true;
                                                     }
 
                                                 }
-                                                else if ((strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
+                                                else if ((lstWildcardParts[(lstWildcardParts.Count - 1)]).Equals("*"))
                                                 {
-                                                    if (strItem.Length >= (strarrayWildcard[0]).Length && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0))
+                                                    if (strItem.Length >= (lstWildcardParts[0]).Length && (string.Compare(strItem.Substring(0, (lstWildcardParts[0]).Length), (lstWildcardParts[0]), true) == 0))
                                                     {
-                                                        bFetchUser = true;
+                                                        bMatched = true;
                                                     }
                                                 }
                                                 else
@@ -748,97 +748,97 @@ namespace GroupAdminWildCard_DLL
                                                     // For "prefix*suffix" the prefix and suffix may
                                                     // overlap. For example, the pattern "ab*bc" matches
                                                     // the name "abc".
-                                                    if ((strItem.Length >= (strarrayWildcard[0]).Length) && (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0) && string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                    if ((strItem.Length >= (lstWildcardParts[0]).Length) && (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length) && (string.Compare(strItem.Substring(0, (lstWildcardParts[0]).Length), (lstWildcardParts[0]), true) == 0) && string.Compare(strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length), (lstWildcardParts[(lstWildcardParts.Count - 1)]), true) == 0)
                                                     {
-                                                        bFetchUser = true;
+                                                        bMatched = true;
                                                     }
                                                 }
                                             }//case-3_2
                                             else if (iNoOfStar == 2)
                                             {
-                                                if ((strarrayWildcard[0]).Equals("*") && ((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                if ((lstWildcardParts[0]).Equals("*") && ((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    if (strItem.Length >= (strarrayWildcard[1]).Length && strItem.Contains((strarrayWildcard[1])))
+                                                    if (strItem.Length >= (lstWildcardParts[1]).Length && strItem.Contains((lstWildcardParts[1])))
                                                     {
-                                                        bFetchUser = true;
+                                                        bMatched = true;
                                                     }
                                                 }
-                                                else if ((strarrayWildcard[0]).Equals("*") && !((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                else if ((lstWildcardParts[0]).Equals("*") && !((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
 
-                                                    if (((strItem.Length >= (strarrayWildcard[1]).Length) && (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && strItem.Contains((strarrayWildcard[1])) && string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0))
+                                                    if (((strItem.Length >= (lstWildcardParts[1]).Length) && (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length) && strItem.Contains((lstWildcardParts[1])) && string.Compare(strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length), (lstWildcardParts[(lstWildcardParts.Count - 1)]), true) == 0))
                                                     {
-                                                        bFetchUser = true;
+                                                        bMatched = true;
                                                     }
                                                 }
-                                                else if (!(strarrayWildcard[0]).Equals("*") && (strarrayWildcard[(strarrayWildcard.Count - 1)]).Equals("*"))
+                                                else if (!(lstWildcardParts[0]).Equals("*") && (lstWildcardParts[(lstWildcardParts.Count - 1)]).Equals("*"))
                                                 {
-                                                    if ((strItem.Length >= (strarrayWildcard[0]).Length) && (strItem.Length >= (strarrayWildcard[2]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0) && (strItem.Contains((strarrayWildcard[2]))))
+                                                    if ((strItem.Length >= (lstWildcardParts[0]).Length) && (strItem.Length >= (lstWildcardParts[2]).Length) && (string.Compare(strItem.Substring(0, (lstWildcardParts[0]).Length), (lstWildcardParts[0]), true) == 0) && (strItem.Contains((lstWildcardParts[2]))))
                                                     {
-                                                        bFetchUser = true;
+                                                        bMatched = true;
                                                     }
                                                 }
                                                 else
                                                 {
                                                     // "prefix*middle*suffix": both ends and the middle word.
-                                                    if ((strItem.Length >= (strarrayWildcard[0]).Length) && (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0) && (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0) && (strItem.Contains((strarrayWildcard[2]))))
+                                                    if ((strItem.Length >= (lstWildcardParts[0]).Length) && (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length) && (string.Compare(strItem.Substring(0, (lstWildcardParts[0]).Length), (lstWildcardParts[0]), true) == 0) && (string.Compare(strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length), (lstWildcardParts[(lstWildcardParts.Count - 1)]), true) == 0) && (strItem.Contains((lstWildcardParts[2]))))
                                                     {
-                                                        bFetchUser = true;
+                                                        bMatched = true;
                                                     }
                                                 }
                                             }
                                             else if (iNoOfStar >= 3)
                                             {
-                                                int ipos = -1;
-                                                if (((strarrayWildcard[0])).Equals("*") && ((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                int iFirstWord = -1;
+                                                if (((lstWildcardParts[0])).Equals("*") && ((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    ipos = 1;
+                                                    iFirstWord = 1;
                                                 }
-                                                else if (!((strarrayWildcard[0])).Equals("*") && !((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                else if (!((lstWildcardParts[0])).Equals("*") && !((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    if ((strItem.Length >= (strarrayWildcard[0]).Length) && (strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0) && string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0)
+                                                    if ((strItem.Length >= (lstWildcardParts[0]).Length) && (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length) && (string.Compare(strItem.Substring(0, (lstWildcardParts[0]).Length), (lstWildcardParts[0]), true) == 0) && string.Compare(strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length), (lstWildcardParts[(lstWildcardParts.Count - 1)]), true) == 0)
                                                     {
-                                                        ipos = 2;
+                                                        iFirstWord = 2;
                                                     }
                                                 }
-                                                else if (((strarrayWildcard[0])).Equals("*") && !((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                else if (((lstWildcardParts[0])).Equals("*") && !((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    if ((strItem.Length >= (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length) && (string.Compare(strItem.Substring(strItem.Length - (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length, (strarrayWildcard[(strarrayWildcard.Count - 1)]).Length), (strarrayWildcard[(strarrayWildcard.Count - 1)]), true) == 0))
+                                                    if ((strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length) && (string.Compare(strItem.Substring(strItem.Length - (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length, (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length), (lstWildcardParts[(lstWildcardParts.Count - 1)]), true) == 0))
                                                     {
-                                                        ipos = 1;
+                                                        iFirstWord = 1;
                                                     }
                                                 }
-                                                else if (!((strarrayWildcard[0])).Equals("*") && ((strarrayWildcard[(strarrayWildcard.Count - 1)])).Equals("*"))
+                                                else if (!((lstWildcardParts[0])).Equals("*") && ((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    if ((strItem.Length >= (strarrayWildcard[0]).Length) && (string.Compare(strItem.Substring(0, (strarrayWildcard[0]).Length), (strarrayWildcard[0]), true) == 0))
+                                                    if ((strItem.Length >= (lstWildcardParts[0]).Length) && (string.Compare(strItem.Substring(0, (lstWildcardParts[0]).Length), (lstWildcardParts[0]), true) == 0))
                                                     {
-                                                        ipos = 0;
+                                                        iFirstWord = 0;
                                                     }
                                                 }
 
-                                                if (ipos >= 0)
+                                                if (iFirstWord >= 0)
                                                 {
-                                                    for (int i = ipos; i <= ((strarrayWildcard.Count - 1)); i += 2)
+                                                    for (int i = iFirstWord; i <= ((lstWildcardParts.Count - 1)); i += 2)
                                                     {
 
                                                         // A word longer than the name cannot occur in it, so
                                                         // it fails the name like a word that is not found.
-                                                        if ((strItem.Length >= (strarrayWildcard[i]).Length))
+                                                        if ((strItem.Length >= (lstWildcardParts[i]).Length))
                                                         {
-                                                            if ((strItem.Contains(strarrayWildcard[i])))
+                                                            if ((strItem.Contains(lstWildcardParts[i])))
                                                             {
-                                                                bFetchUser = true;
+                                                                bMatched = true;
                                                             }
                                                             else
                                                             {
-                                                                bFetchUser = false;
+                                                                bMatched = false;
                                                                 break;
                                                             }
 
                                                         }
                                                         else
                                                         {
-                                                            bFetchUser = false;
+                                                            bMatched = false;
                                                             break;
                                                         }
 
@@ -847,7 +847,7 @@ namespace GroupAdminWildCard_DLL
                                                 }
                                                 else
                                                 {
-                                                    bFetchUser = false;
+                                                    bMatched = false;
                                                 }
                                             }
                                         }
@@ -862,7 +862,7 @@ namespace GroupAdminWildCard_DLL
                                 //End Switch
 
                                 //External User DataInsertion
-                                if (bFetchUser)
+                                if (bMatched)
                                 {
 									// strCountQuery holds the existence-count query, while
 									// strQuery, the field, holds the insert that runs when
@@ -985,30 +985,30 @@ namespace GroupAdminWildCard_DLL
 
         #region "StringCheckMethod"
         /// <summary>
-        /// Compares two strings position by position, with '?' in strArrayWord matching any
-        /// character. It expects strArrayWord to be at least as long as strWordTemp. It returns
-        /// false for an empty strWordTemp and on the first case-sensitive mismatch. For example,
+        /// Compares two strings position by position, with '?' in strPatternWord matching any
+        /// character. It expects strPatternWord to be at least as long as strText. It returns
+        /// false for an empty strText and on the first case-sensitive mismatch. For example,
         /// ("abc","a?c") returns true.
         /// </summary>
-        private bool StringCheckMethod(string strWordTemp, string strArrayWord)
+        private bool StringCheckMethod(string strText, string strPatternWord)
         {
             bool bReturn = false;
             //Checking the User value with the wildcard
-            for (int i = 0; i < strWordTemp.Length; i++)
+            for (int i = 0; i < strText.Length; i++)
             {
-                if (!((strArrayWord[i]).Equals(Convert.ToChar("?"))))
+                if (!((strPatternWord[i]).Equals(Convert.ToChar("?"))))
                 {
-                    if (((strWordTemp[i]).Equals(strArrayWord[i])))
+                    if (((strText[i]).Equals(strPatternWord[i])))
                     {
                         bReturn = true;
                     }
-                    else if (!((strArrayWord[i]).Equals(Convert.ToChar("?"))))
+                    else if (!((strPatternWord[i]).Equals(Convert.ToChar("?"))))
                     {
                         bReturn = false;
                         break;
                     }
                 }
-                else if (((strArrayWord[i]).Equals(Convert.ToChar("?"))))
+                else if (((strPatternWord[i]).Equals(Convert.ToChar("?"))))
                 {
                     bReturn = true;
                 }
@@ -1021,35 +1021,35 @@ namespace GroupAdminWildCard_DLL
 
         #region "ContainStringCheckMethod"
         /// <summary>
-        /// Tests whether strArrayWord, which may contain '?', occurs anywhere in strWordTemp at or
-        /// after iPosition. It finds the first literal character of the pattern, tries a positional
+        /// Tests whether strPatternWord, which may contain '?', occurs anywhere in strText at or
+        /// after iStartPos. It finds the first literal character of the pattern, tries a positional
         /// match of the pattern placed so that this character falls there, and on failure retries
         /// one position further on. Any exception, including an out-of-range index, results in
         /// false.
         /// </summary>
-        private bool ContainStringCheckMethod(string strWordTemp, string strArrayWord, int iPosition)
+        private bool ContainStringCheckMethod(string strText, string strPatternWord, int iStartPos)
         {
             try
             {
                 bool bReturn = false;
                 //Checking the User value with the wildcard
-                int iArrayPos = 0;
-                int iTempPos = iPosition;
+                int iPatternPos = 0;
+                int iTextPos = iStartPos;
 
-                if (!(strWordTemp.Length >= strArrayWord.Length))
+                if (!(strText.Length >= strPatternWord.Length))
                 {
 
                 }
                 else
                 {
-                    for (iArrayPos = 0; iArrayPos < strArrayWord.Length; iArrayPos++)
+                    for (iPatternPos = 0; iPatternPos < strPatternWord.Length; iPatternPos++)
                     {
 
-                        if (!(((strArrayWord[iArrayPos]).Equals(Convert.ToChar("?")))))
+                        if (!(((strPatternWord[iPatternPos]).Equals(Convert.ToChar("?")))))
                         {
-                            for (iTempPos += iArrayPos; iTempPos < strWordTemp.Length; iTempPos++)
+                            for (iTextPos += iPatternPos; iTextPos < strText.Length; iTextPos++)
                             {
-                                if ((strWordTemp[iTempPos]).Equals(strArrayWord[iArrayPos]))
+                                if ((strText[iTextPos]).Equals(strPatternWord[iPatternPos]))
                                 {
                                     bReturn = true;
                                     break;
@@ -1074,17 +1074,17 @@ namespace GroupAdminWildCard_DLL
                         // The tail starts where the pattern's first character, a '?' or the
                         // literal one, falls. It must be at least as long as the pattern before a
                         // match is attempted.
-                        iTempPos -= iArrayPos;
-                        if (strWordTemp.Substring(iTempPos, strWordTemp.Length - iTempPos).Length >= strArrayWord.Length)
+                        iTextPos -= iPatternPos;
+                        if (strText.Substring(iTextPos, strText.Length - iTextPos).Length >= strPatternWord.Length)
                         {
-                            bReturn = InternalStringCheckMethod(strWordTemp.Substring(iTempPos, strWordTemp.Length - iTempPos), strArrayWord);
+                            bReturn = InternalStringCheckMethod(strText.Substring(iTextPos, strText.Length - iTextPos), strPatternWord);
                             if (!bReturn)
                             {
-                                if (iTempPos < strWordTemp.Length && ((strWordTemp.Length - iTempPos) >= strArrayWord.Length))
+                                if (iTextPos < strText.Length && ((strText.Length - iTextPos) >= strPatternWord.Length))
                                 {
                                     // The recursion advances the start by one. Its depth therefore
                                     // grows with the length of the name.
-                                    bReturn = ContainStringCheckMethod(strWordTemp, strArrayWord, ++iTempPos);
+                                    bReturn = ContainStringCheckMethod(strText, strPatternWord, ++iTextPos);
                                 }
                             }
                         }
@@ -1110,27 +1110,27 @@ namespace GroupAdminWildCard_DLL
 
         #region "InternalStringCheckMethod"
         /// <summary>
-        /// A prefix match of strArrayWord against strWordTemp where '?' matches any character. The
+        /// A prefix match of strPatternWord against strText where '?' matches any character. The
         /// result is true only if at least one literal character matched and none differed, so a
         /// pattern made entirely of '?' returns false.
         /// </summary>
-        private bool InternalStringCheckMethod(string strWordTemp, string strArrayWord)
+        private bool InternalStringCheckMethod(string strText, string strPatternWord)
         {
             bool bReturn = false;
             //Checking the User value with the wildcard
-            int iArrayPos = 0;
-            if ((strWordTemp.Length >= strArrayWord.Length))
+            int iPatternPos = 0;
+            if ((strText.Length >= strPatternWord.Length))
             {
 
-                for (iArrayPos = 0; iArrayPos < strArrayWord.Length; iArrayPos++)
+                for (iPatternPos = 0; iPatternPos < strPatternWord.Length; iPatternPos++)
                 {
-                    if (!((strArrayWord[iArrayPos]).Equals(Convert.ToChar("?"))))
+                    if (!((strPatternWord[iPatternPos]).Equals(Convert.ToChar("?"))))
                     {
-                        if (((strWordTemp[iArrayPos]).Equals(strArrayWord[iArrayPos])))
+                        if (((strText[iPatternPos]).Equals(strPatternWord[iPatternPos])))
                         {
                             bReturn = true;
                         }
-                        else if (!((strArrayWord[iArrayPos]).Equals(Convert.ToChar("?"))))
+                        else if (!((strPatternWord[iPatternPos]).Equals(Convert.ToChar("?"))))
                         {
                             bReturn = false;
                             break;
