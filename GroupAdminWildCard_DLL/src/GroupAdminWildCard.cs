@@ -158,7 +158,7 @@ namespace GroupAdminWildCard_DLL
 
                                 for (int i = 0; i < strWildcard.Length; i++)
                                 {
-                                    if (strWildcard[i].Equals(Convert.ToChar("*")))
+                                    if (strWildcard[i].Equals('*'))
                                     {
                                         // A '*' is added only if the previous entry is not already
                                         // "*". This keeps stars and words alternating, which the
@@ -213,7 +213,7 @@ namespace GroupAdminWildCard_DLL
 
                                 for (int i = 0; i < strWildcard.Length; i++)
                                 {
-                                    if (strWildcard[i].Equals(Convert.ToChar("*")))
+                                    if (strWildcard[i].Equals('*'))
                                     {
                                         if (!(lstWildcardParts.Count > 0 && (lstWildcardParts[(lstWildcardParts.Count - 1)].Equals("*"))))
                                         {
@@ -323,7 +323,7 @@ namespace GroupAdminWildCard_DLL
                                                 // and case-insensitive otherwise.
                                                 if ((lstWildcardParts[0]).Equals("*"))
                                                 {
-                                                    if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains('?'))
                                                     {
                                                         string strItemPart = string.Empty;
                                                         if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
@@ -343,7 +343,7 @@ namespace GroupAdminWildCard_DLL
                                                 }
                                                 else if ((lstWildcardParts[(lstWildcardParts.Count - 1)]).Equals("*"))
                                                 {
-                                                    if (((lstWildcardParts[0])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[0])).Contains('?'))
                                                     {
                                                         string strItemPart = string.Empty;
                                                         if (strItem.Length >= (lstWildcardParts[0]).Length)
@@ -364,7 +364,7 @@ namespace GroupAdminWildCard_DLL
                                                 }
                                                 else
                                                 {
-                                                    if (((lstWildcardParts[0])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[0])).Contains('?'))
                                                     {
                                                         string strItemPart = string.Empty;
                                                         if (strItem.Length >= (lstWildcardParts[0]).Length)
@@ -388,7 +388,7 @@ namespace GroupAdminWildCard_DLL
                                                     if (bMatched)
                                                     {
                                                         bMatched = false;
-                                                        if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                        if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains('?'))
                                                         {
                                                             string strItemPart = string.Empty;
                                                             if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
@@ -419,7 +419,7 @@ namespace GroupAdminWildCard_DLL
                                                 // suffix comparisons ignore case.
                                                 if (((lstWildcardParts[0])).Equals("*") && ((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    if (((lstWildcardParts[1])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[1])).Contains('?'))
                                                     {
                                                         bMatched = ContainStringCheckMethod(strItem, (lstWildcardParts[1]), 0);
                                                     }
@@ -433,7 +433,7 @@ namespace GroupAdminWildCard_DLL
                                                 }
                                                 else if (((lstWildcardParts[0])).Equals("*") && !(lstWildcardParts[(lstWildcardParts.Count - 1)]).Equals("*"))
                                                 {
-                                                    if (((lstWildcardParts[1])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[1])).Contains('?'))
                                                     {
                                                         bMatched = ContainStringCheckMethod(strItem, (lstWildcardParts[1]), 0);
                                                     }
@@ -448,7 +448,7 @@ namespace GroupAdminWildCard_DLL
                                                     if (bMatched)
                                                     {
                                                         bMatched = false;
-                                                        if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                        if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains('?'))
                                                         {
                                                             string strItemPart = string.Empty;
                                                             if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
@@ -470,7 +470,7 @@ namespace GroupAdminWildCard_DLL
                                                 }
                                                 else if (!(lstWildcardParts[0]).Equals("*"))
                                                 {
-                                                    if (((lstWildcardParts[0])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[0])).Contains('?'))
                                                     {
                                                         string strItemPart = string.Empty;
                                                         if (strItem.Length >= (lstWildcardParts[0]).Length)
@@ -493,7 +493,7 @@ namespace GroupAdminWildCard_DLL
                                                         bMatched = false;
                                                         // For "prefix*middle*", index 2 is the middle word
                                                         // that must occur somewhere in the name.
-                                                        if (((lstWildcardParts[2])).Contains(Convert.ToChar("?")))
+                                                        if (((lstWildcardParts[2])).Contains('?'))
                                                         {
                                                             bMatched = ContainStringCheckMethod(strItem, (lstWildcardParts[2]), 0);
                                                         }
@@ -511,7 +511,7 @@ namespace GroupAdminWildCard_DLL
                                                     if (bMatched && !(lstWildcardParts[(lstWildcardParts.Count - 1)]).Equals("*"))
                                                     {
                                                         bMatched = false;
-                                                        if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                        if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains('?'))
                                                         {
                                                             string strItemPart = string.Empty;
                                                             if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
@@ -547,7 +547,7 @@ namespace GroupAdminWildCard_DLL
                                                 }
                                                 else if (!((lstWildcardParts[0])).Equals("*") && !((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    if (((lstWildcardParts[0])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[0])).Contains('?'))
                                                     {
                                                         string strItemPart = string.Empty;
                                                         if (strItem.Length >= (lstWildcardParts[0]).Length)
@@ -567,7 +567,7 @@ namespace GroupAdminWildCard_DLL
                                                     if (bMatched)
                                                     {
                                                         iFirstWord = -1;
-                                                        if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                        if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains('?'))
                                                         {
                                                             string strItemPart = string.Empty;
                                                             if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
@@ -594,7 +594,7 @@ namespace GroupAdminWildCard_DLL
                                                 }
                                                 else if (((lstWildcardParts[0])).Equals("*") && !((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[(lstWildcardParts.Count - 1)])).Contains('?'))
                                                     {
                                                         string strItemPart = string.Empty;
                                                         if (strItem.Length >= (lstWildcardParts[(lstWildcardParts.Count - 1)]).Length)
@@ -616,7 +616,7 @@ namespace GroupAdminWildCard_DLL
                                                 }
                                                 else if (!((lstWildcardParts[0])).Equals("*") && ((lstWildcardParts[(lstWildcardParts.Count - 1)])).Equals("*"))
                                                 {
-                                                    if (((lstWildcardParts[0])).Contains(Convert.ToChar("?")))
+                                                    if (((lstWildcardParts[0])).Contains('?'))
                                                     {
                                                         string strItemPart = string.Empty;
                                                         if (strItem.Length >= (lstWildcardParts[0]).Length)
@@ -644,7 +644,7 @@ namespace GroupAdminWildCard_DLL
                                                     // "*b*a*" also matches a name like "ab".
                                                     for (int i = iFirstWord; i <= ((lstWildcardParts.Count - 1)); i += 2)
                                                     {
-                                                        if (((lstWildcardParts[i]).Contains(Convert.ToChar("?"))))
+                                                        if (((lstWildcardParts[i]).Contains('?')))
                                                         {
                                                             bMatched = ContainStringCheckMethod(strItem, (lstWildcardParts[i]), 0);
                                                             if (!bMatched) break;
@@ -696,11 +696,11 @@ namespace GroupAdminWildCard_DLL
                                                     // A later '?' position sets true again only after
                                                     // earlier positions have passed, because a mismatch
                                                     // breaks out of the loop immediately.
-                                                    if (((strWildcard[i]).Equals(Convert.ToChar("?")) || ((strItem[i]).Equals(strWildcard[i]))))
+                                                    if (((strWildcard[i]).Equals('?') || ((strItem[i]).Equals(strWildcard[i]))))
                                                     {
                                                         bMatched = true;
                                                     }
-                                                    else if (!((strWildcard[i]).Equals(Convert.ToChar("?"))))
+                                                    else if (!((strWildcard[i]).Equals('?')))
                                                     {
                                                         bMatched = false;
                                                         break;
@@ -996,19 +996,19 @@ namespace GroupAdminWildCard_DLL
             //Checking the User value with the wildcard
             for (int i = 0; i < strText.Length; i++)
             {
-                if (!((strPatternWord[i]).Equals(Convert.ToChar("?"))))
+                if (!((strPatternWord[i]).Equals('?')))
                 {
                     if (((strText[i]).Equals(strPatternWord[i])))
                     {
                         bReturn = true;
                     }
-                    else if (!((strPatternWord[i]).Equals(Convert.ToChar("?"))))
+                    else if (!((strPatternWord[i]).Equals('?')))
                     {
                         bReturn = false;
                         break;
                     }
                 }
-                else if (((strPatternWord[i]).Equals(Convert.ToChar("?"))))
+                else if (((strPatternWord[i]).Equals('?')))
                 {
                     bReturn = true;
                 }
@@ -1045,7 +1045,7 @@ namespace GroupAdminWildCard_DLL
                     for (iPatternPos = 0; iPatternPos < strPatternWord.Length; iPatternPos++)
                     {
 
-                        if (!(((strPatternWord[iPatternPos]).Equals(Convert.ToChar("?")))))
+                        if (!(((strPatternWord[iPatternPos]).Equals('?'))))
                         {
                             for (iTextPos += iPatternPos; iTextPos < strText.Length; iTextPos++)
                             {
@@ -1124,13 +1124,13 @@ namespace GroupAdminWildCard_DLL
 
                 for (iPatternPos = 0; iPatternPos < strPatternWord.Length; iPatternPos++)
                 {
-                    if (!((strPatternWord[iPatternPos]).Equals(Convert.ToChar("?"))))
+                    if (!((strPatternWord[iPatternPos]).Equals('?')))
                     {
                         if (((strText[iPatternPos]).Equals(strPatternWord[iPatternPos])))
                         {
                             bReturn = true;
                         }
-                        else if (!((strPatternWord[iPatternPos]).Equals(Convert.ToChar("?"))))
+                        else if (!((strPatternWord[iPatternPos]).Equals('?')))
                         {
                             bReturn = false;
                             break;
