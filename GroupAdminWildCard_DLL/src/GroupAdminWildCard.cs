@@ -881,8 +881,7 @@ namespace GroupAdminWildCard_DLL
 									}
 									else if (drowWildcard["ItemType"].ToString() == "User")
 									{
-										string strGroupId = "SELECT GroupId FROM tblGroups WHERE GroupName=@ItemGroup";
-										cmdQuery = db.GetSqlStringCommand(strGroupId);
+										cmdQuery = db.GetSqlStringCommand("SELECT GroupId FROM tblGroups WHERE GroupName=@ItemGroup");
 										cmdQuery.CommandTimeout = 0;
 										db.AddInParameter(cmdQuery, "@ItemGroup", DbType.String, drowWildcard["ItemGroup"].ToString());
 										object objGroupId = db.ExecuteScalar(cmdQuery);
@@ -892,7 +891,7 @@ namespace GroupAdminWildCard_DLL
 										// SQL text, while the names are passed as parameters.
 										if (objGroupId != null && !objGroupId.Equals(DBNull.Value) && !objGroupId.Equals(0))
 										{
-											strCountQuery = "SELECT COUNT(UserName) FROM tblUserNameGroup WHERE UserName=@ItemName AND GroupId=" + (int)objGroupId + "";
+											strCountQuery = "SELECT COUNT(UserName) FROM tblUserNameGroup WHERE UserName=@ItemName AND GroupId=" + (int)objGroupId;
 											strQuery = "INSERT INTO tblUserNameGroup (UserName,GroupId) VALUES(@ItemName," + (int)objGroupId + ")";
 										}
 										else
@@ -902,8 +901,7 @@ namespace GroupAdminWildCard_DLL
 									}
 									else if (drowWildcard["ItemType"].ToString() == "Host" || drowWildcard["ItemType"].ToString() == "HostIPv4" || drowWildcard["ItemType"].ToString() == "HostIPv6")
 									{
-										string strHostGroupId = "SELECT HostGroupId FROM tblHostGroups WHERE HostGroupName=@ItemGroup";
-										cmdQuery = db.GetSqlStringCommand(strHostGroupId);
+										cmdQuery = db.GetSqlStringCommand("SELECT HostGroupId FROM tblHostGroups WHERE HostGroupName=@ItemGroup");
 										cmdQuery.CommandTimeout = 0;
 										db.AddInParameter(cmdQuery, "@ItemGroup", DbType.String, drowWildcard["ItemGroup"].ToString());
 										object objHostGroupId = db.ExecuteScalar(cmdQuery);
@@ -919,7 +917,7 @@ namespace GroupAdminWildCard_DLL
 										{
 											if (objHostGroupId != null && !objHostGroupId.Equals(DBNull.Value) && !objHostGroupId.Equals(0))
 											{
-												strCountQuery = "SELECT COUNT(HostName) FROM tblUserNameHostGroup WHERE HostName=@ItemName AND HostGroupId=" + (int)objHostGroupId + "";
+												strCountQuery = "SELECT COUNT(HostName) FROM tblUserNameHostGroup WHERE HostName=@ItemName AND HostGroupId=" + (int)objHostGroupId;
 												strQuery = "INSERT INTO tblUserNameHostGroup (HostName,HostGroupId) VALUES(@ItemName," + (int)objHostGroupId + ")";
 											}
 											else
