@@ -1,4 +1,3 @@
-Imports Microsoft.VisualBasic.ApplicationServices
 Public Class MainForm
     Public bErrorLog As Boolean
     Public bFirstErrorInSession As Boolean = True
