@@ -5,13 +5,13 @@ Imports System.Data
 Namespace RanorexReader
     Friend Class RanorexReader
         ''' <summary>
-        ''' Declares and implements the Ranorexreader which reads data from the lic file and store in output1 and output3 DataTables.
+        ''' Declares and implements the Ranorexreader which reads data from the lic file and stores it in the Detailed, LastRow and Current DataTables.
         ''' </summary>
         ''' <param name="FilePath"> The Ranorex file path located at C.</param>
         ''' <param name="CompleteLog"> When true, DataTable will contain the complete Ranorex lic file; when false, DataTable contains only new entries.</param>
         ''' <param name="LastrowID"> A long number for tracking the last row id of Ranorex file.</param>
         ''' <param name="LastRowString"> A string for tracking the last row string id of Ranorex file.</param>
-        ''' <returns>returns the Output1 and Output3 DataTables</returns>
+        ''' <returns>returns the Detailed, LastRow and Current DataTables</returns>
 
         Public Function ReadData(ByVal FilePath As String, ByVal CompleteLog As Boolean,
                                  ByVal LastrowID As Long, ByVal LastRowString As String) As DataSet
@@ -21,9 +21,9 @@ Namespace RanorexReader
                 Dim listOfLines As New ArrayList()
                 Dim listOfFreeLeases As New ArrayList
 
-                Dim output1Table As DataTable = Nothing
-                Dim output3Table As DataTable = Nothing
-                Dim output4Table As DataTable = Nothing
+                Dim detailedTable As DataTable = Nothing
+                Dim lastRowTable As DataTable = Nothing
+                Dim currentTable As DataTable = Nothing
                 Dim ResultingDataSet As DataSet
 
                 Dim RowNumber As Integer = 0
@@ -48,8 +48,7 @@ Namespace RanorexReader
                     While strLine IsNot Nothing
                         strLine = sr.ReadLine()
                         If strLine IsNot Nothing Then
-                            listOfLines.Add(strLine.ToString() _
-                                .Trim())
+                            listOfLines.Add(strLine.Trim())
                         End If
                     End While
                     ' Every line is in the list now, so the file is released before any parsing.
@@ -71,12 +70,12 @@ Namespace RanorexReader
                         End If
                     End If
 
-                    output1Table = GetDataTableForOutPut1()
-                    output3Table = GetDataTableForOutPut3()
-                    output4Table = GetDataTableForOutPut4()
-                    output1Table.TableName = "Detailed"
-                    output3Table.TableName = "LastRow"
-                    output4Table.TableName = "Current"
+                    detailedTable = GetDetailedTable()
+                    lastRowTable = GetLastRowTable()
+                    currentTable = GetCurrentTable()
+                    detailedTable.TableName = "Detailed"
+                    lastRowTable.TableName = "LastRow"
+                    currentTable.TableName = "Current"
                     ' For an empty file the tables are still created, but LastRow gets no row.
                     If listOfLines.Count > 0 Then
                         While (RowNumber < listOfLines.Count)
@@ -103,12 +102,12 @@ Namespace RanorexReader
                                 'Split the line into parts,delimited by ";"
                                 Dim Parts As String() = Line.Split(";"c)
 
-                                Dim TMD As String = ""
+                                Dim LineAction As String = ""
                                 If Parts.Length > 10 Then
                                     ' Fields used: 1 action, 3 user, 4 host, 5 IP, 6 session, 7
                                     ' leased count, 8 max leased, 9 feature, 10 timestamp. A line
                                     ' with fewer than 11 fields (a blank one, say) writes no row.
-                                    TMD = Parts(1)
+                                    LineAction = Parts(1)
                                     UserName = Parts(3)
                                     HostName = Parts(4)
                                     IP = Parts(5)
@@ -117,9 +116,9 @@ Namespace RanorexReader
                                     MaxLeased = Parts(8)
                                     Feature = "Ranorex " + Parts(9)
 
-                                    If TMD = "Lease" Then
+                                    If LineAction = "Lease" Then
                                         DateAndTimeOut = Parts(10)
-                                    ElseIf TMD = "Release" Then
+                                    ElseIf LineAction = "Release" Then
                                         DateAndTimeIn = Parts(10)
                                     End If
                                 End If
@@ -129,14 +128,14 @@ Namespace RanorexReader
                                 ' A lease is paired with the first later Release that has the same
                                 ' IP, session, feature, user and host. That release's time becomes
                                 ' this row's in time.
-                                If TMD = "Lease" Then
+                                If LineAction = "Lease" Then
                                     While index < listOfLines.Count
-                                        Dim parts1 As String() = listOfLines(index).ToString().Split(";"c)
-                                        Dim FeatureName = If(parts1.Length > 9, "Ranorex " + parts1(9), "")
+                                        Dim laterParts As String() = listOfLines(index).ToString().Split(";"c)
+                                        Dim FeatureName = If(laterParts.Length > 9, "Ranorex " + laterParts(9), "")
                                         ' A later line with fewer than 11 fields is no release.
-                                        If parts1.Length > 10 AndAlso parts1(5) = IP AndAlso parts1(1) = "Release" AndAlso parts1(6) = SessionId _
-                                        AndAlso FeatureName = Feature AndAlso parts1(3) = UserName AndAlso parts1(4) = HostName Then
-                                            DateAndTimeIn = parts1(10)
+                                        If laterParts.Length > 10 AndAlso laterParts(5) = IP AndAlso laterParts(1) = "Release" AndAlso laterParts(6) = SessionId _
+                                        AndAlso FeatureName = Feature AndAlso laterParts(3) = UserName AndAlso laterParts(4) = HostName Then
+                                            DateAndTimeIn = laterParts(10)
                                             ' The paired release's line index is remembered, so
                                             ' that line is not written again as a row of its own.
                                             listOfFreeLeases.Add(index)
@@ -151,7 +150,7 @@ Namespace RanorexReader
                             If (Feature <> "" AndAlso UserName <> "" AndAlso HostName <> "") Then
                                 'Create a new row
 
-                                Dim row As DataRow = output1Table.NewRow()
+                                Dim row As DataRow = detailedTable.NewRow()
 
                                 'Fill the values into the row along with associated column name in the DataTable.
                                 row("Feature") = Feature
@@ -196,38 +195,38 @@ Namespace RanorexReader
 
                                 If Not found Then
                                     ' update out DataTable
-                                    output1Table.Rows.Add(row)
+                                    detailedTable.Rows.Add(row)
 
                                     ' A lease with no matching release in the rest of the file
                                     ' counts as a licence still in use.
                                     If DateAndTimeOut.Trim() <> "" AndAlso DateAndTimeIn.Trim().Equals("") Then
                                         ' new feature
-                                        Dim row2 As DataRow = output4Table.NewRow()
+                                        Dim currentRow As DataRow = currentTable.NewRow()
                                         ' The positional indexes follow the column order in
-                                        ' GetDataTableForOutPut4.
-                                        row2(0) = Feature
-                                        row2(1) = UserName
-                                        row2(2) = HostName
+                                        ' GetCurrentTable.
+                                        currentRow(0) = Feature
+                                        currentRow(1) = UserName
+                                        currentRow(2) = HostName
                                         ' The out time as parsed above; DBNull when it failed.
-                                        row2(3) = row("DateAndTimeOut")
-                                        row2("IP") = IP
-                                        output4Table.Rows.Add(row2)
+                                        currentRow(3) = row("DateAndTimeOut")
+                                        currentRow("IP") = IP
+                                        currentTable.Rows.Add(currentRow)
                                     End If
                                 End If
                             End If
                             RowNumber = RowNumber + 1
                         End While
 
-                        'Add values for output 3 table
-                        Dim row3 As DataRow = output3Table.NewRow()
+                        'Add values for the LastRow table
+                        Dim lastRow As DataRow = lastRowTable.NewRow()
                         ' The Changed column receives the CompleteLog flag. Indexes 0 to 2 follow
-                        ' the column order in GetDataTableForOutPut3.
-                        row3(0) = CompleteLog
+                        ' the column order in GetLastRowTable.
+                        lastRow(0) = CompleteLog
                         ' The total line count is stored as the next LastrowID. For example, a
                         ' 120-line file makes the next incremental read start at index 120.
-                        row3(1) = Convert.ToInt64(listOfLines.Count)
-                        row3(2) = listOfLines(listOfLines.Count - 1).ToString()
-                        output3Table.Rows.Add(row3)
+                        lastRow(1) = Convert.ToInt64(listOfLines.Count)
+                        lastRow(2) = listOfLines(listOfLines.Count - 1).ToString()
+                        lastRowTable.Rows.Add(lastRow)
                     End If
 SetupDataSet:
                     'Close the StreamReader instance
@@ -239,22 +238,22 @@ SetupDataSet:
                 ResultingDataSet = New DataSet()
 
                 'Add DataTable to the result DataSet
-                If output1Table IsNot Nothing Then
-                    ResultingDataSet.Tables.Add(output1Table)
+                If detailedTable IsNot Nothing Then
+                    ResultingDataSet.Tables.Add(detailedTable)
                 End If
-                If output3Table IsNot Nothing Then
-                    ResultingDataSet.Tables.Add(output3Table)
+                If lastRowTable IsNot Nothing Then
+                    ResultingDataSet.Tables.Add(lastRowTable)
                 End If
-                If output4Table IsNot Nothing Then
-                    ResultingDataSet.Tables.Add(output4Table)
+                If currentTable IsNot Nothing Then
+                    ResultingDataSet.Tables.Add(currentTable)
                 End If
                 Return ResultingDataSet
-            Catch e As ArgumentOutOfRangeException
-                Throw e
-            Catch ee As IOException
-                Throw ee
-            Catch eee As Exception
-                Throw eee
+            Catch ex As ArgumentOutOfRangeException
+                Throw ex
+            Catch ex As IOException
+                Throw ex
+            Catch ex As Exception
+                Throw ex
             End Try
         End Function
 
@@ -263,10 +262,10 @@ SetupDataSet:
 #Region "SetupDataTables"
 
         ''' <summary>
-        ''' Implements 2 output dataTables one for detailed log and another for the Lastrow
+        ''' Returns the Detailed table, one row per lease or unpaired release
         ''' </summary>
         ''' <returns>The datatable</returns>
-        Private Function GetDataTableForOutPut1() As DataTable
+        Private Function GetDetailedTable() As DataTable
             'Setup the DataTable to store the records read from the log file
             Dim table As New DataTable()
             ' One row per lease or unpaired release. The times are DateTime columns, so a missing
@@ -286,10 +285,10 @@ SetupDataSet:
         End Function
 
         ''' <summary>
-        ''' Returns datatableType1
+        ''' Returns the LastRow table
         ''' </summary>
         ''' <returns>The datatable</returns>
-        Private Function GetDataTableForOutPut3() As DataTable
+        Private Function GetLastRowTable() As DataTable
 
             Dim table As New DataTable()
             ' Holds a single row describing where the next incremental read should start.
@@ -302,10 +301,10 @@ SetupDataSet:
         End Function
 
         ''' <summary>
-        ''' Returns datatableType4
+        ''' Returns the Current table
         ''' </summary>
         ''' <returns>The datatable</returns>
-        Private Function GetDataTableForOutPut4() As DataTable
+        Private Function GetCurrentTable() As DataTable
 
             Dim table As New DataTable()
             ' Holds only leases with no matching release, so these are the licences still held at
