@@ -27,10 +27,10 @@ Module modADONET
 
         Try
             ' The Jet 4.0 provider only runs as a 32-bit process and reads .mdb files.
-            Dim DBop As String = "Provider=Microsoft.Jet.OLEDB.4.0;"
+            Dim sConnString As String = "Provider=Microsoft.Jet.OLEDB.4.0;"
 
-            DBop = DBop & "Data Source = " & sMDBFile
-            ret = New System.Data.OleDb.OleDbConnection(DBop)
+            sConnString = sConnString & "Data Source = " & sMDBFile
+            ret = New System.Data.OleDb.OleDbConnection(sConnString)
             ret.Open()
         Catch ex As Exception
             End
@@ -48,20 +48,20 @@ Module modADONET
 
 
     Sub ADO_create_tblDeniedUserLog(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim anewtable1 As New System.Data.OleDb.OleDbCommand
+        Dim createCmd As New System.Data.OleDb.OleDbCommand
 
-        anewtable1.Connection = cnn1
+        createCmd.Connection = cnn1
 
         Try
             ' WITH COMPRESSION turns on Jet's Unicode compression for these text columns.
-            anewtable1.CommandText = "CREATE TABLE tblDeniedUserLog (UserName nvarchar(100) WITH COMPRESSION NOT NULL, HostName nvarchar(100) WITH COMPRESSION NOT NULL, AppName nvarchar(100) WITH COMPRESSION NOT NULL, FirstDenial date, LastDenial date, OUT date, Denials INTEGER)"
+            createCmd.CommandText = "CREATE TABLE tblDeniedUserLog (UserName nvarchar(100) WITH COMPRESSION NOT NULL, HostName nvarchar(100) WITH COMPRESSION NOT NULL, AppName nvarchar(100) WITH COMPRESSION NOT NULL, FirstDenial date, LastDenial date, OUT date, Denials INTEGER)"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
             ' The primary key spans all seven columns, including the dates and the counter. Only a
             ' row that is identical in every column is rejected.
-            anewtable1.CommandText = "CREATE INDEX PrimaryKey ON tblDeniedUserLog (UserName, HostName, AppName, FirstDenial, LastDenial, OUT, Denials) WITH PRIMARY"
+            createCmd.CommandText = "CREATE INDEX PrimaryKey ON tblDeniedUserLog (UserName, HostName, AppName, FirstDenial, LastDenial, OUT, Denials) WITH PRIMARY"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
 
         Catch e As Exception
 
@@ -72,15 +72,15 @@ Module modADONET
 
 
     Sub ADO_create_tblPingedHosts(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim anewtable1 As New System.Data.OleDb.OleDbCommand
+        Dim createCmd As New System.Data.OleDb.OleDbCommand
 
-        anewtable1.Connection = cnn1
+        createCmd.Connection = cnn1
 
         Try
             ' There is no index or key here, so every ping result is stored as a new row.
-            anewtable1.CommandText = "CREATE TABLE tblPingedHosts (ServerName nvarchar(100) WITH COMPRESSION NOT NULL, UserName nvarchar(100) WITH COMPRESSION NOT NULL, UserHost nvarchar(100) WITH COMPRESSION NOT NULL, AppName nvarchar(100) WITH COMPRESSION NOT NULL, CheckedOutDate date, LingerDate date, LicHandle INTEGER, PingDate date, PingResult nvarchar(100) WITH COMPRESSION)"
+            createCmd.CommandText = "CREATE TABLE tblPingedHosts (ServerName nvarchar(100) WITH COMPRESSION NOT NULL, UserName nvarchar(100) WITH COMPRESSION NOT NULL, UserHost nvarchar(100) WITH COMPRESSION NOT NULL, AppName nvarchar(100) WITH COMPRESSION NOT NULL, CheckedOutDate date, LingerDate date, LicHandle INTEGER, PingDate date, PingResult nvarchar(100) WITH COMPRESSION)"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
 
 
         Catch e As Exception
@@ -91,19 +91,19 @@ Module modADONET
     End Sub
 
     Sub ADO_create_tblHostDetails(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim anewtable1 As New System.Data.OleDb.OleDbCommand
+        Dim createCmd As New System.Data.OleDb.OleDbCommand
 
-        anewtable1.Connection = cnn1
+        createCmd.Connection = cnn1
 
         Try
             ' 15 characters fit the longest dotted IPv4 address, such as 255.255.255.255. 39
             ' characters fit a full IPv6 address of 8 groups of 4 hex digits with 7 colons.
-            anewtable1.CommandText = "CREATE TABLE tblHostDetails (HostName nvarchar(100) WITH COMPRESSION NOT NULL,HostDescription1 nvarchar(255) WITH COMPRESSION,HostDescription2 nvarchar(255) WITH COMPRESSION,HostIPv4 nvarchar(15) WITH COMPRESSION,HostIPv6 nvarchar(39) WITH COMPRESSION)"
+            createCmd.CommandText = "CREATE TABLE tblHostDetails (HostName nvarchar(100) WITH COMPRESSION NOT NULL,HostDescription1 nvarchar(255) WITH COMPRESSION,HostDescription2 nvarchar(255) WITH COMPRESSION,HostIPv4 nvarchar(15) WITH COMPRESSION,HostIPv6 nvarchar(39) WITH COMPRESSION)"
 
-            anewtable1.ExecuteNonQuery()
-            anewtable1.CommandText = "CREATE INDEX PrimaryKey ON tblHostDetails (HostName) WITH PRIMARY"
+            createCmd.ExecuteNonQuery()
+            createCmd.CommandText = "CREATE INDEX PrimaryKey ON tblHostDetails (HostName) WITH PRIMARY"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
         Catch e As Exception
 
 
@@ -112,17 +112,17 @@ Module modADONET
     End Sub
 
     Sub ADO_create_tblUserDetails(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim anewtable1 As New System.Data.OleDb.OleDbCommand
+        Dim createCmd As New System.Data.OleDb.OleDbCommand
 
-        anewtable1.Connection = cnn1
+        createCmd.Connection = cnn1
 
         Try
-            anewtable1.CommandText = "CREATE TABLE tblUserDetails (UserName nvarchar(100) WITH COMPRESSION NOT NULL,UserDescription1 nvarchar(255) WITH COMPRESSION,UserDescription2 nvarchar(255) WITH COMPRESSION,UserDescription3 nvarchar(255) WITH COMPRESSION)"
+            createCmd.CommandText = "CREATE TABLE tblUserDetails (UserName nvarchar(100) WITH COMPRESSION NOT NULL,UserDescription1 nvarchar(255) WITH COMPRESSION,UserDescription2 nvarchar(255) WITH COMPRESSION,UserDescription3 nvarchar(255) WITH COMPRESSION)"
 
-            anewtable1.ExecuteNonQuery()
-            anewtable1.CommandText = "CREATE INDEX PrimaryKey ON tblUserDetails (UserName) WITH PRIMARY"
+            createCmd.ExecuteNonQuery()
+            createCmd.CommandText = "CREATE INDEX PrimaryKey ON tblUserDetails (UserName) WITH PRIMARY"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
         Catch e As Exception
 
 
@@ -131,94 +131,94 @@ Module modADONET
     End Sub
 
     Sub ADO_create_tblUserDetailedLog(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim anewtable1 As New System.Data.OleDb.OleDbCommand
+        Dim createCmd As New System.Data.OleDb.OleDbCommand
 
-        anewtable1.Connection = cnn1
+        createCmd.Connection = cnn1
 
         Try
-            anewtable1.CommandText = "CREATE TABLE tblUserDetailedLog (ServerName nvarchar(100) WITH COMPRESSION NOT NULL, UserName nvarchar(100) WITH COMPRESSION NOT NULL, UserHost nvarchar(100) WITH COMPRESSION NOT NULL, AppName nvarchar(100) WITH COMPRESSION NOT NULL, DateField date, LingerDate date, CheckedOutDate date, LicHandle INTEGER, Licenses INTEGER, ID COUNTER, ProjectID INTEGER)"
+            createCmd.CommandText = "CREATE TABLE tblUserDetailedLog (ServerName nvarchar(100) WITH COMPRESSION NOT NULL, UserName nvarchar(100) WITH COMPRESSION NOT NULL, UserHost nvarchar(100) WITH COMPRESSION NOT NULL, AppName nvarchar(100) WITH COMPRESSION NOT NULL, DateField date, LingerDate date, CheckedOutDate date, LicHandle INTEGER, Licenses INTEGER, ID COUNTER, ProjectID INTEGER)"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
             ' The primary key includes DateField, so the same checkout can be stored once per
             ' snapshot. A repeated insert for the same snapshot fails on this key.
-            anewtable1.CommandText = "CREATE INDEX defindex ON tblUserDetailedLog (DateField, ServerName, UserName, UserHost, AppName, CheckedOutDate,LicHandle) WITH PRIMARY"
+            createCmd.CommandText = "CREATE INDEX defindex ON tblUserDetailedLog (DateField, ServerName, UserName, UserHost, AppName, CheckedOutDate,LicHandle) WITH PRIMARY"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
         Catch e As Exception
             ' This path runs when CREATE TABLE fails, normally because the table already exists.
             ' Missing columns are added one at a time, because ADD COLUMN fails for a column that
             ' already exists.
             Try
                 Try
-                    anewtable1.CommandText = "ALTER TABLE tblUserDetailedLog ADD COLUMN LicHandle INTEGER"
+                    createCmd.CommandText = "ALTER TABLE tblUserDetailedLog ADD COLUMN LicHandle INTEGER"
 
-                    anewtable1.ExecuteNonQuery()
+                    createCmd.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
                 Try
-                    anewtable1.CommandText = "ALTER TABLE tblUserDetailedLog ADD COLUMN Licenses INTEGER"
+                    createCmd.CommandText = "ALTER TABLE tblUserDetailedLog ADD COLUMN Licenses INTEGER"
 
-                    anewtable1.ExecuteNonQuery()
+                    createCmd.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
                 Try
                     ' COUNTER is Jet's auto-number type. Existing rows get numbers when the column
                     ' is added.
-                    anewtable1.CommandText = "ALTER TABLE tblUserDetailedLog ADD COLUMN ID COUNTER"
+                    createCmd.CommandText = "ALTER TABLE tblUserDetailedLog ADD COLUMN ID COUNTER"
 
-                    anewtable1.ExecuteNonQuery()
+                    createCmd.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
                 Try
-                    anewtable1.CommandText = "ALTER TABLE tblUserDetailedLog ADD COLUMN ProjectID INTEGER"
+                    createCmd.CommandText = "ALTER TABLE tblUserDetailedLog ADD COLUMN ProjectID INTEGER"
 
-                    anewtable1.ExecuteNonQuery()
+                    createCmd.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
 
                 ' The index is dropped and rebuilt so an older table gets LicHandle in its key. If
                 ' the drop fails, the rebuild is skipped as well.
-                anewtable1.CommandText = "DROP INDEX defindex ON tblUserDetailedLog"
-                anewtable1.ExecuteNonQuery()
-                anewtable1.CommandText = "CREATE INDEX defindex ON tblUserDetailedLog (DateField, ServerName, UserName, UserHost, AppName, CheckedOutDate,LicHandle) WITH PRIMARY"
-                anewtable1.ExecuteNonQuery()
+                createCmd.CommandText = "DROP INDEX defindex ON tblUserDetailedLog"
+                createCmd.ExecuteNonQuery()
+                createCmd.CommandText = "CREATE INDEX defindex ON tblUserDetailedLog (DateField, ServerName, UserName, UserHost, AppName, CheckedOutDate,LicHandle) WITH PRIMARY"
+                createCmd.ExecuteNonQuery()
 
-            Catch ex1 As Exception
+            Catch ex As Exception
 
             End Try
         End Try
     End Sub
 
     Sub ADO_create_tblUserDetailedLogPrev(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim anewtable1 As New System.Data.OleDb.OleDbCommand
+        Dim createCmd As New System.Data.OleDb.OleDbCommand
 
-        anewtable1.Connection = cnn1
+        createCmd.Connection = cnn1
 
         Try
             ' All columns are nullable and there is no key, so this table holds whatever the last
             ' snapshot wrote, duplicates included.
-            anewtable1.CommandText = "CREATE TABLE tblUserDetailedLogPrev (ServerName nvarchar(100) WITH COMPRESSION, UserName nvarchar(100) WITH COMPRESSION, UserHost nvarchar(100) WITH COMPRESSION, AppName nvarchar(100) WITH COMPRESSION, DateField date, LingerDate date, CheckedOutDate date, LicHandle INTEGER, Licenses INTEGER, CheckedOutDateOrg date, LicenseSystem nvarchar(100) WITH COMPRESSION, ProjectID INTEGER)"
+            createCmd.CommandText = "CREATE TABLE tblUserDetailedLogPrev (ServerName nvarchar(100) WITH COMPRESSION, UserName nvarchar(100) WITH COMPRESSION, UserHost nvarchar(100) WITH COMPRESSION, AppName nvarchar(100) WITH COMPRESSION, DateField date, LingerDate date, CheckedOutDate date, LicHandle INTEGER, Licenses INTEGER, CheckedOutDateOrg date, LicenseSystem nvarchar(100) WITH COMPRESSION, ProjectID INTEGER)"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
 
 
         Catch e As Exception
             Try
                 ' This uses ADD without COLUMN. Jet accepts both forms.
-                anewtable1.CommandText = "ALTER TABLE tblUserDetailedLogPrev ADD LicenseSystem nvarchar(100) WITH COMPRESSION"
+                createCmd.CommandText = "ALTER TABLE tblUserDetailedLogPrev ADD LicenseSystem nvarchar(100) WITH COMPRESSION"
 
-                anewtable1.ExecuteNonQuery()
+                createCmd.ExecuteNonQuery()
             Catch ex As Exception
 
             End Try
             Try
-                anewtable1.CommandText = "ALTER TABLE tblUserDetailedLogPrev ADD COLUMN ProjectID INTEGER"
+                createCmd.CommandText = "ALTER TABLE tblUserDetailedLogPrev ADD COLUMN ProjectID INTEGER"
 
-                anewtable1.ExecuteNonQuery()
+                createCmd.ExecuteNonQuery()
             Catch ex As Exception
 
             End Try
@@ -227,17 +227,17 @@ Module modADONET
 
 
     Sub ADO_create_tblAppGroups(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim anewtable1 As New System.Data.OleDb.OleDbCommand
+        Dim createCmd As New System.Data.OleDb.OleDbCommand
 
-        anewtable1.Connection = cnn1
+        createCmd.Connection = cnn1
 
         Try
-            anewtable1.CommandText = "CREATE TABLE tblAppGroups (AppGroupName nvarchar(100) WITH COMPRESSION NOT NULL,Description nvarchar(255) WITH COMPRESSION,MaxLic INTEGER)"
+            createCmd.CommandText = "CREATE TABLE tblAppGroups (AppGroupName nvarchar(100) WITH COMPRESSION NOT NULL,Description nvarchar(255) WITH COMPRESSION,MaxLic INTEGER)"
 
-            anewtable1.ExecuteNonQuery()
-            anewtable1.CommandText = "CREATE INDEX PrimaryKey ON tblAppGroups (AppGroupName) WITH PRIMARY"
+            createCmd.ExecuteNonQuery()
+            createCmd.CommandText = "CREATE INDEX PrimaryKey ON tblAppGroups (AppGroupName) WITH PRIMARY"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
         Catch e As Exception
 
         End Try
@@ -245,17 +245,17 @@ Module modADONET
     End Sub
 
     Sub ADO_create_tblAppGroupsJunction(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim anewtable1 As New System.Data.OleDb.OleDbCommand
+        Dim createCmd As New System.Data.OleDb.OleDbCommand
 
-        anewtable1.Connection = cnn1
+        createCmd.Connection = cnn1
 
         Try
-            anewtable1.CommandText = "CREATE TABLE tblAppGroupsJunction (AppGroupName nvarchar(100) WITH COMPRESSION NOT NULL,AppName nvarchar(100) WITH COMPRESSION NOT NULL)"
+            createCmd.CommandText = "CREATE TABLE tblAppGroupsJunction (AppGroupName nvarchar(100) WITH COMPRESSION NOT NULL,AppName nvarchar(100) WITH COMPRESSION NOT NULL)"
 
-            anewtable1.ExecuteNonQuery()
-            anewtable1.CommandText = "CREATE INDEX PrimaryKey ON tblAppGroupsJunction (AppGroupName,AppName) WITH PRIMARY"
+            createCmd.ExecuteNonQuery()
+            createCmd.CommandText = "CREATE INDEX PrimaryKey ON tblAppGroupsJunction (AppGroupName,AppName) WITH PRIMARY"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
         Catch e As Exception
 
         End Try
@@ -263,17 +263,17 @@ Module modADONET
     End Sub
 
     Sub ADO_create_tblServerGroups(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim anewtable1 As New System.Data.OleDb.OleDbCommand
+        Dim createCmd As New System.Data.OleDb.OleDbCommand
 
-        anewtable1.Connection = cnn1
+        createCmd.Connection = cnn1
 
         Try
-            anewtable1.CommandText = "CREATE TABLE tblServerGroups (ServerGroupName nvarchar(100) WITH COMPRESSION NOT NULL,Description nvarchar(255) WITH COMPRESSION,MaxLic INTEGER)"
+            createCmd.CommandText = "CREATE TABLE tblServerGroups (ServerGroupName nvarchar(100) WITH COMPRESSION NOT NULL,Description nvarchar(255) WITH COMPRESSION,MaxLic INTEGER)"
 
-            anewtable1.ExecuteNonQuery()
-            anewtable1.CommandText = "CREATE INDEX PrimaryKey ON tblServerGroups (ServerGroupName) WITH PRIMARY"
+            createCmd.ExecuteNonQuery()
+            createCmd.CommandText = "CREATE INDEX PrimaryKey ON tblServerGroups (ServerGroupName) WITH PRIMARY"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
         Catch e As Exception
 
         End Try
@@ -281,17 +281,17 @@ Module modADONET
     End Sub
 
     Sub ADO_create_tblServerGroupsJunction(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim anewtable1 As New System.Data.OleDb.OleDbCommand
+        Dim createCmd As New System.Data.OleDb.OleDbCommand
 
-        anewtable1.Connection = cnn1
+        createCmd.Connection = cnn1
 
         Try
-            anewtable1.CommandText = "CREATE TABLE tblServerGroupsJunction (ServerGroupName nvarchar(100) WITH COMPRESSION NOT NULL,ServerName nvarchar(100) WITH COMPRESSION NOT NULL)"
+            createCmd.CommandText = "CREATE TABLE tblServerGroupsJunction (ServerGroupName nvarchar(100) WITH COMPRESSION NOT NULL,ServerName nvarchar(100) WITH COMPRESSION NOT NULL)"
 
-            anewtable1.ExecuteNonQuery()
-            anewtable1.CommandText = "CREATE INDEX PrimaryKey ON tblServerGroupsJunction (ServerGroupName,ServerName) WITH PRIMARY"
+            createCmd.ExecuteNonQuery()
+            createCmd.CommandText = "CREATE INDEX PrimaryKey ON tblServerGroupsJunction (ServerGroupName,ServerName) WITH PRIMARY"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
         Catch e As Exception
 
         End Try
@@ -299,14 +299,14 @@ Module modADONET
     End Sub
 
     Sub ADO_create_tblWildcard(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim anewtable1 As New System.Data.OleDb.OleDbCommand
+        Dim createCmd As New System.Data.OleDb.OleDbCommand
 
-        anewtable1.Connection = cnn1
+        createCmd.Connection = cnn1
 
         Try
-            anewtable1.CommandText = "CREATE TABLE tblWildcard (ItemType nvarchar(10) WITH COMPRESSION NOT NULL,Wildcard nvarchar(100) WITH COMPRESSION NOT NULL,ItemGroup nvarchar(100) WITH COMPRESSION NOT NULL)"
+            createCmd.CommandText = "CREATE TABLE tblWildcard (ItemType nvarchar(10) WITH COMPRESSION NOT NULL,Wildcard nvarchar(100) WITH COMPRESSION NOT NULL,ItemGroup nvarchar(100) WITH COMPRESSION NOT NULL)"
 
-            anewtable1.ExecuteNonQuery()
+            createCmd.ExecuteNonQuery()
 
         Catch e As Exception
 
@@ -317,22 +317,22 @@ Module modADONET
 
 
     Sub ADO_create_tblProjects(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim anewtable1 As New System.Data.OleDb.OleDbCommand
+        Dim createCmd As New System.Data.OleDb.OleDbCommand
 
-        anewtable1.Connection = cnn1
+        createCmd.Connection = cnn1
 
         Try
             ' New projects start active because IsActive defaults to 1.
-            anewtable1.CommandText = "CREATE TABLE tblProjects (ProjectID AUTOINCREMENT,Project nvarchar(50) WITH COMPRESSION NOT NULL,IsActive smallint DEFAULT 1)"
-            anewtable1.ExecuteNonQuery()
+            createCmd.CommandText = "CREATE TABLE tblProjects (ProjectID AUTOINCREMENT,Project nvarchar(50) WITH COMPRESSION NOT NULL,IsActive smallint DEFAULT 1)"
+            createCmd.ExecuteNonQuery()
 
-            anewtable1.CommandText = "CREATE INDEX PrimaryID ON tblProjects (ProjectID) WITH PRIMARY"
-            anewtable1.ExecuteNonQuery()
+            createCmd.CommandText = "CREATE INDEX PrimaryID ON tblProjects (ProjectID) WITH PRIMARY"
+            createCmd.ExecuteNonQuery()
 
             ' The unique index keeps project names distinct. It is created in the same Try as the
             ' table, so it is only attempted when the table is new.
-            anewtable1.CommandText = "CREATE INDEX unique ON tblProjects (Project) WITH UNIQUE"
-            anewtable1.ExecuteNonQuery()
+            createCmd.CommandText = "CREATE INDEX unique ON tblProjects (Project) WITH UNIQUE"
+            createCmd.ExecuteNonQuery()
         Catch e As Exception
 
         End Try
@@ -340,90 +340,90 @@ Module modADONET
     End Sub
 
     Sub ADO_AppendTo_tblAppName(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim atbl As New System.Data.OleDb.OleDbCommand
+        Dim alterCmd As New System.Data.OleDb.OleDbCommand
 
-        atbl.Connection = cnn1
+        alterCmd.Connection = cnn1
 
         Try
             ' Each column gets its own Try, because ADD COLUMN fails for a column that already
             ' exists and would otherwise skip the rest.
-            atbl.CommandText = "ALTER TABLE tblAppName ADD COLUMN EmailNotificationLicensesMax INTEGER"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblAppName ADD COLUMN EmailNotificationLicensesMax INTEGER"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         Try
-            atbl.CommandText = "ALTER TABLE tblAppName ADD COLUMN EmailNotificationDenials YESNO"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblAppName ADD COLUMN EmailNotificationDenials YESNO"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         Try
-            atbl.CommandText = "ALTER TABLE tblAppName ADD COLUMN MaxLic INTEGER"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblAppName ADD COLUMN MaxLic INTEGER"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         Try
-            atbl.CommandText = "ALTER TABLE tblAppName ADD COLUMN PriceFactorPerHour REAL"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblAppName ADD COLUMN PriceFactorPerHour REAL"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         Try
-            atbl.CommandText = "ALTER TABLE tblAppName ADD COLUMN DisplayAsUser YESNO DEFAULT 0"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblAppName ADD COLUMN DisplayAsUser YESNO DEFAULT 0"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         Try
             ' AppName and Description are widened to 255 characters before trimming, so longer
             ' names still fit.
-            atbl.CommandText = "ALTER TABLE tblAppName ALTER COLUMN AppName TEXT(255);"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblAppName ALTER COLUMN AppName TEXT(255);"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         Try
-            atbl.CommandText = "ALTER TABLE tblAppName ALTER COLUMN Description TEXT(255);"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblAppName ALTER COLUMN Description TEXT(255);"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         Try
             ' Trimming removes leading and trailing spaces, so the exact AppName comparisons
             ' elsewhere match names that were stored with padding.
-            atbl.CommandText = "UPDATE tblAppName SET tblAppName.AppName = Trim([AppName]), tblAppName.Description = Trim([Description]);"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "UPDATE tblAppName SET tblAppName.AppName = Trim([AppName]), tblAppName.Description = Trim([Description]);"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
     End Sub
 
     Sub ADO_AppendTo_tblServerNames(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim atbl As New System.Data.OleDb.OleDbCommand
+        Dim alterCmd As New System.Data.OleDb.OleDbCommand
 
-        atbl.Connection = cnn1
+        alterCmd.Connection = cnn1
 
         Try
-            atbl.CommandText = "ALTER TABLE tblServerNames ADD COLUMN MaxLic INTEGER"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblServerNames ADD COLUMN MaxLic INTEGER"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         Try
-            atbl.CommandText = "ALTER TABLE tblServerNames ADD COLUMN EmailNotificationPing YESNO"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblServerNames ADD COLUMN EmailNotificationPing YESNO"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
     End Sub
 
     Sub ADO_AppendTo_tblGroups(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
-        Dim atbl As New System.Data.OleDb.OleDbCommand
+        Dim alterCmd As New System.Data.OleDb.OleDbCommand
 
-        atbl.Connection = cnn1
+        alterCmd.Connection = cnn1
 
         Try
-            atbl.CommandText = "ALTER TABLE tblGroups ADD COLUMN MaxLic INTEGER"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblGroups ADD COLUMN MaxLic INTEGER"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
 
         ' tblHostGroups is extended here along with tblGroups.
         Try
-            atbl.CommandText = "ALTER TABLE tblHostGroups ADD COLUMN MaxLic INTEGER"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblHostGroups ADD COLUMN MaxLic INTEGER"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
 
@@ -431,8 +431,8 @@ Module modADONET
 
     Sub ADO_Update_Log(ByVal cnn1 As System.Data.OleDb.OleDbConnection)
 
-        Dim atbl As New System.Data.OleDb.OleDbCommand
-        atbl.Connection = cnn1
+        Dim alterCmd As New System.Data.OleDb.OleDbCommand
+        alterCmd.Connection = cnn1
 
         Try
             ' The restriction array is catalog, schema, table, column. Only the columns of the log
@@ -443,16 +443,16 @@ Module modADONET
                 ' A column is altered only when its type is not already Integer. On an up-to-date
                 ' table the loop changes nothing.
                 If tblSchema.Rows(iZaehler)("COLUMN_NAME").ToString = "MaxLic" AndAlso tblSchema.Rows(iZaehler)("DATA_TYPE") <> System.Data.OleDb.OleDbType.Integer Then
-                    atbl.CommandText = "ALTER TABLE log ALTER COLUMN MaxLic INTEGER"
-                    atbl.ExecuteNonQuery()
+                    alterCmd.CommandText = "ALTER TABLE log ALTER COLUMN MaxLic INTEGER"
+                    alterCmd.ExecuteNonQuery()
                 End If
                 If tblSchema.Rows(iZaehler)("COLUMN_NAME").ToString = "UsedLic" AndAlso tblSchema.Rows(iZaehler)("DATA_TYPE") <> System.Data.OleDb.OleDbType.Integer Then
-                    atbl.CommandText = "ALTER TABLE log ALTER COLUMN UsedLic INTEGER"
-                    atbl.ExecuteNonQuery()
+                    alterCmd.CommandText = "ALTER TABLE log ALTER COLUMN UsedLic INTEGER"
+                    alterCmd.ExecuteNonQuery()
                 End If
                 If tblSchema.Rows(iZaehler)("COLUMN_NAME").ToString = "Linger" AndAlso tblSchema.Rows(iZaehler)("DATA_TYPE") <> System.Data.OleDb.OleDbType.Integer Then
-                    atbl.CommandText = "ALTER TABLE log ALTER COLUMN Linger INTEGER"
-                    atbl.ExecuteNonQuery()
+                    alterCmd.CommandText = "ALTER TABLE log ALTER COLUMN Linger INTEGER"
+                    alterCmd.ExecuteNonQuery()
                 End If
 
             Next iZaehler
@@ -590,9 +590,7 @@ Module modADONET
         Try
             ' MaxLic is capped at 100,000,000. A reported 2,147,483,647 is stored as 100,000,000.
             If iMaxLic > 100000000 Then iMaxLic = 100000000
-            Dim sProp As String
-            sProp = "INSERT INTO log (ServerName,[DateTime],AppName,MaxLic,UsedLic,Linger) Values ('" & sServerName.Replace("'", "''") & "',#" & dDateTime.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,'" & sAppName.Replace("'", "''") & "'," & iMaxLic & "," & iUsedLic & "," & iLinger & ")"
-            tempCmd.CommandText = sProp
+            tempCmd.CommandText = "INSERT INTO log (ServerName,[DateTime],AppName,MaxLic,UsedLic,Linger) Values ('" & sServerName.Replace("'", "''") & "',#" & dDateTime.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,'" & sAppName.Replace("'", "''") & "'," & iMaxLic & "," & iUsedLic & "," & iLinger & ")"
             tempCmd.ExecuteNonQuery()
         Catch ex As Exception
             ' Besides the two listed error numbers, any other failure runs End, which shuts down
@@ -686,17 +684,17 @@ Module modADONET
             tempcmd.Parameters.Clear()
 
             Dim iZaehler As Integer
-            Dim dDateTime1 As Date
-            Dim dDateTime2 As Date
+            Dim dSnapShotDate As Date
+            Dim dCheckedOutDateOrg As Date
             For iZaehler = 0 To dtLogTable.Rows.Count - 1
                 ' A row without a snapshot date is stamped with the current time. That same value
                 ' is also stored as CheckedOutDateOrg.
                 If IsDBNull(dtLogTable.Rows.Item(iZaehler).Item("SnapShotDate")) Then
-                    dDateTime1 = Now
+                    dSnapShotDate = Now
                 Else
-                    dDateTime1 = dtLogTable.Rows.Item(iZaehler).Item("SnapShotDate")
+                    dSnapShotDate = dtLogTable.Rows.Item(iZaehler).Item("SnapShotDate")
                 End If
-                dDateTime2 = dDateTime1
+                dCheckedOutDateOrg = dSnapShotDate
                 ' A NULL linger date and the 1/1/1970 marker both lead to an insert without
                 ' LingerDate.
                 If IsDBNull(dtLogTable.Rows.Item(iZaehler).Item("LingerDate")) Or ((Not IsDBNull(dtLogTable.Rows.Item(iZaehler).Item("LingerDate"))) AndAlso dtLogTable.Rows.Item(iZaehler).Item("LingerDate") = #1/1/1970#) Then
@@ -705,18 +703,18 @@ Module modADONET
                         ' remaining rows are still written. Because of Option Strict Off, a DBNull
                         ' UserName, UserHost, Feature or LicenseSystem makes the late-bound
                         ' Replace throw, and that row is skipped.
-                        tempcmd.CommandText = "INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "',#" & dDateTime1.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & CDate(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",#" & dDateTime2.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,'" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
+                        tempcmd.CommandText = "INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "',#" & dSnapShotDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & CDate(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",#" & dCheckedOutDateOrg.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,'" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
 
                         tempcmd.ExecuteNonQuery()
-                    Catch x As Exception
+                    Catch ex As Exception
 
                     End Try
                 Else
                     Try
-                        tempcmd.CommandText = "INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "',#" & dDateTime1.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & CDate(dtLogTable.Rows.Item(iZaehler).Item("LingerDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & CDate(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",#" & dDateTime2.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,'" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
+                        tempcmd.CommandText = "INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "',#" & dSnapShotDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & CDate(dtLogTable.Rows.Item(iZaehler).Item("LingerDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & CDate(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",#" & dCheckedOutDateOrg.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,'" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
 
                         tempcmd.ExecuteNonQuery()
-                    Catch x As Exception
+                    Catch ex As Exception
 
                     End Try
 
@@ -727,25 +725,25 @@ Module modADONET
                 Try
                     tempcmd.CommandText = "INSERT INTO tblUserDetails (UserName) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "')"
                     tempcmd.ExecuteNonQuery()
-                Catch x As Exception
+                Catch ex As Exception
 
                 End Try
                 Try
                     tempcmd.CommandText = "INSERT INTO tblHostDetails (HostName) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "')"
                     tempcmd.ExecuteNonQuery()
-                Catch x As Exception
+                Catch ex As Exception
 
                 End Try
                 Try
                     tempcmd.CommandText = "INSERT INTO tblAppName (AppName) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "')"
                     tempcmd.ExecuteNonQuery()
-                Catch x As Exception
+                Catch ex As Exception
 
                 End Try
                 Try
                     tempcmd.CommandText = "INSERT INTO tblServerNames (ServerName) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").Replace("'", "''") & "')"
                     tempcmd.ExecuteNonQuery()
-                Catch x As Exception
+                Catch ex As Exception
 
                 End Try
             Next
@@ -775,8 +773,6 @@ Module modADONET
         Dim ret As System.Data.SqlClient.SqlConnection
         ' Any failure to open the connection ends the whole process instead of returning.
         Try
-            Dim tempstring As String = "Provider=System.Data.SqlClient;" & strConnString
-
             ret = New System.Data.SqlClient.SqlConnection(strConnString)
             ret.Open()
         Catch ex As Exception
@@ -908,14 +904,14 @@ Module modADONET
                     ' stop the later steps.
                     sqlCmd.CommandText = "Alter Table tblGroups Drop CONSTRAINT PK_tblGroups"
                     sqlCmd.ExecuteNonQuery()
-                Catch exx As Exception
+                Catch ex As Exception
 
                 End Try
 
                 Try
                     sqlCmd.CommandText = "Alter Table tblGroups Drop Column GroupId"
                     sqlCmd.ExecuteNonQuery()
-                Catch exx As Exception
+                Catch ex As Exception
 
                 End Try
 
@@ -951,13 +947,13 @@ Module modADONET
                 Try
                     sqlCmd.CommandText = "Alter Table tblHostGroups Drop CONSTRAINT PK_tblHostGroups"
                     sqlCmd.ExecuteNonQuery()
-                Catch exx As Exception
+                Catch ex As Exception
 
                 End Try
                 Try
                     sqlCmd.CommandText = "Alter Table tblHostGroups Drop Column HostGroupId"
                     sqlCmd.ExecuteNonQuery()
-                Catch exx As Exception
+                Catch ex As Exception
 
                 End Try
                 Try
@@ -997,18 +993,18 @@ Module modADONET
     End Function
 
     Sub ADO_AppendTo_tblHostDetails(ByVal cnn1 As OleDb.OleDbConnection)
-        Dim atbl As New System.Data.OleDb.OleDbCommand
+        Dim alterCmd As New System.Data.OleDb.OleDbCommand
 
-        atbl.Connection = cnn1
+        alterCmd.Connection = cnn1
 
         Try
-            atbl.CommandText = "ALTER TABLE tblHostDetails ADD COLUMN HostIPv4 nvarchar(15) WITH COMPRESSION"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblHostDetails ADD COLUMN HostIPv4 nvarchar(15) WITH COMPRESSION"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         Try
-            atbl.CommandText = "ALTER TABLE tblHostDetails ADD COLUMN HostIPv6 nvarchar(39) WITH COMPRESSION"
-            atbl.ExecuteNonQuery()
+            alterCmd.CommandText = "ALTER TABLE tblHostDetails ADD COLUMN HostIPv6 nvarchar(39) WITH COMPRESSION"
+            alterCmd.ExecuteNonQuery()
         Catch ex As Exception
         End Try
 
@@ -1112,14 +1108,14 @@ Module modADONET
                         ' instead of 4 March, and a day above 12 would fail to convert.
                         sqlCmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLog (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "','" & dDateDateField.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dDateCheckedOutDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & CLng(sLicHandle) & "," & iMultLic & ")"
                         sqlCmd.ExecuteNonQuery()
-                    Catch exa As SqlException
+                    Catch sqlEx As SqlException
                         ' Error numbers 2627 and 2601 are duplicate-key errors. The same snapshot
                         ' row arriving twice is dropped silently; every other failure of this
                         ' insert is written to the error log.
-                        If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
+                        If sqlEx.Number = 2627 Or sqlEx.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                             'ignore, data already in database
                         Else
-                            ErrLog(Now & " Error in SQLServer_AddDetailedUserLog: " & exa.ToString)
+                            ErrLog(Now & " Error in SQLServer_AddDetailedUserLog: " & sqlEx.ToString)
                         End If
                     Catch ex As Exception
                         ErrLog(Now & " Error in SQLServer_AddDetailedUserLog: " & ex.ToString)
@@ -1128,11 +1124,11 @@ Module modADONET
                     Try
                         sqlCmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLog (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "','" & dDateDateField.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dDateLingerDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dDateCheckedOutDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & CLng(sLicHandle) & "," & iMultLic & ")"
                         sqlCmd.ExecuteNonQuery()
-                    Catch exa As SqlException
-                        If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
+                    Catch sqlEx As SqlException
+                        If sqlEx.Number = 2627 Or sqlEx.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                             'ignore, data already in database
                         Else
-                            ErrLog(Now & " Error in SQLServer_AddDetailedUserLog: " & exa.ToString)
+                            ErrLog(Now & " Error in SQLServer_AddDetailedUserLog: " & sqlEx.ToString)
                         End If
                     Catch ex As Exception
                         ErrLog(Now & " Error in SQLServer_AddDetailedUserLog: " & ex.ToString)
@@ -1186,8 +1182,8 @@ Module modADONET
                         sqlCmd.CommandText = "INSERT INTO tblAppName (AppName,NoLog) SELECT TOP(1) '" & sTempToInsert & "',0 FROM tblAppName WHERE NOT EXISTS (SELECT 1 FROM tblAppName WHERE AppName='" & sTempToInsert & "')"
                     End If
                     sqlCmd.ExecuteNonQuery()
-                Catch exa As SqlException
-                    If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
+                Catch sqlEx As SqlException
+                    If sqlEx.Number = 2627 Or sqlEx.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                         'ignore, data already in database
                     Else
                     End If
@@ -1206,8 +1202,8 @@ Module modADONET
                         sqlCmd.CommandText = "INSERT INTO tblServerNames (ServerName) SELECT TOP(1) '" & sTempToInsert & "' FROM tblServerNames WHERE NOT EXISTS (SELECT 1 FROM tblServerNames WHERE ServerName='" & sTempToInsert & "')"
                     End If
                     sqlCmd.ExecuteNonQuery()
-                Catch exa As SqlException
-                    If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
+                Catch sqlEx As SqlException
+                    If sqlEx.Number = 2627 Or sqlEx.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                         'ignore, data already in database
                     Else
                     End If
@@ -1239,9 +1235,9 @@ Module modADONET
             tempCmd.CommandText = "INSERT INTO tblAppName (AppName,NoLog) Values ('" & sAppName.Replace("'", "''") & "',0)"
             tempCmd.ExecuteNonQuery()
             bAdded = True
-        Catch exa As SqlException
+        Catch sqlEx As SqlException
             bAdded = False
-            If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
+            If sqlEx.Number = 2627 Or sqlEx.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                 'ignore, data already in database
             Else
             End If
@@ -1251,8 +1247,8 @@ Module modADONET
         Try
             tempCmd.CommandText = "INSERT INTO tblServerNames (ServerName) Values ('" & sServerName.Replace("'", "''") & "')"
             tempCmd.ExecuteNonQuery()
-        Catch exa As SqlException
-            If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
+        Catch sqlEx As SqlException
+            If sqlEx.Number = 2627 Or sqlEx.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                 'ignore, data already in database
             Else
             End If
@@ -1280,17 +1276,15 @@ Module modADONET
         Try
             ' MaxLic is capped at 100,000,000.
             If iMaxLic > 100000000 Then iMaxLic = 100000000
-            Dim sProp As String
-            sProp = "SET LANGUAGE us_english; INSERT INTO log (ServerName,[DateTime],AppName,MaxLic,UsedLic,Linger) Values ('" & sServerName.Replace("'", "''") & "','" & dDateTime.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & sAppName.Replace("'", "''") & "'," & iMaxLic & "," & iUsedLic & "," & iLinger & ")"
-            tempCmd.CommandText = sProp
+            tempCmd.CommandText = "SET LANGUAGE us_english; INSERT INTO log (ServerName,[DateTime],AppName,MaxLic,UsedLic,Linger) Values ('" & sServerName.Replace("'", "''") & "','" & dDateTime.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & sAppName.Replace("'", "''") & "'," & iMaxLic & "," & iUsedLic & "," & iLinger & ")"
             tempCmd.ExecuteNonQuery()
-        Catch exa As SqlException
+        Catch sqlEx As SqlException
             ' A duplicate log row is ignored and the method still returns True. Any other
             ' SqlException is written to the error log, and the method returns False.
-            If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
+            If sqlEx.Number = 2627 Or sqlEx.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                 'ignore, data already in database
             Else
-                ErrLog(Now & " Error in SQLServer_AddToLog: " & exa.ToString)
+                ErrLog(Now & " Error in SQLServer_AddToLog: " & sqlEx.ToString)
                 Return False
             End If
         Catch ex As Exception
@@ -1398,44 +1392,44 @@ Module modADONET
             tempcmd.Parameters.Clear()
 
             Dim iZaehler As Integer
-            Dim dDateTime1 As Date
-            Dim dDateTime2 As Date
+            Dim dSnapShotDate As Date
+            Dim dCheckedOutDateOrg As Date
             For iZaehler = 0 To dtLogTable.Rows.Count - 1
                 ' A row without a snapshot date is stamped with the current time.
                 If IsDBNull(dtLogTable.Rows.Item(iZaehler).Item("SnapShotDate")) Then
-                    dDateTime1 = Now
+                    dSnapShotDate = Now
                 Else
-                    dDateTime1 = dtLogTable.Rows.Item(iZaehler).Item("SnapShotDate")
+                    dSnapShotDate = dtLogTable.Rows.Item(iZaehler).Item("SnapShotDate")
                 End If
                 ' CheckedOutDateOrg is always written with the snapshot time, not with the row's
                 ' own CheckedOutDateOrg value.
-                dDateTime2 = dDateTime1
+                dCheckedOutDateOrg = dSnapShotDate
                 ' A NULL linger date and the 1/1/1970 marker are handled alike: LingerDate is left
                 ' out so the column stays NULL.
                 If IsDBNull(dtLogTable.Rows.Item(iZaehler).Item("LingerDate")) Or ((Not IsDBNull(dtLogTable.Rows.Item(iZaehler).Item("LingerDate"))) AndAlso dtLogTable.Rows.Item(iZaehler).Item("LingerDate") = #1/1/1970#) Then
                     Try
-                        tempcmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "','" & dDateTime1.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & CDate(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",'" & dDateTime2.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
+                        tempcmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "','" & dSnapShotDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & CDate(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",'" & dCheckedOutDateOrg.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
 
                         tempcmd.ExecuteNonQuery()
-                    Catch exa As SqlException
-                        If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
+                    Catch sqlEx As SqlException
+                        If sqlEx.Number = 2627 Or sqlEx.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                             'ignore, data already in database
                         Else
                         End If
-                    Catch x As Exception
+                    Catch ex As Exception
 
                     End Try
                 Else
                     Try
-                        tempcmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "','" & dDateTime1.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & CDate(dtLogTable.Rows.Item(iZaehler).Item("LingerDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & CDate(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",'" & dDateTime2.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
+                        tempcmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblUserDetailedLogPrev (ServerName,UserName,UserHost,AppName,DateField,LingerDate,CheckedOutDate,LicHandle,Licenses,CheckedOutDateOrg,LicenseSystem) Values ('" & dtLogTable.Rows.Item(iZaehler).Item("Server").ToString.Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserName").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("UserHost").Replace("'", "''") & "','" & dtLogTable.Rows.Item(iZaehler).Item("Feature").Replace("'", "''") & "','" & dSnapShotDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & CDate(dtLogTable.Rows.Item(iZaehler).Item("LingerDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & CDate(dtLogTable.Rows.Item(iZaehler).Item("CheckedOutDate")).ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & dtLogTable.Rows.Item(iZaehler).Item("LicHandle").ToString & "," & CLng(dtLogTable.Rows.Item(iZaehler).Item("Licenses")) & ",'" & dCheckedOutDateOrg.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dtLogTable.Rows.Item(iZaehler).Item("LicenseSystem").Replace("'", "''") & "')"
 
                         tempcmd.ExecuteNonQuery()
-                    Catch exa As SqlException
-                        If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
+                    Catch sqlEx As SqlException
+                        If sqlEx.Number = 2627 Or sqlEx.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                             'ignore, data already in database
                         Else
                         End If
-                    Catch x As Exception
+                    Catch ex As Exception
 
                     End Try
 
@@ -1454,7 +1448,7 @@ Module modADONET
                         tempcmd.CommandText = "INSERT INTO tblUserDetails (UserName) SELECT TOP(1) '" & sTempToInsert & "' FROM tblUserDetails WHERE NOT EXISTS (SELECT 1 FROM tblUserDetails WHERE UserName='" & sTempToInsert & "')"
                     End If
                     tempcmd.ExecuteNonQuery()
-                Catch x As Exception
+                Catch ex As Exception
 
                 End Try
                 Try
@@ -1466,7 +1460,7 @@ Module modADONET
                         tempcmd.CommandText = "INSERT INTO tblHostDetails (HostName) SELECT TOP(1) '" & sTempToInsert & "' FROM tblHostDetails WHERE NOT EXISTS (SELECT 1 FROM tblHostDetails WHERE HostName='" & sTempToInsert & "')"
                     End If
                     tempcmd.ExecuteNonQuery()
-                Catch x As Exception
+                Catch ex As Exception
 
                 End Try
                 Try
@@ -1478,12 +1472,12 @@ Module modADONET
                         tempcmd.CommandText = "INSERT INTO tblAppName (AppName,NoLog) SELECT TOP(1) '" & sTempToInsert & "',0 FROM tblAppName WHERE NOT EXISTS (SELECT 1 FROM tblAppName WHERE AppName='" & sTempToInsert & "')"
                     End If
                     tempcmd.ExecuteNonQuery()
-                Catch exa As SqlException
-                    If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
+                Catch sqlEx As SqlException
+                    If sqlEx.Number = 2627 Or sqlEx.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                         'ignore, data already in database
                     Else
                     End If
-                Catch x As Exception
+                Catch ex As Exception
 
                 End Try
                 Try
@@ -1495,12 +1489,12 @@ Module modADONET
                         tempcmd.CommandText = "INSERT INTO tblServerNames (ServerName) SELECT TOP(1) '" & sTempToInsert & "' FROM tblServerNames WHERE NOT EXISTS (SELECT 1 FROM tblServerNames WHERE ServerName='" & sTempToInsert & "')"
                     End If
                     tempcmd.ExecuteNonQuery()
-                Catch exa As SqlException
-                    If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
+                Catch sqlEx As SqlException
+                    If sqlEx.Number = 2627 Or sqlEx.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                         'ignore, data already in database
                     Else
                     End If
-                Catch x As Exception
+                Catch ex As Exception
 
                 End Try
             Next
@@ -1533,13 +1527,12 @@ Module modADONET
         Try
             ' LingerDate is written as given, including a 1/1/1970 value. No marker check is made
             ' here.
-            Dim sQuery As String = "INSERT INTO tblPingedHosts (ServerName,UserName,UserHost,AppName,CheckedOutDate,LingerDate,LicHandle,PingDate,PingResult) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "',#" & dDateCheckedOutDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & dDateLingerDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#," & iLicHandle & ",#" & dDatePingDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,'" & sPingResult.Replace("'", "''") & "')"
-            tempCmd.CommandText = sQuery
+            tempCmd.CommandText = "INSERT INTO tblPingedHosts (ServerName,UserName,UserHost,AppName,CheckedOutDate,LingerDate,LicHandle,PingDate,PingResult) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "',#" & dDateCheckedOutDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,#" & dDateLingerDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#," & iLicHandle & ",#" & dDatePingDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "#,'" & sPingResult.Replace("'", "''") & "')"
             tempCmd.ExecuteNonQuery()
-        Catch x As Exception
+        Catch ex As Exception
             ' Any failure is written to both logs and returns False.
-            ErrLog(Now & " Error in MDB_AddTo_tblPingedHosts: " & x.ToString)
-            DebugLog(Now & " Debug log (MDB_AddTo_tblPingedHosts) Error: " & x.ToString)
+            ErrLog(Now & " Error in MDB_AddTo_tblPingedHosts: " & ex.ToString)
+            DebugLog(Now & " Debug log (MDB_AddTo_tblPingedHosts) Error: " & ex.ToString)
 
             Return False
         End Try
@@ -1551,16 +1544,15 @@ Module modADONET
         tempCmd.Connection = sqlConn
 
         Try
-            Dim sQuery As String = "SET LANGUAGE us_english; INSERT INTO tblPingedHosts (ServerName,UserName,UserHost,AppName,CheckedOutDate,LingerDate,LicHandle,PingDate,PingResult) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "','" & dDateCheckedOutDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dDateLingerDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & iLicHandle & ",'" & dDatePingDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & sPingResult.Replace("'", "''") & "')"
-            tempCmd.CommandText = sQuery
+            tempCmd.CommandText = "SET LANGUAGE us_english; INSERT INTO tblPingedHosts (ServerName,UserName,UserHost,AppName,CheckedOutDate,LingerDate,LicHandle,PingDate,PingResult) Values ('" & sServerName.Replace("'", "''") & "','" & sUserName.Replace("'", "''") & "','" & sUserHost.Replace("'", "''") & "','" & sFeature.Replace("'", "''") & "','" & dDateCheckedOutDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & dDateLingerDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "'," & iLicHandle & ",'" & dDatePingDate.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture) & "','" & sPingResult.Replace("'", "''") & "')"
             tempCmd.ExecuteNonQuery()
-        Catch exa As SqlException
+        Catch sqlEx As SqlException
             ' A duplicate ping row returns True without logging. Other SqlException errors are
             ' logged but still return True. Only other exception types return False.
-            If exa.Number = 2627 Or exa.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
+            If sqlEx.Number = 2627 Or sqlEx.Number = 2601 Then ' Cannot insert duplicate key in object . The duplicate key value is (<Value>).
                 'ignore, data already in database
             Else
-                ErrLog(Now & " Error in SQLServer_AddTo_tblPingedHosts: " & exa.ToString)
+                ErrLog(Now & " Error in SQLServer_AddTo_tblPingedHosts: " & sqlEx.ToString)
             End If
         Catch ex As Exception
             ErrLog(Now & " Error in SQLServer_AddTo_tblPingedHosts: " & ex.ToString)
