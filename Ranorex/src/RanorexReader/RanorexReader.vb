@@ -19,7 +19,7 @@ Namespace RanorexReader
             ' lines. Otherwise it returns the Detailed, LastRow and Current tables.
             Try
                 Dim listOfLines As New ArrayList()
-                Dim listOfFreeLeases As New ArrayList
+                Dim pairedReleaseIndexes As New ArrayList
 
                 Dim detailedTable As DataTable = Nothing
                 Dim lastRowTable As DataTable = Nothing
@@ -138,7 +138,7 @@ Namespace RanorexReader
                                             DateAndTimeIn = laterParts(10)
                                             ' The paired release's line index is remembered, so
                                             ' that line is not written again as a row of its own.
-                                            listOfFreeLeases.Add(index)
+                                            pairedReleaseIndexes.Add(index)
                                             Exit While
                                         End If
                                         index = index + 1
@@ -183,11 +183,11 @@ Namespace RanorexReader
                                 ' A match means this line is a release already merged into its
                                 ' lease's row. Removing the entry keeps the list limited to
                                 ' releases still ahead.
-                                While i < listOfFreeLeases.Count
+                                While i < pairedReleaseIndexes.Count
 
-                                    If RowNumber = Convert.ToInt32(listOfFreeLeases(i)) Then
+                                    If RowNumber = Convert.ToInt32(pairedReleaseIndexes(i)) Then
                                         found = True
-                                        listOfFreeLeases.RemoveAt(i)
+                                        pairedReleaseIndexes.RemoveAt(i)
                                         Exit While
                                     End If
                                     i = i + 1
