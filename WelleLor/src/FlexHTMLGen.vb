@@ -3,7 +3,7 @@ Partial Public Class FlexHTMLGen
     ''' Full image paths keyed by themselves, matching each grid row's Tag.
     ''' </summary>
     Private mImages As New Collection
-    Private rWidth As Integer = 800
+    Private mContainerWidth As Integer = 800
     ''' <summary>
     ''' Name with extension of the page that was opened, or "" for a new one.
     ''' </summary>
@@ -99,15 +99,15 @@ Partial Public Class FlexHTMLGen
     End Sub
 
     Private Sub InitVariables(Optional ByVal htmpath As String = "")
-        Dim citems() As String
-        Dim controlText, fpath, fdesc As String
-        Dim itemCount, iTime As Integer
+        Dim pageLines() As String
+        Dim pageLine, fpath, fdesc As String
+        Dim columnCount, iTime As Integer
         fpath = ""
         fdesc = ""
         dgImages.Rows.Clear()
         mImages.Clear()
         If Not htmpath = "" Then
-            Dim itemwidth As Integer
+            Dim thumbWidth As Integer
             minitFile = My.Computer.FileSystem.GetName(htmpath)
             ' Text before the first dot, so "a.b.htm" is shown and later saved as "a".
             txFile.Text = minitFile.Split(".")(0)
@@ -115,48 +115,48 @@ Partial Public Class FlexHTMLGen
             folder = mFolder & "\"
             parentfolder = My.Computer.FileSystem.GetParentPath(folder) & "\"
 
-            citems = Split(My.Computer.FileSystem.ReadAllText(htmpath), vbNewLine)
-            If citems.Length > 0 Then
-                For Each controlText In citems
-                    If controlText Like "*<META HTTP-EQUIV=""REFRESH""*" Then
-                        controlText = Replace(controlText, "<META HTTP-EQUIV=""REFRESH""", "")
-                        controlText = Replace(controlText, "CONTENT=""", "").Trim
-                        iTime = Val(controlText)
-                    ElseIf controlText Like "*[#]container*{ width: *px; margin: 0 auto;}*" Then
-                        controlText = Replace(controlText, "#container", "")
-                        controlText = Replace(controlText, " ", "")
-                        controlText = Replace(controlText, "{width:", "")
-                        rWidth = Val(controlText)
-                    ElseIf controlText Like "*<p class=""description"">*" Then
-                        controlText = Replace(controlText, "<p class=""description"">", "")
-                        controlText = Replace(controlText, "</p>", "")
-                        txDescription.Text = controlText.Trim
-                    ElseIf controlText Like "*<h2>*</h2>*" Then
-                        controlText = Replace(controlText, "<h2>", "")
-                        controlText = Replace(controlText, "</h2>", "")
-                        txHeader.Text = controlText.Trim
-                    ElseIf controlText Like "*<h1>*</h1>*" Then
-                        controlText = Replace(controlText, "<h1>", "")
-                        controlText = Replace(controlText, "</h1>", "")
-                        txTitle.Text = controlText.Trim
-                    ElseIf controlText Like "*.thumbnail {float:left; width:*" Then
-                        controlText = Replace(controlText, ".thumbnail {float:left; width:", "").Trim
-                        itemwidth = Val(controlText)
+            pageLines = Split(My.Computer.FileSystem.ReadAllText(htmpath), vbNewLine)
+            If pageLines.Length > 0 Then
+                For Each pageLine In pageLines
+                    If pageLine Like "*<META HTTP-EQUIV=""REFRESH""*" Then
+                        pageLine = Replace(pageLine, "<META HTTP-EQUIV=""REFRESH""", "")
+                        pageLine = Replace(pageLine, "CONTENT=""", "").Trim
+                        iTime = Val(pageLine)
+                    ElseIf pageLine Like "*[#]container*{ width: *px; margin: 0 auto;}*" Then
+                        pageLine = Replace(pageLine, "#container", "")
+                        pageLine = Replace(pageLine, " ", "")
+                        pageLine = Replace(pageLine, "{width:", "")
+                        mContainerWidth = Val(pageLine)
+                    ElseIf pageLine Like "*<p class=""description"">*" Then
+                        pageLine = Replace(pageLine, "<p class=""description"">", "")
+                        pageLine = Replace(pageLine, "</p>", "")
+                        txDescription.Text = pageLine.Trim
+                    ElseIf pageLine Like "*<h2>*</h2>*" Then
+                        pageLine = Replace(pageLine, "<h2>", "")
+                        pageLine = Replace(pageLine, "</h2>", "")
+                        txHeader.Text = pageLine.Trim
+                    ElseIf pageLine Like "*<h1>*</h1>*" Then
+                        pageLine = Replace(pageLine, "<h1>", "")
+                        pageLine = Replace(pageLine, "</h1>", "")
+                        txTitle.Text = pageLine.Trim
+                    ElseIf pageLine Like "*.thumbnail {float:left; width:*" Then
+                        pageLine = Replace(pageLine, ".thumbnail {float:left; width:", "").Trim
+                        thumbWidth = Val(pageLine)
                         ' Inverse of the thumbnail width Save writes, so the column count survives
                         ' a reopen: 800 px and 3 per row give 800/3 - 30 = 237, and 800 / (237 +
-                        ' 30) rounds to 3. It uses whatever rWidth holds when this line is reached.
-                        itemCount = CInt(rWidth / (itemwidth + 30))
-                    ElseIf controlText Like "*<img src=""*" Then
-                        controlText = Replace(controlText, "<img src=""", "")
-                        fpath = controlText.Split("""")(0)
+                        ' 30) rounds to 3. It uses whatever mContainerWidth holds when this line is reached.
+                        columnCount = CInt(mContainerWidth / (thumbWidth + 30))
+                    ElseIf pageLine Like "*<img src=""*" Then
+                        pageLine = Replace(pageLine, "<img src=""", "")
+                        fpath = pageLine.Split("""")(0)
                         ' "../" must be replaced before "./", because "./" also matches the tail
                         ' of "../".
                         fpath = Replace(fpath, "../", parentfolder)
                         fpath = Replace(fpath, "./", folder)
                         fpath = Replace(fpath, "/", "\").Trim
-                    ElseIf controlText Like "*<span class=""caption""><p>*</p></span>*" Then
-                        controlText = Replace(controlText, "<span class=""caption""><p>", "")
-                        fdesc = Replace(controlText, "</p></span>", "")
+                    ElseIf pageLine Like "*<span class=""caption""><p>*</p></span>*" Then
+                        pageLine = Replace(pageLine, "<span class=""caption""><p>", "")
+                        fdesc = Replace(pageLine, "</p></span>", "")
                         ' The caption line closes an entry and takes the path from the last <img>
                         ' line read, so Save must keep writing each image before its caption.
                         AddFile(fpath, False, fdesc)
@@ -177,13 +177,13 @@ Partial Public Class FlexHTMLGen
 
         End If
         ' A width below 200 px read from the page is replaced with 800.
-        If rWidth < 200 Then
-            rWidth = 800
+        If mContainerWidth < 200 Then
+            mContainerWidth = 800
         End If
-        If itemCount <= 0 Then
-            itemCount = 2
+        If columnCount <= 0 Then
+            columnCount = 2
         End If
-        txColumns.Text = itemCount.ToString()
+        txColumns.Text = columnCount.ToString()
         If iTime <= 0 Then
             iTime = 15
         End If
@@ -193,17 +193,17 @@ Partial Public Class FlexHTMLGen
     End Sub
 
     Private Sub AddFile(ByVal filepath As String, Optional ByVal Selected As Boolean = False, Optional ByVal fileDesc As String = vbNewLine)
-        Dim FileInfo As String = ""
+        Dim fileName As String = ""
         ' A path GetName rejects still gets a row, with an empty name.
         Try
-            FileInfo = My.Computer.FileSystem.GetName(filepath)
+            fileName = My.Computer.FileSystem.GetName(filepath)
         Catch ex As Exception
         End Try
         Dim rIdx As Integer = dgImages.Rows.Add
-        dgImages.Rows.Item(rIdx).Cells(0).Value = FileInfo
+        dgImages.Rows.Item(rIdx).Cells(0).Value = fileName
         ' Caption defaults to the file name up to the first dot, e.g. "chart.a.png" gives "chart".
         If fileDesc = vbNewLine Then
-            dgImages.Rows.Item(rIdx).Cells(1).Value = FileInfo.Split(".")(0)
+            dgImages.Rows.Item(rIdx).Cells(1).Value = fileName.Split(".")(0)
         Else
             dgImages.Rows.Item(rIdx).Cells(1).Value = fileDesc
         End If
@@ -232,12 +232,12 @@ Partial Public Class FlexHTMLGen
 
     Private Function Save() As Boolean
         Dim column As Integer = 0
-        Dim _image, _fname, _desc, SaveFile As String
+        Dim imagePath, fileName, caption, pageText As String
         Dim imageText As String = ""
         Dim outputFile As String = mFolder & "\" & txFile.Text & ".htm"
-        Dim thumbWidth, imgwidth As Integer
+        Dim thumbWidth, columnCount As Integer
         Dim folder, parentfolder As String
-        Dim sizes As Size
+        Dim imageSize As Size
         Dim iHeight As Integer
         ' No overwrite prompt when saving back to the page that was opened. The names are compared
         ' without case.
@@ -253,45 +253,45 @@ Partial Public Class FlexHTMLGen
 
         folder = mFolder & "\"
         parentfolder = My.Computer.FileSystem.GetParentPath(folder) & "\"
-        imgwidth = Val(txColumns.Text)
+        columnCount = Val(txColumns.Text)
         ' Example: 800 px and 2 per row give 400 - 30 = 370, and the <img> is written 20 px
         ' narrower, at 350.
-        thumbWidth = CInt(rWidth / imgwidth) - 30
-        SaveFile = Replace(txHTML.Text, "ReportTitle", txTitle.Text)
-        SaveFile = Replace(SaveFile, "AutoRefreshTime", txTime.Text)
-        SaveFile = Replace(SaveFile, "ContainerWidth", rWidth.ToString & "px")
-        SaveFile = Replace(SaveFile, "thumbnailwidth", thumbWidth.ToString & "px")
-        SaveFile = Replace(SaveFile, "ReportDescription", txDescription.Text)
-        SaveFile = Replace(SaveFile, "ReportHeader", txHeader.Text)
+        thumbWidth = CInt(mContainerWidth / columnCount) - 30
+        pageText = Replace(txHTML.Text, "ReportTitle", txTitle.Text)
+        pageText = Replace(pageText, "AutoRefreshTime", txTime.Text)
+        pageText = Replace(pageText, "ContainerWidth", mContainerWidth.ToString & "px")
+        pageText = Replace(pageText, "thumbnailwidth", thumbWidth.ToString & "px")
+        pageText = Replace(pageText, "ReportDescription", txDescription.Text)
+        pageText = Replace(pageText, "ReportHeader", txHeader.Text)
 
         For Each dRow As DataGridViewRow In dgImages.Rows
-            _image = dRow.Tag.ToString()
-            _fname = dRow.Cells(0).Value
-            _desc = dRow.Cells(1).Value
+            imagePath = dRow.Tag.ToString()
+            fileName = dRow.Cells(0).Value
+            caption = dRow.Cells(1).Value
             column = column + 1
             Try
 
-                sizes = GetImageSize(_image)
+                imageSize = GetImageSize(imagePath)
                 ' Keeps the aspect ratio at the drawn width, e.g. 1000x600 becomes 350x210. A
                 ' missing or unreadable image gives 0, which is written as height "auto".
-                iHeight = CInt((sizes.Height * (thumbWidth - 20)) / sizes.Width)
+                iHeight = CInt((imageSize.Height * (thumbWidth - 20)) / imageSize.Width)
             Catch ex As Exception
                 iHeight = 0
             End Try
             ' The image folder is replaced before its parent, since the folder path starts with
             ' the parent path. Swapping them would write "../" links for files in the folder
             ' itself.
-            _image = Replace(_image, folder, "./")
-            _image = Replace(_image, parentfolder, "../")
-            _image = Replace(_image, "\", "/")
+            imagePath = Replace(imagePath, folder, "./")
+            imagePath = Replace(imagePath, parentfolder, "../")
+            imagePath = Replace(imagePath, "\", "/")
 
             imageText &= vbNewLine & "<div class=""thumbnail"">"
-            imageText &= vbNewLine & "<a href=""" & _image & """ title=""" & _fname & """>"
-            imageText &= vbNewLine & "<img src=""" & _image & """ width=""" & (thumbWidth - 20).ToString() & """ height=""" & IIf(iHeight = 0, "auto", iHeight.ToString()) & """ alt="""" border=""0.5"">"
+            imageText &= vbNewLine & "<a href=""" & imagePath & """ title=""" & fileName & """>"
+            imageText &= vbNewLine & "<img src=""" & imagePath & """ width=""" & (thumbWidth - 20).ToString() & """ height=""" & IIf(iHeight = 0, "auto", iHeight.ToString()) & """ alt="""" border=""0.5"">"
             imageText &= vbNewLine & "</a>"
-            imageText &= vbNewLine & "<span class=""caption""><p>" & _desc & "</p></span>" & vbNewLine & "</div>"
-            ' After every imgwidth images a clearing break starts a new row.
-            If column = imgwidth Then
+            imageText &= vbNewLine & "<span class=""caption""><p>" & caption & "</p></span>" & vbNewLine & "</div>"
+            ' After every columnCount images a clearing break starts a new row.
+            If column = columnCount Then
                 imageText &= vbNewLine & "<br class=""clearboth""/><br/>"
                 column = 0
             End If
@@ -299,9 +299,9 @@ Partial Public Class FlexHTMLGen
         Next
         ' Closes the last, possibly partial, row.
         imageText &= vbNewLine & "<br class=""clearboth""/><br/>"
-        SaveFile = Replace(SaveFile, "<!-- ImageList -->", imageText)
+        pageText = Replace(pageText, "<!-- ImageList -->", imageText)
         Try
-            My.Computer.FileSystem.WriteAllText(outputFile, SaveFile, False)
+            My.Computer.FileSystem.WriteAllText(outputFile, pageText, False)
         Catch ex As Exception
             Err.Clear()
             MsgBox("Error occurs when writing to file: " & vbNewLine & outputFile)
