@@ -17,13 +17,13 @@ Public Class clsServiceConfigurator
     Public strSqlUserId As String = String.Empty
     Public strSqlPassword As String = String.Empty
     Public strSqlWindowServerName As String = String.Empty
-    Public strSqlWindowDatabse As String = String.Empty
+    Public strSqlWindowDatabase As String = String.Empty
     ''' <summary>The Access database path, without quotes.</summary>
-    Public strThird As String = String.Empty
+    Public strAccessDbPath As String = String.Empty
 
     ''' <summary>
-    ''' Re-reads the master config into the strSql* fields and strThird. strAccessPath (the form's
-    ''' current Access path) is kept in strThird when the config holds no Access path.
+    ''' Re-reads the master config into the strSql* fields and strAccessDbPath. strAccessPath (the form's
+    ''' current Access path) is kept in strAccessDbPath when the config holds no Access path.
     ''' </summary>
     Public Sub ReadConfigValue(ByVal strAccessPath As String)
         Dim doc As New System.Xml.XmlDocument
@@ -37,10 +37,10 @@ Public Class clsServiceConfigurator
 
         Dim windows As New System.Data.SqlClient.SqlConnectionStringBuilder(ConnectionStringOf(doc, WindowsLoginName))
         strSqlWindowServerName = windows.DataSource
-        strSqlWindowDatabse = windows.InitialCatalog
+        strSqlWindowDatabase = windows.InitialCatalog
 
-        strThird = AccessPathOf(ConnectionStringOf(doc, AccessName))
-        If strThird = String.Empty AndAlso strAccessPath IsNot Nothing Then strThird = strAccessPath
+        strAccessDbPath = AccessPathOf(ConnectionStringOf(doc, AccessName))
+        If strAccessDbPath = String.Empty AndAlso strAccessPath IsNot Nothing Then strAccessDbPath = strAccessPath
     End Sub
 
     ''' <summary>

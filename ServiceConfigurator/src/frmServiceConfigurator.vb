@@ -16,7 +16,7 @@ Imports System.Text.RegularExpressions
 ''' </summary>
 Public Class frmServiceConfigurator
     ''' <summary>
-    ''' Holds the settings the form reads back through its strSql* and strThird fields.
+    ''' Holds the settings the form reads back through its strSql* and strAccessDbPath fields.
     ''' </summary>
     Dim objServiceConfigurator As New clsServiceConfigurator
     Dim iProcPriority As Int32
@@ -41,9 +41,9 @@ Public Class frmServiceConfigurator
     Dim blnTestServiceConnection As Boolean = False
 
     Private Sub frmServiceConfigurator_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim strEndPoint As String = String.Empty
+        Dim strDefaultConnection As String = String.Empty
 
-        strEndPoint = objServiceConfigurator.ReadDefaultConnectionString
+        strDefaultConnection = objServiceConfigurator.ReadDefaultConnectionString
 
         ' Checking rdbWindows runs the authentication handlers, which clear the user ID, password
         ' and Access path. The branches below then apply the saved mode on top.
@@ -53,9 +53,9 @@ Public Class frmServiceConfigurator
         ' ReadDefaultConnectionString returns the name of a connection string, and each of the
         ' three names selects a mode. btnTestConnection_Click looks up these same names in the
         ' config file, so a rename must be made in both places.
-        If strEndPoint = "FENROTOR_FlexReport_Config.My.MySettings.FENROTORFlexReport_NET_ConnectionString" Then
+        If strDefaultConnection = "FENROTOR_FlexReport_Config.My.MySettings.FENROTORFlexReport_NET_ConnectionString" Then
 
-            Dim strAccessPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) + "\FENROTOR World\FENROTOR FlexReport\FENROTORFlexReport.NET.mdb"
+            Dim strDefaultAccessPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) + "\FENROTOR World\FENROTOR FlexReport\FENROTORFlexReport.NET.mdb"
             rdbMsAccess.Checked = True
             objServiceConfigurator.ReadConfigValue(txtDBName.Text)
 
@@ -66,16 +66,16 @@ Public Class frmServiceConfigurator
                 If File.Exists(strAccessDb) = True Then
                     txtDBName.Text = strAccessDb
                 Else
-                    strAccessDb = strAccessPath
+                    strAccessDb = strDefaultAccessPath
                 End If
             Else
-                strAccessDb = strAccessPath
+                strAccessDb = strDefaultAccessPath
 
             End If
 
             txtDBName.Text = strAccessDb
 
-        ElseIf strEndPoint = "ConnectionStringServer" Then
+        ElseIf strDefaultConnection = "ConnectionStringServer" Then
             ' Setting Checked to the value it already has raises no CheckedChanged event, so the
             ' handlers may not run here. For that case the fields below are filled explicitly.
             RdbSQLServer.Checked = True
@@ -87,12 +87,12 @@ Public Class frmServiceConfigurator
             txtPswd.Text = objServiceConfigurator.strSqlPassword.ToString
 
 
-        ElseIf strEndPoint = "Connectionstring" Then
+        ElseIf strDefaultConnection = "Connectionstring" Then
             RdbSQLServer.Checked = True
             rdbWindows.Checked = True
             txtDBName.Text = String.Empty
             cmbDataServer.Text = objServiceConfigurator.strSqlWindowServerName.ToString
-            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabse.ToString
+            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabase.ToString
 
 
         End If
@@ -117,7 +117,7 @@ Public Class frmServiceConfigurator
             txtPswd.Text = String.Empty
             txtDBName.Text = String.Empty
             cmbDataServer.Text = objServiceConfigurator.strSqlWindowServerName.ToString
-            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabse.ToString
+            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabase.ToString
         Else
             txtUserID.Enabled = True
             txtPswd.Enabled = True
@@ -141,7 +141,7 @@ Public Class frmServiceConfigurator
             txtPswd.Text = String.Empty
             txtDBName.Text = String.Empty
             cmbDataServer.Text = objServiceConfigurator.strSqlWindowServerName.ToString
-            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabse.ToString
+            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabase.ToString
         Else
             txtUserID.Enabled = True
             txtPswd.Enabled = True
@@ -186,7 +186,7 @@ Public Class frmServiceConfigurator
             txtPswd.Text = String.Empty
             txtDBName.Text = String.Empty
             cmbDataServer.Text = objServiceConfigurator.strSqlWindowServerName.ToString
-            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabse.ToString
+            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabase.ToString
         End If
     End Sub
 
@@ -197,7 +197,7 @@ Public Class frmServiceConfigurator
         GrpAccess.Enabled = True
         GrpSql.Enabled = False
         objServiceConfigurator.ReadConfigValue(txtDBName.Text)
-        txtDBName.Text = objServiceConfigurator.strThird
+        txtDBName.Text = objServiceConfigurator.strAccessDbPath
         cmbDataServer.Text = String.Empty
         CmbDBName.Text = String.Empty
         txtUserID.Text = String.Empty
@@ -450,12 +450,12 @@ Public Class frmServiceConfigurator
     ''' </summary>
     Private Sub btnTestConnection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTestConnection.Click
         strConfiguredOrNot = String.Empty
-        Dim readValue As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\FENROTOR World\\FENROTOR FlexReport\\Configured")
+        Dim configuredKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\FENROTOR World\\FENROTOR FlexReport\\Configured")
         ' A missing key or value leaves strConfiguredOrNot empty, which counts as not configured.
-        If Not IsDBNull(readValue) Then
+        If Not IsDBNull(configuredKey) Then
             Try
 
-                strConfiguredOrNot = readValue.GetValue("Configure").ToString()
+                strConfiguredOrNot = configuredKey.GetValue("Configure").ToString()
 
             Catch
 
@@ -479,9 +479,9 @@ Public Class frmServiceConfigurator
                     ' A config without the named add element makes this line throw, and the catch
                     ' shows the message.
                     _connectionString = ConfigConnNode.Attributes("connectionString").Value
-                    Dim iCon As New SqlConnection(_connectionString)
-                    iCon.Open()
-                    iCon.Close()
+                    Dim dbConnection As New SqlConnection(_connectionString)
+                    dbConnection.Open()
+                    dbConnection.Close()
                     MessageBox.Show(Me, "Database Connection Succeeded", "FENROTOR FlexReport", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     ' Only a successful open sets blnTestDBCon, which the exit prompts check.
                     blnConfigure = True
@@ -503,8 +503,8 @@ Public Class frmServiceConfigurator
 
                     _connectionString = ConfigConnNode.Attributes("connectionString").Value
 
-                    Dim iCon As New OleDbConnection(_connectionString)
-                    iCon.Open()
+                    Dim dbConnection As New OleDbConnection(_connectionString)
+                    dbConnection.Open()
                     MessageBox.Show(Me, "Database Connection Succeeded.", "FENROTOR FlexReport", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     blnConfigure = True
                     blnStartService = True
@@ -528,9 +528,9 @@ Public Class frmServiceConfigurator
                     ConfigConnNode = xmlDoc.SelectSingleNode("configuration//connectionStrings//add[@name='Connectionstring']")
 
                     _connectionString = ConfigConnNode.Attributes("connectionString").Value
-                    Dim iCon As New SqlConnection(_connectionString)
-                    iCon.Open()
-                    iCon.Close()
+                    Dim dbConnection As New SqlConnection(_connectionString)
+                    dbConnection.Open()
+                    dbConnection.Close()
                     MessageBox.Show(Me, "Database Connection Succeeded", "FENROTOR FlexReport", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     blnConfigure = True
                     blnStartService = True
@@ -548,11 +548,11 @@ Public Class frmServiceConfigurator
     Private Sub btntestService_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         strConfiguredOrNot = String.Empty
         Dim objMyService As New ServiceController
-        Dim readValue As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\FENROTOR World\\FENROTOR FlexReport\\Configured")
-        If Not IsDBNull(readValue) Then
+        Dim configuredKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\FENROTOR World\\FENROTOR FlexReport\\Configured")
+        If Not IsDBNull(configuredKey) Then
             Try
 
-                strConfiguredOrNot = readValue.GetValue("Configure").ToString()
+                strConfiguredOrNot = configuredKey.GetValue("Configure").ToString()
             Catch
 
             End Try
@@ -596,11 +596,11 @@ Public Class frmServiceConfigurator
     ''' </summary>
     Private Sub btn_Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Cancel.Click
         strConfiguredOrNot = String.Empty
-        Dim readValue As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\FENROTOR World\\FENROTOR FlexReport\\Configured")
-        If Not IsDBNull(readValue) Then
+        Dim configuredKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\FENROTOR World\\FENROTOR FlexReport\\Configured")
+        If Not IsDBNull(configuredKey) Then
             Try
 
-                strConfiguredOrNot = readValue.GetValue("Configure").ToString()
+                strConfiguredOrNot = configuredKey.GetValue("Configure").ToString()
             Catch
 
             End Try
@@ -637,11 +637,11 @@ Public Class frmServiceConfigurator
     ''' </summary>
     Private Sub frmServiceConfigurator_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         strConfiguredOrNot = String.Empty
-        Dim readValue As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\FENROTOR World\\FENROTOR FlexReport\\Configured")
-        If Not IsDBNull(readValue) Then
+        Dim configuredKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\FENROTOR World\\FENROTOR FlexReport\\Configured")
+        If Not IsDBNull(configuredKey) Then
             Try
 
-                strConfiguredOrNot = readValue.GetValue("Configure").ToString()
+                strConfiguredOrNot = configuredKey.GetValue("Configure").ToString()
             Catch
 
             End Try

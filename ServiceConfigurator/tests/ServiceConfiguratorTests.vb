@@ -22,12 +22,12 @@ Public Class ServiceConfiguratorTests
 
         conf.UpdateInstance(String.Empty, String.Empty, "host\inst", "Other", String.Empty, "Windows")
         conf.ReadConfigValue(String.Empty)
-        Assert.Equal({"host\inst", "Other", "sa"}, {conf.strSqlWindowServerName, conf.strSqlWindowDatabse, conf.strSqlUserId})
+        Assert.Equal({"host\inst", "Other", "sa"}, {conf.strSqlWindowServerName, conf.strSqlWindowDatabase, conf.strSqlUserId})
         Assert.Equal("Connectionstring", conf.ReadDefaultConnectionString())
 
         conf.UpdateInstancemdb("/data/My Suite.mdb", String.Empty)
         conf.ReadConfigValue("/elsewhere.mdb")
-        Assert.Equal("/data/My Suite.mdb", conf.strThird)
+        Assert.Equal("/data/My Suite.mdb", conf.strAccessDbPath)
         Assert.Equal(AccessName, conf.ReadDefaultConnectionString())
 
         ' DSLS and RLM take the name of every child of connectionStrings.
