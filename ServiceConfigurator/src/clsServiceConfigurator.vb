@@ -11,7 +11,7 @@ Public Class clsServiceConfigurator
     Private Const SqlLoginName As String = "ConnectionStringServer"
     Private Const WindowsLoginName As String = "Connectionstring"
 
-    ' Filled by ReadConfigValue; the form reads them with .ToString, so none is ever Nothing.
+    ' Filled by ReadConfigValue; none is ever Nothing.
     Public strSqlServerName As String = String.Empty
     Public strSqlDatabase As String = String.Empty
     Public strSqlUserId As String = String.Empty

@@ -41,9 +41,7 @@ Public Class frmServiceConfigurator
     Dim blnTestServiceConnection As Boolean = False
 
     Private Sub frmServiceConfigurator_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim strDefaultConnection As String = String.Empty
-
-        strDefaultConnection = objServiceConfigurator.ReadDefaultConnectionString
+        Dim strDefaultConnection As String = objServiceConfigurator.ReadDefaultConnectionString
 
         ' Checking rdbWindows runs the authentication handlers, which clear the user ID, password
         ' and Access path. The branches below then apply the saved mode on top.
@@ -81,18 +79,18 @@ Public Class frmServiceConfigurator
             RdbSQLServer.Checked = True
             rdbSQL.Checked = True
             txtDBName.Text = String.Empty
-            cmbDataServer.Text = objServiceConfigurator.strSqlServerName.ToString
-            CmbDBName.Text = objServiceConfigurator.strSqlDatabase.ToString
-            txtUserID.Text = objServiceConfigurator.strSqlUserId.ToString
-            txtPswd.Text = objServiceConfigurator.strSqlPassword.ToString
+            cmbDataServer.Text = objServiceConfigurator.strSqlServerName
+            CmbDBName.Text = objServiceConfigurator.strSqlDatabase
+            txtUserID.Text = objServiceConfigurator.strSqlUserId
+            txtPswd.Text = objServiceConfigurator.strSqlPassword
 
 
         ElseIf strDefaultConnection = "Connectionstring" Then
             RdbSQLServer.Checked = True
             rdbWindows.Checked = True
             txtDBName.Text = String.Empty
-            cmbDataServer.Text = objServiceConfigurator.strSqlWindowServerName.ToString
-            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabase.ToString
+            cmbDataServer.Text = objServiceConfigurator.strSqlWindowServerName
+            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabase
 
 
         End If
@@ -116,17 +114,17 @@ Public Class frmServiceConfigurator
             txtUserID.Text = String.Empty
             txtPswd.Text = String.Empty
             txtDBName.Text = String.Empty
-            cmbDataServer.Text = objServiceConfigurator.strSqlWindowServerName.ToString
-            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabase.ToString
+            cmbDataServer.Text = objServiceConfigurator.strSqlWindowServerName
+            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabase
         Else
             txtUserID.Enabled = True
             txtPswd.Enabled = True
             objServiceConfigurator.ReadConfigValue(txtDBName.Text)
             txtDBName.Text = String.Empty
-            cmbDataServer.Text = objServiceConfigurator.strSqlServerName.ToString
-            CmbDBName.Text = objServiceConfigurator.strSqlDatabase.ToString
-            txtUserID.Text = objServiceConfigurator.strSqlUserId.ToString
-            txtPswd.Text = objServiceConfigurator.strSqlPassword.ToString
+            cmbDataServer.Text = objServiceConfigurator.strSqlServerName
+            CmbDBName.Text = objServiceConfigurator.strSqlDatabase
+            txtUserID.Text = objServiceConfigurator.strSqlUserId
+            txtPswd.Text = objServiceConfigurator.strSqlPassword
         End If
 
     End Sub
@@ -140,17 +138,17 @@ Public Class frmServiceConfigurator
             txtUserID.Text = String.Empty
             txtPswd.Text = String.Empty
             txtDBName.Text = String.Empty
-            cmbDataServer.Text = objServiceConfigurator.strSqlWindowServerName.ToString
-            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabase.ToString
+            cmbDataServer.Text = objServiceConfigurator.strSqlWindowServerName
+            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabase
         Else
             txtUserID.Enabled = True
             txtPswd.Enabled = True
             objServiceConfigurator.ReadConfigValue(txtDBName.Text)
             txtDBName.Text = String.Empty
-            cmbDataServer.Text = objServiceConfigurator.strSqlServerName.ToString
-            CmbDBName.Text = objServiceConfigurator.strSqlDatabase.ToString
-            txtUserID.Text = objServiceConfigurator.strSqlUserId.ToString
-            txtPswd.Text = objServiceConfigurator.strSqlPassword.ToString
+            cmbDataServer.Text = objServiceConfigurator.strSqlServerName
+            CmbDBName.Text = objServiceConfigurator.strSqlDatabase
+            txtUserID.Text = objServiceConfigurator.strSqlUserId
+            txtPswd.Text = objServiceConfigurator.strSqlPassword
         End If
 
     End Sub
@@ -169,10 +167,10 @@ Public Class frmServiceConfigurator
             txtPswd.Enabled = True
             objServiceConfigurator.ReadConfigValue(txtDBName.Text)
             txtDBName.Text = String.Empty
-            cmbDataServer.Text = objServiceConfigurator.strSqlServerName.ToString
-            CmbDBName.Text = objServiceConfigurator.strSqlDatabase.ToString
-            txtUserID.Text = objServiceConfigurator.strSqlUserId.ToString
-            txtPswd.Text = objServiceConfigurator.strSqlPassword.ToString
+            cmbDataServer.Text = objServiceConfigurator.strSqlServerName
+            CmbDBName.Text = objServiceConfigurator.strSqlDatabase
+            txtUserID.Text = objServiceConfigurator.strSqlUserId
+            txtPswd.Text = objServiceConfigurator.strSqlPassword
         End If
 
         ' This is tested separately from the block above. In Windows mode it replaces the
@@ -185,8 +183,8 @@ Public Class frmServiceConfigurator
             txtUserID.Text = String.Empty
             txtPswd.Text = String.Empty
             txtDBName.Text = String.Empty
-            cmbDataServer.Text = objServiceConfigurator.strSqlWindowServerName.ToString
-            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabase.ToString
+            cmbDataServer.Text = objServiceConfigurator.strSqlWindowServerName
+            CmbDBName.Text = objServiceConfigurator.strSqlWindowDatabase
         End If
     End Sub
 
@@ -223,9 +221,7 @@ Public Class frmServiceConfigurator
             ' Contains is case-sensitive, so a path ending in ".MDB" opens the dialog in the
             ' program folder instead.
             If txtDBName.Text.Contains(".mdb") = True Or txtDBName.Text.Contains(".accdb") = True Then
-                Dim rootdir As String
-                rootdir = Path.GetDirectoryName(txtDBName.Text)
-                OpenFileDialog1.InitialDirectory = rootdir
+                OpenFileDialog1.InitialDirectory = Path.GetDirectoryName(txtDBName.Text)
             Else
                 OpenFileDialog1.InitialDirectory = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
 
@@ -259,7 +255,6 @@ Public Class frmServiceConfigurator
     ''' changes reset the configured state in the registry too.
     ''' </summary>
     Private Sub txtDBName_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDBName.TextChanged
-        blnConfigure = False
         blnConfigure = False
         Try
             Dim regKey As RegistryKey
@@ -393,7 +388,7 @@ Public Class frmServiceConfigurator
         Try
             objServiceConfigurator.ReadConfigValue(txtDBName.Text)
         Catch ex As Exception
-            MessageBox.Show(Me, ex.Message.ToString, "FENROTOR FlexReport", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(Me, ex.Message, "FENROTOR FlexReport", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' The mode comes from which group is enabled, which the database radio handlers set, not
         ' from the radio buttons themselves.
@@ -407,7 +402,7 @@ Public Class frmServiceConfigurator
             Try
                 objServiceConfigurator.UpdateInstancemdb(txtDBName.Text, String.Empty)
             Catch ex As Exception
-                MessageBox.Show(Me, ex.Message.ToString, "FENROTOR FlexReport", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(Me, ex.Message, "FENROTOR FlexReport", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Else
             ' An empty Access path stops here, before any config file is copied or the flag
