@@ -21,7 +21,7 @@ namespace Group_Administrator
             {
                 string strQuery = string.Empty;
                 strQuery = "SELECT AppName,Description,MaxLic FROM tblAppName ORDER BY AppName";
-                return ExcecuteDataSet(strQuery, "GetAppNameList");
+                return ExecuteDataSet(strQuery, "GetAppNameList");
             }
             catch (Exception)
             {
@@ -33,7 +33,7 @@ namespace Group_Administrator
         {
             string strQuery = string.Empty;
             strQuery = "SELECT AppGroupName,Description,MaxLic FROM tblAppGroups ORDER BY AppGroupName";
-            return ExcecuteDataSet(strQuery, "GetAppGroupList");
+            return ExecuteDataSet(strQuery, "GetAppGroupList");
         }
         /*----------------------------------------------------------------------------------------------------------*/
         public DataSet GetAppGroupJunctionList()
@@ -42,7 +42,7 @@ namespace Group_Administrator
             // The LEFT JOIN keeps features without a group, which come back with a null
             // AppGroupName. A feature in several groups appears once per group.
             strQuery = "SELECT tblAppName.AppName,tblAppGroupsJunction.AppGroupName FROM tblAppName LEFT JOIN tblAppGroupsJunction ON tblAppName.AppName = tblAppGroupsJunction.AppName ORDER BY tblAppName.AppName";
-            return ExcecuteDataSet(strQuery, "GetAppGroupJunctionList");
+            return ExecuteDataSet(strQuery, "GetAppGroupJunctionList");
         }
         /*----------------------------------------------------------------------------------------------------------*/
         public DataSet GetAppGroupJunctionListFiltered()
@@ -51,7 +51,7 @@ namespace Group_Administrator
             // Lists only features with no group link, giving an empty group column so the result
             // has the same shape as the full junction list.
             strQuery = "SELECT AppName,'' AS AppGroupName FROM tblAppName WHERE appname NOT IN (SELECT AppName FROM tblAppGroupsJunction) ORDER BY AppName";
-            return ExcecuteDataSet(strQuery, "GetAppGroupJunctionList");
+            return ExecuteDataSet(strQuery, "GetAppGroupJunctionList");
         }
         /*----------------------------------------------------------------------------------------------------------*/
         public bool AddUpdateAppName(Database db, DbTransaction transaction, string strAppName, string strAppDesc, int MaxLic, string strAppNameHidden)
@@ -577,14 +577,14 @@ namespace Group_Administrator
         {
             string strQuery = string.Empty;
             strQuery = "SELECT ServerName,Description,MaxLic FROM tblServerNames ORDER BY ServerName";
-            return ExcecuteDataSet(strQuery, "GetServerNameList");
+            return ExecuteDataSet(strQuery, "GetServerNameList");
         }
         /*----------------------------------------------------------------------------------------------------------*/
         public DataSet GetServerGroupList()
         {
             string strQuery = string.Empty;
             strQuery = "SELECT  ServerGroupName,Description,MaxLic FROM tblServerGroups ORDER BY ServerGroupName";
-            return ExcecuteDataSet(strQuery, "GetServerGroupList");
+            return ExecuteDataSet(strQuery, "GetServerGroupList");
         }
         /*----------------------------------------------------------------------------------------------------------*/
         public DataSet GetServerGroupJunctionList()
@@ -593,7 +593,7 @@ namespace Group_Administrator
             // Servers without a group are kept, with a null group name. A server in several groups
             // appears once per group.
             strQuery = "SELECT tblServerNames.ServerName, tblServerGroupsJunction.ServerGroupName FROM tblServerNames LEFT JOIN tblServerGroupsJunction ON tblServerNames.ServerName = tblServerGroupsJunction.ServerName ORDER BY tblServerNames.ServerName";
-            return ExcecuteDataSet(strQuery, "GetServerGroupJunctionList");
+            return ExecuteDataSet(strQuery, "GetServerGroupJunctionList");
         }
         /*----------------------------------------------------------------------------------------------------------*/
         public DataSet GetServerGroupJunctionListFiltered()
@@ -602,7 +602,7 @@ namespace Group_Administrator
             // Only servers that have no link row, with an empty group column to match the shape of
             // the full list.
             strQuery = "SELECT ServerName,'' AS ServerGroupName FROM tblServerNames WHERE ServerName NOT IN (SELECT ServerName FROM tblServerGroupsJunction) ORDER BY ServerName";
-            return ExcecuteDataSet(strQuery, "GetServerGroupJunctionList");
+            return ExecuteDataSet(strQuery, "GetServerGroupJunctionList");
         }
         /*----------------------------------------------------------------------------------------------------------*/
         public bool AddUpdateServerName(Database db, DbTransaction transaction, string strServerName, string strServerDesc, int MaxLic, string strServerNameHidden)
@@ -1107,14 +1107,14 @@ namespace Group_Administrator
         {
             string strQuery = string.Empty;
             strQuery = "SELECT UserName,UserDescription1,UserDescription2,UserDescription3 FROM tblUserDetails ORDER BY UserName";
-            return ExcecuteDataSet(strQuery, "GetUserList");
+            return ExecuteDataSet(strQuery, "GetUserList");
         }
         /*--------------------------------------------------------------------------------------------------*/
         public DataSet GetUserGroupList()
         {
             string strQuery = string.Empty;
             strQuery = "SELECT GroupName,GroupDescription,MaxLic FROM tblGroups ORDER BY GroupName";
-            return ExcecuteDataSet(strQuery, "GetDataAppNameDesc");
+            return ExecuteDataSet(strQuery, "GetDataAppNameDesc");
         }
         /*--------------------------------------------------------------------------------------------------*/
         public DataSet GetUserNameGroupList()
@@ -1125,7 +1125,7 @@ namespace Group_Administrator
             strQuery = "SELECT tblUserDetails.UserName, tblGroups.GroupName "
                 + "FROM (tblUserDetails LEFT JOIN tblUserNameGroup ON tblUserDetails.UserName = tblUserNameGroup.UserName)"
                 + " LEFT JOIN tblGroups ON tblUserNameGroup.GroupId =  tblGroups.GroupId ORDER BY tblUserDetails.UserName";
-            return ExcecuteDataSet(strQuery, "GetUserNameGroupList");
+            return ExecuteDataSet(strQuery, "GetUserNameGroupList");
         }
         /*----------------------------------------------------------------------------------------------------------*/
         public DataSet GetUserNameGroupListFiltered()
@@ -1133,7 +1133,7 @@ namespace Group_Administrator
             string strQuery = string.Empty;
             // Users that have no membership row at all, with an empty group column.
             strQuery = "SELECT UserName,'' AS GroupName FROM tblUserDetails WHERE UserName NOT IN (SELECT UserName FROM tblUserNameGroup) ORDER BY UserName";
-            return ExcecuteDataSet(strQuery, "GetUserNameGroupList");
+            return ExecuteDataSet(strQuery, "GetUserNameGroupList");
         }
         /*--------------------------------------------------------------------------------------------------*/
         public bool AddUpdateUserName(Database db, DbTransaction transaction, string strUserName, string strUserDescription1, string strUserDescription2, string strUserDescription3, string strUserNameHidden)
@@ -1602,8 +1602,8 @@ namespace Group_Administrator
             string strQuery = "SELECT GroupId FROM tblGroups WHERE GroupName=@GroupName";
             strQuery = SetLanguageToQuery(db, strQuery);
 
-            string strQuery1 = "DELETE FROM tblUserNameGroup WHERE GroupId=@GroupId";
-            strQuery1 = SetLanguageToQuery(db, strQuery1);
+            string strDeleteQuery = "DELETE FROM tblUserNameGroup WHERE GroupId=@GroupId";
+            strDeleteQuery = SetLanguageToQuery(db, strDeleteQuery);
 
             try
             {
@@ -1618,7 +1618,7 @@ namespace Group_Administrator
                 int intGroupId = Convert.ToInt32(db.ExecuteScalar(dbCommand, transaction));
 
 
-                dbCommand = db.GetSqlStringCommand(strQuery1);
+                dbCommand = db.GetSqlStringCommand(strDeleteQuery);
                 dParam = dbCommand.CreateParameter();
                 dParam.DbType = DbType.String;
                 dParam.ParameterName = "@GroupId";
@@ -1629,10 +1629,10 @@ namespace Group_Administrator
 
                 // The group row itself is removed only after its links. Wildcard rules of type
                 // 'User' that name this group are left as they are.
-                strQuery1 = "DELETE FROM tblGroups WHERE GroupName=@GroupName";
-                strQuery1 = SetLanguageToQuery(db, strQuery1);
+                strDeleteQuery = "DELETE FROM tblGroups WHERE GroupName=@GroupName";
+                strDeleteQuery = SetLanguageToQuery(db, strDeleteQuery);
 
-                dbCommand = db.GetSqlStringCommand(strQuery1);
+                dbCommand = db.GetSqlStringCommand(strDeleteQuery);
                 dParam = dbCommand.CreateParameter();
                 dParam.DbType = DbType.String;
                 dParam.ParameterName = "@GroupName";
@@ -1659,8 +1659,8 @@ namespace Group_Administrator
             string strQuery = "SELECT GroupId FROM tblGroups WHERE GroupName=@GroupName";
             strQuery = SetLanguageToQuery(db, strQuery);
 
-            string strQuery1 = "DELETE FROM tblUserNameGroup WHERE UserName=@UserName AND GroupId=@GroupId";
-            strQuery1 = SetLanguageToQuery(db, strQuery1);
+            string strDeleteQuery = "DELETE FROM tblUserNameGroup WHERE UserName=@UserName AND GroupId=@GroupId";
+            strDeleteQuery = SetLanguageToQuery(db, strDeleteQuery);
 
             try
             {
@@ -1673,7 +1673,7 @@ namespace Group_Administrator
                 int intGroupId = Convert.ToInt32(db.ExecuteScalar(dbCommand, transaction));
 
 
-                dbCommand = db.GetSqlStringCommand(strQuery1);
+                dbCommand = db.GetSqlStringCommand(strDeleteQuery);
                 dParam = dbCommand.CreateParameter();
                 dParam.DbType = DbType.String;
                 dParam.ParameterName = "@UserName";
@@ -1701,14 +1701,14 @@ namespace Group_Administrator
         {
             string strQuery = string.Empty;
             strQuery = "SELECT HostName,HostDescription1,HostDescription2,HostIPv4,HostIPv6 FROM tblHostDetails ORDER BY HostName";
-            return ExcecuteDataSet(strQuery, "GetHostList");
+            return ExecuteDataSet(strQuery, "GetHostList");
         }
         /*--------------------------------------------------------------------------------------------------*/
         public DataSet GetHostGroupList()
         {
             string strQuery = string.Empty;
             strQuery = "SELECT HostGroupName,HostGroupDescription,MaxLic FROM tblHostGroups ORDER BY HostGroupName";
-            return ExcecuteDataSet(strQuery, "GetHostGroupList");
+            return ExecuteDataSet(strQuery, "GetHostGroupList");
         }
         /*--------------------------------------------------------------------------------------------------*/
         public DataSet GetUserNameHostGroupList()
@@ -1723,7 +1723,7 @@ namespace Group_Administrator
                 + " LEFT JOIN tblHostGroups ON tblHostGroups.HostGroupId=tblUserNameHostGroup.HostGroupId"
                 + " ORDER BY tblHostDetails.HostName,tblHostDetails.HostIPv4,tblHostDetails.HostIPv6";
 
-            return ExcecuteDataSet(strQuery, "GetUserNameHostGroupList");
+            return ExecuteDataSet(strQuery, "GetUserNameHostGroupList");
         }
         /*----------------------------------------------------------------------------------------------------------*/
         public DataSet GetUserNameHostGroupListFiltered()
@@ -1733,7 +1733,7 @@ namespace Group_Administrator
             // yields unknown, which would drop hosts that have no IPv4 or IPv6 value. A host is
             // listed only when none of its name, IPv4 or IPv6 appears in the link table.
             strQuery = "SELECT HostName,'' AS HostGroupName FROM tblHostDetails WHERE HostName NOT IN (SELECT HostName FROM tblUserNameHostGroup) AND (HostIPv4 NOT IN (SELECT HostName FROM tblUserNameHostGroup) OR HostIPv4 IS NULL) AND (HostIPv6 NOT IN (SELECT HostName FROM tblUserNameHostGroup) OR HostIPv6 IS NULL) ORDER BY HostName";
-            return ExcecuteDataSet(strQuery, "GetUserNameHostGroupList");
+            return ExecuteDataSet(strQuery, "GetUserNameHostGroupList");
         }
         /*--------------------------------------------------------------------------------------------------*/
         public bool AddUpdateHostName(Database db, DbTransaction transaction, string strHostName, string strHostDescription1, string strHostDescription2, string HostIPv4, string HostIPv6, string strHostNameHidden, string HostIPv4Hidden, string HostIPv6Hidden)
@@ -2243,8 +2243,8 @@ namespace Group_Administrator
             string strQuery = "SELECT HostGroupId FROM tblHostGroups WHERE HostGroupName=@HostGroupName";
             strQuery = SetLanguageToQuery(db, strQuery);
 
-            string strQuery1 = "DELETE FROM tblUserNameHostGroup WHERE HostGroupId=@GroupId";
-            strQuery1 = SetLanguageToQuery(db, strQuery1);
+            string strDeleteQuery = "DELETE FROM tblUserNameHostGroup WHERE HostGroupId=@GroupId";
+            strDeleteQuery = SetLanguageToQuery(db, strDeleteQuery);
 
             try
             {
@@ -2258,7 +2258,7 @@ namespace Group_Administrator
                 int intGroupId = Convert.ToInt32(db.ExecuteScalar(dbCommand, transaction));
 
 
-                dbCommand = db.GetSqlStringCommand(strQuery1);
+                dbCommand = db.GetSqlStringCommand(strDeleteQuery);
                 dParam = dbCommand.CreateParameter();
                 dParam.DbType = DbType.String;
                 dParam.ParameterName = "@GroupId";
@@ -2268,10 +2268,10 @@ namespace Group_Administrator
                 db.ExecuteNonQuery(dbCommand, transaction);
 
                 // The host group row goes last, after all links to its id have been removed.
-                strQuery1 = "DELETE FROM tblHostGroups WHERE HostGroupName=@HostGroupName";
-                strQuery1 = SetLanguageToQuery(db, strQuery1);
+                strDeleteQuery = "DELETE FROM tblHostGroups WHERE HostGroupName=@HostGroupName";
+                strDeleteQuery = SetLanguageToQuery(db, strDeleteQuery);
 
-                dbCommand = db.GetSqlStringCommand(strQuery1);
+                dbCommand = db.GetSqlStringCommand(strDeleteQuery);
                 dParam = dbCommand.CreateParameter();
                 dParam.DbType = DbType.String;
                 dParam.ParameterName = "@HostGroupName";
@@ -2298,8 +2298,8 @@ namespace Group_Administrator
             string strQuery = "SELECT HostGroupId FROM tblHostGroups WHERE HostGroupName=@HostGroupName";
             strQuery = SetLanguageToQuery(db, strQuery);
 
-            string strQuery1 = "DELETE FROM tblUserNameHostGroup WHERE HostName=@HostName AND HostGroupId=@GroupId";
-            strQuery1 = SetLanguageToQuery(db, strQuery1);
+            string strDeleteQuery = "DELETE FROM tblUserNameHostGroup WHERE HostName=@HostName AND HostGroupId=@GroupId";
+            strDeleteQuery = SetLanguageToQuery(db, strDeleteQuery);
 
             try
             {
@@ -2312,7 +2312,7 @@ namespace Group_Administrator
                 int intGroupId = Convert.ToInt32(db.ExecuteScalar(dbCommand, transaction));
 
 
-                dbCommand = db.GetSqlStringCommand(strQuery1);
+                dbCommand = db.GetSqlStringCommand(strDeleteQuery);
                 dParam = dbCommand.CreateParameter();
                 dParam.DbType = DbType.String;
                 dParam.ParameterName = "@HostName";
@@ -2407,7 +2407,7 @@ namespace Group_Administrator
                     // in the value cannot close the literal. Any other value is matched exactly.
                     strQuery = "SELECT ItemType,Wildcard,ItemGroup FROM tblWildcard WHERE ItemType='" + strItemType.Replace("'", "''") + "' ORDER BY ItemType";
                 }
-                return ExcecuteDataSet(strQuery, "GetWildcardList");
+                return ExecuteDataSet(strQuery, "GetWildcardList");
             }
             catch (Exception)
             {
@@ -2622,12 +2622,12 @@ namespace Group_Administrator
             return bResult;
         }
         /*----------------------------------------------------------------------------------------------------------*/
-        private DataSet ExcecuteDataSet(string strQuery, string strMethodName)
+        private DataSet ExecuteDataSet(string strQuery, string strMethodName)
         {
             // Stays null only if ExecuteDataSet throws. In that case the exception propagates, so
             // callers never receive null from a completed call.
-            DataSet dstSetMemberPermission = null;
-            DbCommand dbCommandMemberPermission;
+            DataSet dsResult = null;
+            DbCommand dbCommand;
 
             // Read queries open the default configured database and run outside any transaction.
             // Uncommitted changes a caller has made through its own Database and DbTransaction are
@@ -2651,17 +2651,17 @@ namespace Group_Administrator
                 }
 
                 strQuery = strLanguageQuery + strQuery;
-                dbCommandMemberPermission = DB.GetSqlStringCommand(strQuery);
+                dbCommand = DB.GetSqlStringCommand(strQuery);
                 // A CommandTimeout of 0 lets the list query run without an ADO.NET time limit.
-                dbCommandMemberPermission.CommandTimeout = 0;
-                dstSetMemberPermission = DB.ExecuteDataSet(dbCommandMemberPermission);
+                dbCommand.CommandTimeout = 0;
+                dsResult = DB.ExecuteDataSet(dbCommand);
             }
             catch (Exception ex)
             {
                 throw (ex);
             }
 
-            return dstSetMemberPermission;
+            return dsResult;
         }
         /// <summary>
         /// Prefixes a single statement for the non-OleDb provider. Every write in this class builds
