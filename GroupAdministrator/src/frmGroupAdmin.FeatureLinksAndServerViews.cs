@@ -40,13 +40,13 @@ namespace Group_Administrator
                 try
                 {
                     Cursor.Current = Cursors.WaitCursor;
-                    ButtonItem bi = (ButtonItem)sender;
+                    ButtonItem btnClicked = (ButtonItem)sender;
                     // The feature screens key strCurrentItem on the button's Tag, while the server
                     // screens use its Text. A ButtonItem with a null Tag throws here, so
                     // UncheckAllButtons and Checked are skipped silently.
-                    strCurrentItem = bi.Tag.ToString();
+                    strCurrentItem = btnClicked.Tag.ToString();
                     UncheckAllButtons();
-                    bi.Checked = true;
+                    btnClicked.Checked = true;
                 }
                 catch
                 { }
@@ -81,43 +81,43 @@ namespace Group_Administrator
                 
                 objclsGroupAdminData = new clsGroupAdminData();
 
-                DataSet dsCurrentGroupRights;
+                DataSet dsFeatureGroupLinks;
                 if (bFiltered)
                 {
-                    dsCurrentGroupRights = objclsGroupAdminData.GetAppGroupJunctionListFiltered();
+                    dsFeatureGroupLinks = objclsGroupAdminData.GetAppGroupJunctionListFiltered();
                 }
                 else
                 {
-                    dsCurrentGroupRights = objclsGroupAdminData.GetAppGroupJunctionList();
+                    dsFeatureGroupLinks = objclsGroupAdminData.GetAppGroupJunctionList();
                 }
                            
-                if (dsCurrentGroupRights.Tables[0].Rows.Count > 0)
+                if (dsFeatureGroupLinks.Tables[0].Rows.Count > 0)
                 {
                     // Both handlers are detached while rows are added from code, so the bulk load
                     // does not run new-row initialisation or cell-change handling. They are
                     // attached again only after the loop, and only in this branch.
                     gridGroupAdmin.InitializingNewDataRow -= new InitializingNewDataRowEventHandler(gridGroupAdmin_InitializingNewDataRow);
                     dataRowTemplate1.CellValueChanged -= new System.EventHandler(this.dataRowTemplate1_CellValueChanged);
-                    // Addressing DataRows by intTemp requires the grid to hold no data rows before
-                    // the loop, so that each AddNew lands at index intTemp.
-                    for (int intTemp = 0; intTemp < dsCurrentGroupRights.Tables[0].Rows.Count; intTemp++)
+                    // Addressing DataRows by i requires the grid to hold no data rows before
+                    // the loop, so that each AddNew lands at index i.
+                    for (int i = 0; i < dsFeatureGroupLinks.Tables[0].Rows.Count; i++)
                     {
                         // BeginInit and EndInit bracket each row separately, so the grid finishes
                         // initialising after every AddNew rather than once for the whole batch.
                         gridGroupAdmin.BeginInit();
                         gridGroupAdmin.DataRows.AddNew();
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).BeginEdit();
+                        gridGroupAdmin.DataRows[i].BeginEdit();
 
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Feature Name"].Value = dsCurrentGroupRights.Tables[0].Rows[intTemp]["AppName"].ToString(); ;
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Feature Group Name"].Value = dsCurrentGroupRights.Tables[0].Rows[intTemp]["AppGroupName"].ToString(); ;
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Feature Group Name Hidden"].Value = dsCurrentGroupRights.Tables[0].Rows[intTemp]["AppGroupName"].ToString(); ;
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).EndEdit();
+                        gridGroupAdmin.DataRows[i].Cells["Feature Name"].Value = dsFeatureGroupLinks.Tables[0].Rows[i]["AppName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Feature Group Name"].Value = dsFeatureGroupLinks.Tables[0].Rows[i]["AppGroupName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Feature Group Name Hidden"].Value = dsFeatureGroupLinks.Tables[0].Rows[i]["AppGroupName"].ToString();
+                        gridGroupAdmin.DataRows[i].EndEdit();
                         gridGroupAdmin.EndInit();
                     }
                     // Focus goes to the Feature Group Name cell of the last loaded row. With three
-                    // rows, intTempp is 2.
-                    int intTempp = gridGroupAdmin.DataRows.Count - 1;
-                    gridGroupAdmin.CurrentCell = ((CellRow)gridGroupAdmin.DataRows[intTempp]).Cells[1];
+                    // rows, lastRowIndex is 2.
+                    int lastRowIndex = gridGroupAdmin.DataRows.Count - 1;
+                    gridGroupAdmin.CurrentCell = gridGroupAdmin.DataRows[lastRowIndex].Cells[1];
 
                     // EnterEdit is only attempted when the cell, its row and the grid all allow
                     // editing.
@@ -135,9 +135,9 @@ namespace Group_Administrator
                 // The feature-name picker is filled from the same list that was just loaded, so in
                 // the filtered view it offers only the filtered features. Repeated AppName values
                 // appear once per row.
-                if (dsCurrentGroupRights.Tables[0].Rows.Count > 0)
+                if (dsFeatureGroupLinks.Tables[0].Rows.Count > 0)
                 {
-                    foreach (System.Data.DataRow drAppGroupRow in dsCurrentGroupRights.Tables[0].Rows)
+                    foreach (System.Data.DataRow drAppGroupRow in dsFeatureGroupLinks.Tables[0].Rows)
                     {
                         templateComboBox2.Items.Add(new string[] { drAppGroupRow["AppName"].ToString() });
                     }
@@ -230,24 +230,24 @@ namespace Group_Administrator
                 GroupAdminGridStyle();
 
                 objclsGroupAdminData = new clsGroupAdminData();
-                DataSet dsCurrentGroupFastCalcRights = objclsGroupAdminData.GetAppGroupJunctionList();
-                if (dsCurrentGroupFastCalcRights.Tables[0].Rows.Count > 0)
+                DataSet dsFeatureGroupLinks = objclsGroupAdminData.GetAppGroupJunctionList();
+                if (dsFeatureGroupLinks.Tables[0].Rows.Count > 0)
                 {
                     gridGroupAdmin.InitializingNewDataRow -= new InitializingNewDataRowEventHandler(gridGroupAdmin_InitializingNewDataRow);
                     dataRowTemplate1.CellValueChanged -= new System.EventHandler(this.dataRowTemplate1_CellValueChanged);
-                    for (int intTemp = 0; intTemp < dsCurrentGroupFastCalcRights.Tables[0].Rows.Count; intTemp++)
+                    for (int i = 0; i < dsFeatureGroupLinks.Tables[0].Rows.Count; i++)
                     {
                         gridGroupAdmin.BeginInit();
                         gridGroupAdmin.DataRows.AddNew();
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).BeginEdit();
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Feature Name"].Value = dsCurrentGroupFastCalcRights.Tables[0].Rows[intTemp]["AppName"].ToString();
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Feature Group Name"].Value = dsCurrentGroupFastCalcRights.Tables[0].Rows[intTemp]["AppGroupName"].ToString();
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Feature Group Name Hidden"].Value = dsCurrentGroupFastCalcRights.Tables[0].Rows[intTemp]["AppGroupName"].ToString();
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).EndEdit();
+                        gridGroupAdmin.DataRows[i].BeginEdit();
+                        gridGroupAdmin.DataRows[i].Cells["Feature Name"].Value = dsFeatureGroupLinks.Tables[0].Rows[i]["AppName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Feature Group Name"].Value = dsFeatureGroupLinks.Tables[0].Rows[i]["AppGroupName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Feature Group Name Hidden"].Value = dsFeatureGroupLinks.Tables[0].Rows[i]["AppGroupName"].ToString();
+                        gridGroupAdmin.DataRows[i].EndEdit();
                         gridGroupAdmin.EndInit();
                     }
-                    int intTempp = gridGroupAdmin.DataRows.Count - 1;
-                    gridGroupAdmin.CurrentCell = ((CellRow)gridGroupAdmin.DataRows[intTempp]).Cells[1];
+                    int lastRowIndex = gridGroupAdmin.DataRows.Count - 1;
+                    gridGroupAdmin.CurrentCell = gridGroupAdmin.DataRows[lastRowIndex].Cells[1];
                     if (!gridGroupAdmin.CurrentCell.IsReadOnlyAmbient)
                     {
                         gridGroupAdmin.CurrentCell.EnterEdit();
@@ -290,10 +290,10 @@ namespace Group_Administrator
                 try
                 {
                     Cursor.Current = Cursors.WaitCursor;
-                    ButtonItem bi = (ButtonItem)sender;
-                    strCurrentItem = bi.Text;
+                    ButtonItem btnClicked = (ButtonItem)sender;
+                    strCurrentItem = btnClicked.Text;
                     UncheckAllButtons();
-                    bi.Checked = true;
+                    btnClicked.Checked = true;
                 }
                 catch
                 { }
@@ -337,33 +337,33 @@ namespace Group_Administrator
                 {
                     gridGroupAdmin.InitializingNewDataRow -= new InitializingNewDataRowEventHandler(gridGroupAdmin_InitializingNewDataRow);
                     dataRowTemplate1.CellValueChanged -= new System.EventHandler(this.dataRowTemplate1_CellValueChanged);
-                    for (int intTemp = 0; intTemp < dsServers.Tables[0].Rows.Count; intTemp++)
+                    for (int i = 0; i < dsServers.Tables[0].Rows.Count; i++)
                     {
                         gridGroupAdmin.BeginInit();
                         gridGroupAdmin.DataRows.AddNew();
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).BeginEdit();
+                        gridGroupAdmin.DataRows[i].BeginEdit();
 
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Server Name"].Value = dsServers.Tables[0].Rows[intTemp]["ServerName"].ToString();
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Server Name Hidden"].Value = dsServers.Tables[0].Rows[intTemp]["ServerName"].ToString();
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Server Description"].Value = dsServers.Tables[0].Rows[intTemp]["Description"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Server Name"].Value = dsServers.Tables[0].Rows[i]["ServerName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Server Name Hidden"].Value = dsServers.Tables[0].Rows[i]["ServerName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Server Description"].Value = dsServers.Tables[0].Rows[i]["Description"].ToString();
                         // A null MaxLic is shown as 0, so in the grid a missing override looks the
                         // same as an explicit 0. Convert.ToInt32 throws for values outside the int
                         // range, which stops the load at that row and shows the message.
-                        if (dsServers.Tables[0].Rows[intTemp]["MaxLic"] != DBNull.Value)
+                        if (dsServers.Tables[0].Rows[i]["MaxLic"] != DBNull.Value)
                         {
-                            ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Override Available Licenses"].Value = Convert.ToInt32(dsServers.Tables[0].Rows[intTemp]["MaxLic"]);
+                            gridGroupAdmin.DataRows[i].Cells["Override Available Licenses"].Value = Convert.ToInt32(dsServers.Tables[0].Rows[i]["MaxLic"]);
                         }
                         else
                         {
-                            ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Override Available Licenses"].Value = 0;
+                            gridGroupAdmin.DataRows[i].Cells["Override Available Licenses"].Value = 0;
                         }
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).EndEdit();
+                        gridGroupAdmin.DataRows[i].EndEdit();
                         gridGroupAdmin.EndInit();
                     }
-                    int intTempp = gridGroupAdmin.DataRows.Count - 1;
+                    int lastRowIndex = gridGroupAdmin.DataRows.Count - 1;
                     // Server lists focus the name cell (index 0) of the last row, not the second
                     // column as the feature list does.
-                    gridGroupAdmin.CurrentCell = ((CellRow)gridGroupAdmin.DataRows[intTempp]).Cells[0];
+                    gridGroupAdmin.CurrentCell = gridGroupAdmin.DataRows[lastRowIndex].Cells[0];
 
                     if (!gridGroupAdmin.CurrentCell.IsReadOnlyAmbient)
                     {
@@ -402,10 +402,10 @@ namespace Group_Administrator
                 try
                 {
                     Cursor.Current = Cursors.WaitCursor;
-                    ButtonItem bi = (ButtonItem)sender;
-                    strCurrentItem = bi.Text;
+                    ButtonItem btnClicked = (ButtonItem)sender;
+                    strCurrentItem = btnClicked.Text;
                     UncheckAllButtons();
-                    bi.Checked = true;
+                    btnClicked.Checked = true;
                 }
                 catch
                 { }
@@ -448,32 +448,32 @@ namespace Group_Administrator
                 {
                     gridGroupAdmin.InitializingNewDataRow -= new InitializingNewDataRowEventHandler(gridGroupAdmin_InitializingNewDataRow);
                     dataRowTemplate1.CellValueChanged -= new System.EventHandler(this.dataRowTemplate1_CellValueChanged);
-                    for (int intTemp = 0; intTemp < dsServerGroups.Tables[0].Rows.Count; intTemp++)
+                    for (int i = 0; i < dsServerGroups.Tables[0].Rows.Count; i++)
                     {
                         gridGroupAdmin.BeginInit();
                         gridGroupAdmin.DataRows.AddNew();
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).BeginEdit();
+                        gridGroupAdmin.DataRows[i].BeginEdit();
 
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Server Group Name"].Value = dsServerGroups.Tables[0].Rows[intTemp]["ServerGroupName"].ToString();
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Server Group Name Hidden"].Value = dsServerGroups.Tables[0].Rows[intTemp]["ServerGroupName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Server Group Name"].Value = dsServerGroups.Tables[0].Rows[i]["ServerGroupName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Server Group Name Hidden"].Value = dsServerGroups.Tables[0].Rows[i]["ServerGroupName"].ToString();
                 
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Server Group Description"].Value = dsServerGroups.Tables[0].Rows[intTemp]["Description"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Server Group Description"].Value = dsServerGroups.Tables[0].Rows[i]["Description"].ToString();
                         
                         // As with servers, a null MaxLic shows as 0, and a value outside the int
                         // range aborts the load with a message.
-                        if (dsServerGroups.Tables[0].Rows[intTemp]["MaxLic"] != DBNull.Value)
+                        if (dsServerGroups.Tables[0].Rows[i]["MaxLic"] != DBNull.Value)
                         {
-                            ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Override Available Licenses"].Value = Convert.ToInt32(dsServerGroups.Tables[0].Rows[intTemp]["MaxLic"]);
+                            gridGroupAdmin.DataRows[i].Cells["Override Available Licenses"].Value = Convert.ToInt32(dsServerGroups.Tables[0].Rows[i]["MaxLic"]);
                         }
                         else
                         {
-                            ((CellRow)gridGroupAdmin.DataRows[intTemp]).Cells["Override Available Licenses"].Value = 0;
+                            gridGroupAdmin.DataRows[i].Cells["Override Available Licenses"].Value = 0;
                         }
-                        ((CellRow)gridGroupAdmin.DataRows[intTemp]).EndEdit();
+                        gridGroupAdmin.DataRows[i].EndEdit();
                         gridGroupAdmin.EndInit();
                     }
-                    int intTempp = gridGroupAdmin.DataRows.Count - 1;
-                    gridGroupAdmin.CurrentCell = ((CellRow)gridGroupAdmin.DataRows[intTempp]).Cells[0];
+                    int lastRowIndex = gridGroupAdmin.DataRows.Count - 1;
+                    gridGroupAdmin.CurrentCell = gridGroupAdmin.DataRows[lastRowIndex].Cells[0];
                     if (!gridGroupAdmin.CurrentCell.IsReadOnlyAmbient)
                     {
                         gridGroupAdmin.CurrentCell.EnterEdit();
