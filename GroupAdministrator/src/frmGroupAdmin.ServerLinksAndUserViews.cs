@@ -36,7 +36,7 @@ namespace Group_Administrator
                         // ButtonX whose text is "Delete".
                         if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") |
                             (sender.ToString() == "DevComponents.DotNetBar.ButtonX" &&
-                            ((Control)(sender as ButtonX)).Text != "Delete"))
+                            (sender as ButtonX).Text != "Delete"))
                             DoYouWantToSave(sender, e);
                    }
                 }
@@ -100,19 +100,19 @@ namespace Group_Administrator
                     // the same.
                     gridGroupAdmin.InitializingNewDataRow -= new InitializingNewDataRowEventHandler(gridGroupAdmin_InitializingNewDataRow);
                     dataRowTemplate1.CellValueChanged -= new EventHandler(dataRowTemplate1_CellValueChanged);
-                    for (int intRowCount = 0; intRowCount < objDataSet.Tables[0].Rows.Count; intRowCount++)
+                    for (int i = 0; i < objDataSet.Tables[0].Rows.Count; i++)
                     {
                         gridGroupAdmin.BeginInit();
-                        // AddNew appends, and the row is then reached by intRowCount. That only
+                        // AddNew appends, and the row is then reached by i. That only
                         // lines up if DataRows is empty when the loop starts.
                         gridGroupAdmin.DataRows.AddNew();
-                        gridGroupAdmin.DataRows[intRowCount].BeginEdit();
-                        gridGroupAdmin.DataRows[intRowCount].Cells["Server Name"].Value = objDataSet.Tables[0].Rows[intRowCount]["ServerName"].ToString();
-                        gridGroupAdmin.DataRows[intRowCount].Cells["Server Group Name"].Value = objDataSet.Tables[0].Rows[intRowCount]["ServerGroupName"].ToString();
+                        gridGroupAdmin.DataRows[i].BeginEdit();
+                        gridGroupAdmin.DataRows[i].Cells["Server Name"].Value = objDataSet.Tables[0].Rows[i]["ServerName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Server Group Name"].Value = objDataSet.Tables[0].Rows[i]["ServerGroupName"].ToString();
                         // A read-only, hidden copy of the loaded group name. Edits to the visible
                         // column leave it unchanged.
-                        gridGroupAdmin.DataRows[intRowCount].Cells["Server Group Name Hidden"].Value = objDataSet.Tables[0].Rows[intRowCount]["ServerGroupName"].ToString();
-                        gridGroupAdmin.DataRows[intRowCount].EndEdit();
+                        gridGroupAdmin.DataRows[i].Cells["Server Group Name Hidden"].Value = objDataSet.Tables[0].Rows[i]["ServerGroupName"].ToString();
+                        gridGroupAdmin.DataRows[i].EndEdit();
                         gridGroupAdmin.EndInit();
                     }
                     // Cells[1] is "Server Group Name". The caret lands on the last loaded row.
@@ -233,15 +233,15 @@ namespace Group_Administrator
                 {
                     gridGroupAdmin.InitializingNewDataRow -= new InitializingNewDataRowEventHandler(gridGroupAdmin_InitializingNewDataRow);
                     dataRowTemplate1.CellValueChanged -= new EventHandler(dataRowTemplate1_CellValueChanged);
-                    for (int intRowCount = 0; intRowCount < objDataSet.Tables[0].Rows.Count; intRowCount++)
+                    for (int i = 0; i < objDataSet.Tables[0].Rows.Count; i++)
                     {
                         gridGroupAdmin.BeginInit();
                         gridGroupAdmin.DataRows.AddNew();
-                        gridGroupAdmin.DataRows[intRowCount].BeginEdit();
-                        gridGroupAdmin.DataRows[intRowCount].Cells["Server Name"].Value = objDataSet.Tables[0].Rows[intRowCount]["ServerName"].ToString();
-                        gridGroupAdmin.DataRows[intRowCount].Cells["Server Group Name"].Value = objDataSet.Tables[0].Rows[intRowCount]["ServerGroupName"].ToString();
-                        gridGroupAdmin.DataRows[intRowCount].Cells["Server Group Name Hidden"].Value = objDataSet.Tables[0].Rows[intRowCount]["ServerGroupName"].ToString();
-                        gridGroupAdmin.DataRows[intRowCount].EndEdit();
+                        gridGroupAdmin.DataRows[i].BeginEdit();
+                        gridGroupAdmin.DataRows[i].Cells["Server Name"].Value = objDataSet.Tables[0].Rows[i]["ServerName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Server Group Name"].Value = objDataSet.Tables[0].Rows[i]["ServerGroupName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Server Group Name Hidden"].Value = objDataSet.Tables[0].Rows[i]["ServerGroupName"].ToString();
+                        gridGroupAdmin.DataRows[i].EndEdit();
                         gridGroupAdmin.EndInit();
                     }
                     gridGroupAdmin.CurrentCell = gridGroupAdmin.DataRows[gridGroupAdmin.DataRows.Count - 1].Cells[1];
@@ -281,7 +281,7 @@ namespace Group_Administrator
                     {
                         if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") |
                             (sender.ToString() == "DevComponents.DotNetBar.ButtonX" &&
-                            ((Control)(sender as ButtonX)).Text != "Delete"))
+                            (sender as ButtonX).Text != "Delete"))
                             DoYouWantToSave(sender, e);
                     }
                 }
@@ -340,19 +340,19 @@ namespace Group_Administrator
                 {
                     gridGroupAdmin.InitializingNewDataRow -= new InitializingNewDataRowEventHandler(gridGroupAdmin_InitializingNewDataRow);
                     dataRowTemplate1.CellValueChanged -= new EventHandler(dataRowTemplate1_CellValueChanged);
-                    for (int intRowCount = 0; intRowCount < objDataSet.Tables[0].Rows.Count; intRowCount++)
+                    for (int i = 0; i < objDataSet.Tables[0].Rows.Count; i++)
                     {
                         gridGroupAdmin.BeginInit();
                         gridGroupAdmin.DataRows.AddNew();
-                        gridGroupAdmin.DataRows[intRowCount].BeginEdit();
-                        gridGroupAdmin.DataRows[intRowCount].Cells["User Name"].Value = objDataSet.Tables[0].Rows[intRowCount]["UserName"].ToString();
+                        gridGroupAdmin.DataRows[i].BeginEdit();
+                        gridGroupAdmin.DataRows[i].Cells["User Name"].Value = objDataSet.Tables[0].Rows[i]["UserName"].ToString();
                         // Hidden copy of the loaded user name. It is read-only, so edits to "User
                         // Name" leave it as loaded.
-                        gridGroupAdmin.DataRows[intRowCount].Cells["User Name Hidden"].Value = objDataSet.Tables[0].Rows[intRowCount]["UserName"].ToString();
-                        gridGroupAdmin.DataRows[intRowCount].Cells["User Description1"].Value = objDataSet.Tables[0].Rows[intRowCount]["UserDescription1"].ToString();
-                        gridGroupAdmin.DataRows[intRowCount].Cells["User Description2"].Value = objDataSet.Tables[0].Rows[intRowCount]["UserDescription2"].ToString();
-                        gridGroupAdmin.DataRows[intRowCount].Cells["User Description3"].Value = objDataSet.Tables[0].Rows[intRowCount]["UserDescription3"].ToString();
-                        gridGroupAdmin.DataRows[intRowCount].EndEdit();
+                        gridGroupAdmin.DataRows[i].Cells["User Name Hidden"].Value = objDataSet.Tables[0].Rows[i]["UserName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["User Description1"].Value = objDataSet.Tables[0].Rows[i]["UserDescription1"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["User Description2"].Value = objDataSet.Tables[0].Rows[i]["UserDescription2"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["User Description3"].Value = objDataSet.Tables[0].Rows[i]["UserDescription3"].ToString();
+                        gridGroupAdmin.DataRows[i].EndEdit();
                         gridGroupAdmin.EndInit();
                     }    
                     // Cells[0] is "User Name", on the last loaded row.
@@ -391,7 +391,7 @@ namespace Group_Administrator
                     {
                         if ((sender.ToString() != "DevComponents.DotNetBar.ButtonX") |
                             (sender.ToString() == "DevComponents.DotNetBar.ButtonX" &&
-                            ((Control)(sender as ButtonX)).Text != "Delete"))
+                            (sender as ButtonX).Text != "Delete"))
                             DoYouWantToSave(sender, e);
                     }
                 }
@@ -441,28 +441,28 @@ namespace Group_Administrator
                 {
                     gridGroupAdmin.InitializingNewDataRow -= new InitializingNewDataRowEventHandler(gridGroupAdmin_InitializingNewDataRow);
                     dataRowTemplate1.CellValueChanged -= new EventHandler(dataRowTemplate1_CellValueChanged);
-                    for (int intRowCount = 0; intRowCount < objDataSet.Tables[0].Rows.Count; intRowCount++)
+                    for (int i = 0; i < objDataSet.Tables[0].Rows.Count; i++)
                     {
                         gridGroupAdmin.BeginInit();
                         gridGroupAdmin.DataRows.AddNew();
-                        gridGroupAdmin.DataRows[intRowCount].BeginEdit();
-                        gridGroupAdmin.DataRows[intRowCount].Cells["User Group Name"].Value = objDataSet.Tables[0].Rows[intRowCount]["GroupName"].ToString();
+                        gridGroupAdmin.DataRows[i].BeginEdit();
+                        gridGroupAdmin.DataRows[i].Cells["User Group Name"].Value = objDataSet.Tables[0].Rows[i]["GroupName"].ToString();
                         // Hidden copy of the loaded group name, kept unchanged while the visible
                         // name is edited.
-                        gridGroupAdmin.DataRows[intRowCount].Cells["User Group Name Hidden"].Value = objDataSet.Tables[0].Rows[intRowCount]["GroupName"].ToString();
-                        gridGroupAdmin.DataRows[intRowCount].Cells["User Group Description"].Value = objDataSet.Tables[0].Rows[intRowCount]["GroupDescription"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["User Group Name Hidden"].Value = objDataSet.Tables[0].Rows[i]["GroupName"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["User Group Description"].Value = objDataSet.Tables[0].Rows[i]["GroupDescription"].ToString();
                         // A NULL MaxLic is shown as 0. A value outside the int range makes
                         // Convert.ToInt32 throw, which goes to the outer catch.
-                        if (objDataSet.Tables[0].Rows[intRowCount]["MaxLic"] != DBNull.Value)
+                        if (objDataSet.Tables[0].Rows[i]["MaxLic"] != DBNull.Value)
                         {
-                            gridGroupAdmin.DataRows[intRowCount].Cells["Override Available Licenses"].Value =
-                                Convert.ToInt32(objDataSet.Tables[0].Rows[intRowCount]["MaxLic"]);
+                            gridGroupAdmin.DataRows[i].Cells["Override Available Licenses"].Value =
+                                Convert.ToInt32(objDataSet.Tables[0].Rows[i]["MaxLic"]);
                         }
                         else
                         {
-                            gridGroupAdmin.DataRows[intRowCount].Cells["Override Available Licenses"].Value = 0;
+                            gridGroupAdmin.DataRows[i].Cells["Override Available Licenses"].Value = 0;
                         }
-                        gridGroupAdmin.DataRows[intRowCount].EndEdit();
+                        gridGroupAdmin.DataRows[i].EndEdit();
                         gridGroupAdmin.EndInit();
                     }
                     // Cells[0] is "User Group Name".
