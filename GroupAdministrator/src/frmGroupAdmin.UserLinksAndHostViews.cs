@@ -76,20 +76,20 @@ namespace Group_Administrator
 
 
                 // Add column #0 to hold the Username
-                Column col0 = new Column("User Name", typeof(string)); // Column name is "User Name" and the data type expected is a string.
+                Column colUserName = new Column("User Name", typeof(string)); // Column name is "User Name" and the data type expected is a string.
                 // All three columns get the same width, including the hidden one.
-                col0.Width = 618;
-                gridGroupAdmin.Columns.Add(col0);
+                colUserName.Width = 618;
+                gridGroupAdmin.Columns.Add(colUserName);
 
                 // Add column #1 to hold the Group Name
-                Column col1 = new Column("User Group Name", typeof(string));
-                col1.Width = 618;
-                gridGroupAdmin.Columns.Add(col1);
+                Column colUserGroupName = new Column("User Group Name", typeof(string));
+                colUserGroupName.Width = 618;
+                gridGroupAdmin.Columns.Add(colUserGroupName);
 
                 // UserGroup Set hidden
-                Column col2 = new Column("User Group Name Hidden", typeof(string));
-                col2.Width = 618;
-                gridGroupAdmin.Columns.Add(col2);
+                Column colUserGroupNameHidden = new Column("User Group Name Hidden", typeof(string));
+                colUserGroupNameHidden.Width = 618;
+                gridGroupAdmin.Columns.Add(colUserGroupNameHidden);
 
 
                 // Move the show order of the columns
@@ -103,7 +103,7 @@ namespace Group_Administrator
                 // be edited, but this one cannot be edited and cannot be seen.
                 gridGroupAdmin.Columns["User Group Name Hidden"].ReadOnly = true;
 
-                // Hide the col3 to set a column to store and hide the Groupname
+                // Hide the colUserGroupNameHidden to set a column to store and hide the Groupname
                 gridGroupAdmin.Columns["User Group Name Hidden"].Visible = false;
 
                 // Set the grid style for the Group Admin program
@@ -174,15 +174,15 @@ namespace Group_Administrator
                 {
                     // The name list comes from the same user/group rows, one item per row. A user
                     // in several groups is therefore listed several times.
-                    foreach (System.Data.DataRow dr1 in ds.Tables[0].Rows)
+                    foreach (System.Data.DataRow drRow in ds.Tables[0].Rows)
                     {
-                        templateComboBox2.Items.Add(new object[] { dr1["UserName"].ToString() });
+                        templateComboBox2.Items.Add(new object[] { drRow["UserName"].ToString() });
                     }
 
                     // Add combobox to the grid
                     templateComboBox2.AllowFreeText = false;
                     comboEditor2 = new ComboBoxEditor(templateComboBox2);
-                    col0.CellEditorManager = comboEditor2;
+                    colUserName.CellEditorManager = comboEditor2;
                 }
                 else
                 {
@@ -205,9 +205,9 @@ namespace Group_Administrator
                     // Add a None selection to the groups
                     templateComboBox.Items.Add(new object[] { "None" });
 
-                    foreach (System.Data.DataRow dr1 in ds.Tables[0].Rows)
+                    foreach (System.Data.DataRow drRow in ds.Tables[0].Rows)
                     {
-                        templateComboBox.Items.Add(new object[] { dr1["GroupName"].ToString() });
+                        templateComboBox.Items.Add(new object[] { drRow["GroupName"].ToString() });
                     }
 
                     // Add combobox to the grid
@@ -215,7 +215,7 @@ namespace Group_Administrator
                     // When the group query is empty, no editor is attached and the column becomes
                     // read-only below.
                     comboEditor = new ComboBoxEditor(templateComboBox);
-                    col1.CellEditorManager = comboEditor;
+                    colUserGroupName.CellEditorManager = comboEditor;
                 }
                 else
                 {
@@ -262,19 +262,19 @@ namespace Group_Administrator
                 GridVisible();
 
                 // Add column #0 to hold the Username
-                Column col0 = new Column("User Name", typeof(string)); // Column name is "User Name" and the data type expected is a string.
-                col0.Width = 618;
-                gridGroupAdmin.Columns.Add(col0);
+                Column colUserName = new Column("User Name", typeof(string)); // Column name is "User Name" and the data type expected is a string.
+                colUserName.Width = 618;
+                gridGroupAdmin.Columns.Add(colUserName);
 
                 // Add column #1 to hold the Group Name
-                Column col1 = new Column("User Group Name", typeof(string));
-                col1.Width = 618;
-                gridGroupAdmin.Columns.Add(col1);
+                Column colUserGroupName = new Column("User Group Name", typeof(string));
+                colUserGroupName.Width = 618;
+                gridGroupAdmin.Columns.Add(colUserGroupName);
 
                 // UserGroup Set hidden
-                Column col2 = new Column("User Group Name Hidden", typeof(string));
-                col2.Width = 618;
-                gridGroupAdmin.Columns.Add(col2);
+                Column colUserGroupNameHidden = new Column("User Group Name Hidden", typeof(string));
+                colUserGroupNameHidden.Width = 618;
+                gridGroupAdmin.Columns.Add(colUserGroupNameHidden);
 
 
                 // Move the show order of the columns
@@ -288,7 +288,7 @@ namespace Group_Administrator
                 gridGroupAdmin.Columns["User Group Name"].ReadOnly = true;
                 gridGroupAdmin.Columns["User Group Name Hidden"].ReadOnly = true;
 
-                // Hide the col3 to set a column to store and hide the Groupname
+                // Hide the colUserGroupNameHidden to set a column to store and hide the Groupname
                 gridGroupAdmin.Columns["User Group Name Hidden"].Visible = false;
 
                 // Set the grid style for the Group Admin program
@@ -390,46 +390,46 @@ namespace Group_Administrator
                 btnHostReadFromOptionFile.Enabled = true;
 
                 // Create a column to hold the Host DNS name
-                Column col0 = new Column("Host Name", typeof(string));
-                col0.Width = 400;
-                gridGroupAdmin.Columns.Add(col0);
+                Column colHostName = new Column("Host Name", typeof(string));
+                colHostName.Width = 400;
+                gridGroupAdmin.Columns.Add(colHostName);
 
                 // Create a column to hold the Host Desription1
-                Column col1 = new Column("Host Description1", typeof(string));
-                col1.Width = 400;
-                gridGroupAdmin.Columns.Add(col1);
+                Column colHostDesc1 = new Column("Host Description1", typeof(string));
+                colHostDesc1.Width = 400;
+                gridGroupAdmin.Columns.Add(colHostDesc1);
 
                 // Create a column to hold the Host Description2
-                Column col2 = new Column("Host Description2", typeof(string));
-                col2.Width = 400;
-                gridGroupAdmin.Columns.Add(col2);
+                Column colHostDesc2 = new Column("Host Description2", typeof(string));
+                colHostDesc2.Width = 400;
+                gridGroupAdmin.Columns.Add(colHostDesc2);
 
                 // Create a column to hold the Host IPv4 address
-                Column col3 = new Column("Host IPv4", typeof(string));
-                col3.Width = 400;
-                gridGroupAdmin.Columns.Add(col3);
+                Column colHostIPv4 = new Column("Host IPv4", typeof(string));
+                colHostIPv4.Width = 400;
+                gridGroupAdmin.Columns.Add(colHostIPv4);
 
                 // Create a column to hold the Host IPv6 address
-                Column col4 = new Column("Host IPv6", typeof(string));
-                col4.Width = 400;
-                gridGroupAdmin.Columns.Add(col4);
+                Column colHostIPv6 = new Column("Host IPv6", typeof(string));
+                colHostIPv6.Width = 400;
+                gridGroupAdmin.Columns.Add(colHostIPv6);
 
                 // Create a hidden column to hold the original Host Name
-                Column col5 = new Column("Host Name Hidden", typeof(string));
+                Column colHostNameHidden = new Column("Host Name Hidden", typeof(string));
                 // Each hidden column is one pixel wide and also set invisible below. Each keeps
                 // the name or address as loaded next to its editable copy.
-                col5.Width = 1;
-                gridGroupAdmin.Columns.Add(col5);
+                colHostNameHidden.Width = 1;
+                gridGroupAdmin.Columns.Add(colHostNameHidden);
 
                 // Create a hidden column to hold the original Host IPv4 address
-                Column col6 = new Column("Host IPv4 Hidden", typeof(string));
-                col6.Width = 1;
-                gridGroupAdmin.Columns.Add(col6);
+                Column colHostIPv4Hidden = new Column("Host IPv4 Hidden", typeof(string));
+                colHostIPv4Hidden.Width = 1;
+                gridGroupAdmin.Columns.Add(colHostIPv4Hidden);
 
                 // Create a hidden column to hold the original Host IPv6 address
-                Column col7 = new Column("Host IPv6 Hidden", typeof(string));
-                col7.Width = 1;
-                gridGroupAdmin.Columns.Add(col7);
+                Column colHostIPv6Hidden = new Column("Host IPv6 Hidden", typeof(string));
+                colHostIPv6Hidden.Width = 1;
+                gridGroupAdmin.Columns.Add(colHostIPv6Hidden);
 
                 // Move the show order of the columns
                 gridGroupAdmin.Columns["Host Name"].VisibleIndex = 0;
@@ -562,24 +562,24 @@ namespace Group_Administrator
                 btnHostReadFromOptionFile.Enabled = true;
 
                 // Create a column to hold the Host Group name
-                Column col0 = new Column("Host Group Name", typeof(string));
-                col0.Width = 412;
-                gridGroupAdmin.Columns.Add(col0);
+                Column colHostGroupName = new Column("Host Group Name", typeof(string));
+                colHostGroupName.Width = 412;
+                gridGroupAdmin.Columns.Add(colHostGroupName);
 
                 // Create a column to hold the Host Group Desription
-                Column col1 = new Column("Host Group Description", typeof(string));
-                col1.Width = 412;
-                gridGroupAdmin.Columns.Add(col1);
+                Column colHostGroupDesc = new Column("Host Group Description", typeof(string));
+                colHostGroupDesc.Width = 412;
+                gridGroupAdmin.Columns.Add(colHostGroupDesc);
 
                 // Create a column to hold the Override Available Licenses
-                Column col2 = new Column("Override Available Licenses", typeof(int));
-                col2.Width = 412;
-                gridGroupAdmin.Columns.Add(col2);
+                Column colMaxLic = new Column("Override Available Licenses", typeof(int));
+                colMaxLic.Width = 412;
+                gridGroupAdmin.Columns.Add(colMaxLic);
 
                 // Create a hidden column to hold the original Host Group Name
-                Column col3 = new Column("Host Group Name Hidden", typeof(string));
-                col3.Width = 412;
-                gridGroupAdmin.Columns.Add(col3);
+                Column colHostGroupNameHidden = new Column("Host Group Name Hidden", typeof(string));
+                colHostGroupNameHidden.Width = 412;
+                gridGroupAdmin.Columns.Add(colHostGroupNameHidden);
 
 
                 // Move the show order of the columns
@@ -593,7 +593,7 @@ namespace Group_Administrator
                 gridGroupAdmin.Columns["Override Available Licenses"].ReadOnly = false;
                 gridGroupAdmin.Columns["Host Group Name Hidden"].ReadOnly = true;
 
-                // Hide the col3 to set a column to store and hide the Groupname
+                // Hide the colHostGroupNameHidden to set a column to store and hide the Groupname
                 gridGroupAdmin.Columns["Host Group Name Hidden"].Visible = false;
 
                 // Populate the host group list
