@@ -40,12 +40,12 @@ namespace Group_Administrator
                     // So does a null Tag on the next line. The empty catch swallows both, so the
                     // grid is still rebuilt, while strCurrentItem and the checked buttons keep
                     // their previous state.
-                    ButtonItem btn = (ButtonItem)sender;
+                    ButtonItem btnClicked = (ButtonItem)sender;
                     // This handler identifies the current view by the button's Tag, while the
                     // wildcard handlers use the button's Text.
-                    strCurrentItem = btn.Tag.ToString();
+                    strCurrentItem = btnClicked.Tag.ToString();
                     UncheckAllButtons();
-                    btn.Checked = true;
+                    btnClicked.Checked = true;
                 }
                 catch
                 {
@@ -58,17 +58,17 @@ namespace Group_Administrator
                 gridGroupAdmin.FooterRows.Clear();
                 // All columns share one width before GridSizeCall and the resize below recompute
                 // the layout.
-                Xceed.Grid.Column dtcColumn = new Xceed.Grid.Column("Host Name", typeof(String));
-                dtcColumn.Width = 618;
-                gridGroupAdmin.Columns.Add(dtcColumn);
-                Xceed.Grid.Column dtcColumn2 = new Xceed.Grid.Column("Host Group Name", typeof(String));
-                dtcColumn2.Width = 618;
-                gridGroupAdmin.Columns.Add(dtcColumn2);
+                Xceed.Grid.Column colHostName = new Xceed.Grid.Column("Host Name", typeof(String));
+                colHostName.Width = 618;
+                gridGroupAdmin.Columns.Add(colHostName);
+                Xceed.Grid.Column colHostGroupName = new Xceed.Grid.Column("Host Group Name", typeof(String));
+                colHostGroupName.Width = 618;
+                gridGroupAdmin.Columns.Add(colHostGroupName);
                 // Holds a second copy of the loaded group name beside the editable one. It is
                 // read-only and hidden, so edits never reach it.
-                Xceed.Grid.Column dtcColumn3 = new Xceed.Grid.Column("Host Group Name Hidden", typeof(String));
-                dtcColumn3.Width = 618;
-                gridGroupAdmin.Columns.Add(dtcColumn3);
+                Xceed.Grid.Column colHostGroupNameHidden = new Xceed.Grid.Column("Host Group Name Hidden", typeof(String));
+                colHostGroupNameHidden.Width = 618;
+                gridGroupAdmin.Columns.Add(colHostGroupNameHidden);
                 gridGroupAdmin.Columns["Host Name"].VisibleIndex = 0;
                 gridGroupAdmin.Columns["Host Group Name"].VisibleIndex = 1;
                 gridGroupAdmin.Columns["Host Group Name Hidden"].VisibleIndex = 2;
@@ -102,11 +102,11 @@ namespace Group_Administrator
                         // Indexing with i relies on the grid holding no data rows before the loop,
                         // so the i-th AddNew lands at DataRows[i].
                         this.gridGroupAdmin.DataRows.AddNew();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).BeginEdit();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Host Name"].Value = ds.Tables[0].Rows[i]["HostName"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Host Group Name"].Value = ds.Tables[0].Rows[i]["HostGroupName"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Host Group Name Hidden"].Value = ds.Tables[0].Rows[i]["HostGroupName"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).EndEdit();
+                        this.gridGroupAdmin.DataRows[i].BeginEdit();
+                        this.gridGroupAdmin.DataRows[i].Cells["Host Name"].Value = ds.Tables[0].Rows[i]["HostName"].ToString();
+                        this.gridGroupAdmin.DataRows[i].Cells["Host Group Name"].Value = ds.Tables[0].Rows[i]["HostGroupName"].ToString();
+                        this.gridGroupAdmin.DataRows[i].Cells["Host Group Name Hidden"].Value = ds.Tables[0].Rows[i]["HostGroupName"].ToString();
+                        this.gridGroupAdmin.DataRows[i].EndEdit();
                         gridGroupAdmin.EndInit();
                     }
 
@@ -130,15 +130,15 @@ namespace Group_Administrator
                 // instead.
                 if (ds.Tables[0].Rows.Count > 0)
                 {
-                    foreach (DataRow ldr in ds.Tables[0].Rows)
+                    foreach (DataRow drRow in ds.Tables[0].Rows)
                     {
-                        templateComboBox2.Items.Add(ldr["HostName"].ToString());
+                        templateComboBox2.Items.Add(drRow["HostName"].ToString());
                     }
 
                     // Restricts entries to the listed items.
                     templateComboBox2.AllowFreeText = false;
                     comboEditor2 = new Xceed.Grid.Editors.ComboBoxEditor(templateComboBox2);
-                    dtcColumn.CellEditorManager = comboEditor2;
+                    colHostName.CellEditorManager = comboEditor2;
                 }
                 else
                 {
@@ -156,13 +156,13 @@ namespace Group_Administrator
                     // "None" is always the first choice, and it is added only when at least one
                     // host group exists. With none, the column is read-only and has no editor.
                     templateComboBox.Items.Add("None");
-                    foreach (DataRow ldr in ds.Tables[0].Rows)
+                    foreach (DataRow drRow in ds.Tables[0].Rows)
                     {
-                        templateComboBox.Items.Add(ldr["HostGroupName"].ToString());
+                        templateComboBox.Items.Add(drRow["HostGroupName"].ToString());
                     }
                     templateComboBox.AllowFreeText = false;
                     comboEditor = new Xceed.Grid.Editors.ComboBoxEditor(templateComboBox);
-                    dtcColumn2.CellEditorManager = comboEditor;
+                    colHostGroupName.CellEditorManager = comboEditor;
                 }
                 else
                 {
@@ -197,15 +197,15 @@ namespace Group_Administrator
                 strCurrentItem = ribbonControl1.SelectedRibbonTabItem.Name;
 
                 GridVisible();
-                Xceed.Grid.Column dtcColumn = new Xceed.Grid.Column("Host Name", typeof(String));
-                dtcColumn.Width = 618;
-                gridGroupAdmin.Columns.Add(dtcColumn);
-                Xceed.Grid.Column dtcColumn2 = new Xceed.Grid.Column("Host Group Name", typeof(String));
-                dtcColumn2.Width = 618;
-                gridGroupAdmin.Columns.Add(dtcColumn2);
-                Xceed.Grid.Column dtcColumn3 = new Xceed.Grid.Column("Host Group Name Hidden", typeof(String));
-                dtcColumn3.Width = 618;
-                gridGroupAdmin.Columns.Add(dtcColumn3);
+                Xceed.Grid.Column colHostName = new Xceed.Grid.Column("Host Name", typeof(String));
+                colHostName.Width = 618;
+                gridGroupAdmin.Columns.Add(colHostName);
+                Xceed.Grid.Column colHostGroupName = new Xceed.Grid.Column("Host Group Name", typeof(String));
+                colHostGroupName.Width = 618;
+                gridGroupAdmin.Columns.Add(colHostGroupName);
+                Xceed.Grid.Column colHostGroupNameHidden = new Xceed.Grid.Column("Host Group Name Hidden", typeof(String));
+                colHostGroupNameHidden.Width = 618;
+                gridGroupAdmin.Columns.Add(colHostGroupNameHidden);
                 gridGroupAdmin.Columns["Host Name"].VisibleIndex = 0;
                 gridGroupAdmin.Columns["Host Group Name"].VisibleIndex = 1;
                 gridGroupAdmin.Columns["Host Group Name Hidden"].VisibleIndex = 2;
@@ -226,11 +226,11 @@ namespace Group_Administrator
                     {
                         gridGroupAdmin.BeginInit();
                         this.gridGroupAdmin.DataRows.AddNew();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).BeginEdit();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Host Name"].Value = ds.Tables[0].Rows[i]["HostName"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Host Group Name"].Value = ds.Tables[0].Rows[i]["HostGroupName"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Host Group Name Hidden"].Value = ds.Tables[0].Rows[i]["HostGroupName"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).EndEdit();
+                        this.gridGroupAdmin.DataRows[i].BeginEdit();
+                        this.gridGroupAdmin.DataRows[i].Cells["Host Name"].Value = ds.Tables[0].Rows[i]["HostName"].ToString();
+                        this.gridGroupAdmin.DataRows[i].Cells["Host Group Name"].Value = ds.Tables[0].Rows[i]["HostGroupName"].ToString();
+                        this.gridGroupAdmin.DataRows[i].Cells["Host Group Name Hidden"].Value = ds.Tables[0].Rows[i]["HostGroupName"].ToString();
+                        this.gridGroupAdmin.DataRows[i].EndEdit();
                         gridGroupAdmin.EndInit();
                     }
                     //Start off on the second cell
@@ -277,36 +277,36 @@ namespace Group_Administrator
                 try
                 {
                     System.Windows.Forms.Cursor.Current = Cursors.WaitCursor;
-                    ButtonItem btn = (ButtonItem)sender;
+                    ButtonItem btnClicked = (ButtonItem)sender;
                     // Uses the button's Text, not its Tag, as the current item.
-                    strCurrentItem = btn.Text;
+                    strCurrentItem = btnClicked.Text;
                     UncheckAllButtons();
-                    btn.Checked = true;
+                    btnClicked.Checked = true;
                 }
                 catch
                 {
                 }
                 GridVisible();
-                Xceed.Grid.Column dtcColumn = new Xceed.Grid.Column("Item Type", typeof(String));
-                dtcColumn.Width = 412;
+                Xceed.Grid.Column colItemType = new Xceed.Grid.Column("Item Type", typeof(String));
+                colItemType.Width = 412;
                 // Item Type is never assigned a value, so every row shows "Feature" through
                 // NullText. The column is read-only, so that text cannot be overwritten.
-                dtcColumn.NullText = "Feature";
-                gridGroupAdmin.Columns.Add(dtcColumn);
-                Xceed.Grid.Column dtcColumn2 = new Xceed.Grid.Column("Wildcard", typeof(String));
-                dtcColumn2.Width = 412;
-                gridGroupAdmin.Columns.Add(dtcColumn2);
+                colItemType.NullText = "Feature";
+                gridGroupAdmin.Columns.Add(colItemType);
+                Xceed.Grid.Column colWildcard = new Xceed.Grid.Column("Wildcard", typeof(String));
+                colWildcard.Width = 412;
+                gridGroupAdmin.Columns.Add(colWildcard);
                 // Hidden copies are width 1 and are also given the last visible indexes, after the
                 // editable columns.
-                Xceed.Grid.Column dtcColumn3 = new Xceed.Grid.Column("Wildcard Hidden", typeof(String));
-                dtcColumn3.Width = 1;
-                gridGroupAdmin.Columns.Add(dtcColumn3);
-                Xceed.Grid.Column dtcColumn4 = new Xceed.Grid.Column("Item Group", typeof(String));
-                dtcColumn4.Width = 412;
-                gridGroupAdmin.Columns.Add(dtcColumn4);
-                Xceed.Grid.Column dtcColumn5 = new Xceed.Grid.Column("Item Group Hidden", typeof(String));
-                dtcColumn5.Width = 1;
-                gridGroupAdmin.Columns.Add(dtcColumn5);
+                Xceed.Grid.Column colWildcardHidden = new Xceed.Grid.Column("Wildcard Hidden", typeof(String));
+                colWildcardHidden.Width = 1;
+                gridGroupAdmin.Columns.Add(colWildcardHidden);
+                Xceed.Grid.Column colItemGroup = new Xceed.Grid.Column("Item Group", typeof(String));
+                colItemGroup.Width = 412;
+                gridGroupAdmin.Columns.Add(colItemGroup);
+                Xceed.Grid.Column colItemGroupHidden = new Xceed.Grid.Column("Item Group Hidden", typeof(String));
+                colItemGroupHidden.Width = 1;
+                gridGroupAdmin.Columns.Add(colItemGroupHidden);
                         
                 gridGroupAdmin.Columns["Item Type"].VisibleIndex = 0;
                 gridGroupAdmin.Columns["Wildcard"].VisibleIndex = 1;
@@ -334,12 +334,12 @@ namespace Group_Administrator
                     {
                         gridGroupAdmin.BeginInit();
                         this.gridGroupAdmin.DataRows.AddNew();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).BeginEdit();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Wildcard"].Value = ds.Tables[0].Rows[i]["Wildcard"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Wildcard Hidden"].Value = ds.Tables[0].Rows[i]["Wildcard"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Item Group"].Value = ds.Tables[0].Rows[i]["ItemGroup"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Item Group Hidden"].Value = ds.Tables[0].Rows[i]["ItemGroup"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).EndEdit();
+                        this.gridGroupAdmin.DataRows[i].BeginEdit();
+                        this.gridGroupAdmin.DataRows[i].Cells["Wildcard"].Value = ds.Tables[0].Rows[i]["Wildcard"].ToString();
+                        this.gridGroupAdmin.DataRows[i].Cells["Wildcard Hidden"].Value = ds.Tables[0].Rows[i]["Wildcard"].ToString();
+                        this.gridGroupAdmin.DataRows[i].Cells["Item Group"].Value = ds.Tables[0].Rows[i]["ItemGroup"].ToString();
+                        this.gridGroupAdmin.DataRows[i].Cells["Item Group Hidden"].Value = ds.Tables[0].Rows[i]["ItemGroup"].ToString();
+                        this.gridGroupAdmin.DataRows[i].EndEdit();
                         gridGroupAdmin.EndInit();
                     }
                     //Start off on the second cell
@@ -359,13 +359,13 @@ namespace Group_Administrator
                 // editor.
                 if (ds.Tables[0].Rows.Count > 0)
                 {
-                    foreach (DataRow ldr in ds.Tables[0].Rows)
+                    foreach (DataRow drRow in ds.Tables[0].Rows)
                     {
-                        templateComboBox.Items.Add(ldr["AppGroupName"].ToString());
+                        templateComboBox.Items.Add(drRow["AppGroupName"].ToString());
                     }
                     templateComboBox.AllowFreeText = false;
                     comboEditor = new Xceed.Grid.Editors.ComboBoxEditor(templateComboBox);
-                    dtcColumn4.CellEditorManager = comboEditor;
+                    colItemGroup.CellEditorManager = comboEditor;
                 }
                 else
                 {
@@ -416,32 +416,32 @@ namespace Group_Administrator
                 try
                 {
                     System.Windows.Forms.Cursor.Current = Cursors.WaitCursor;
-                    ButtonItem btn = (ButtonItem)sender;
-                    strCurrentItem = btn.Text;
+                    ButtonItem btnClicked = (ButtonItem)sender;
+                    strCurrentItem = btnClicked.Text;
                     UncheckAllButtons();
-                    btn.Checked = true;
+                    btnClicked.Checked = true;
                 }
                 catch
                 {
                 }
                 GridVisible();
-                Xceed.Grid.Column dtcColumn = new Xceed.Grid.Column("Item Type", typeof(String));
-                dtcColumn.Width = 412;
+                Xceed.Grid.Column colItemType = new Xceed.Grid.Column("Item Type", typeof(String));
+                colItemType.Width = 412;
                 // Every row shows "Server" here, because this column is never given a value.
-                dtcColumn.NullText = "Server";
-                gridGroupAdmin.Columns.Add(dtcColumn);
-                Xceed.Grid.Column dtcColumn2 = new Xceed.Grid.Column("Wildcard", typeof(String));
-                dtcColumn2.Width = 412;
-                gridGroupAdmin.Columns.Add(dtcColumn2);
-                Xceed.Grid.Column dtcColumn3 = new Xceed.Grid.Column("Wildcard Hidden", typeof(String));
-                dtcColumn3.Width = 1;
-                gridGroupAdmin.Columns.Add(dtcColumn3);
-                Xceed.Grid.Column dtcColumn4 = new Xceed.Grid.Column("Item Group", typeof(String));
-                dtcColumn4.Width = 412;
-                gridGroupAdmin.Columns.Add(dtcColumn4);
-                Xceed.Grid.Column dtcColumn5 = new Xceed.Grid.Column("Item Group Hidden", typeof(String));
-                dtcColumn5.Width = 1;
-                gridGroupAdmin.Columns.Add(dtcColumn5);
+                colItemType.NullText = "Server";
+                gridGroupAdmin.Columns.Add(colItemType);
+                Xceed.Grid.Column colWildcard = new Xceed.Grid.Column("Wildcard", typeof(String));
+                colWildcard.Width = 412;
+                gridGroupAdmin.Columns.Add(colWildcard);
+                Xceed.Grid.Column colWildcardHidden = new Xceed.Grid.Column("Wildcard Hidden", typeof(String));
+                colWildcardHidden.Width = 1;
+                gridGroupAdmin.Columns.Add(colWildcardHidden);
+                Xceed.Grid.Column colItemGroup = new Xceed.Grid.Column("Item Group", typeof(String));
+                colItemGroup.Width = 412;
+                gridGroupAdmin.Columns.Add(colItemGroup);
+                Xceed.Grid.Column colItemGroupHidden = new Xceed.Grid.Column("Item Group Hidden", typeof(String));
+                colItemGroupHidden.Width = 1;
+                gridGroupAdmin.Columns.Add(colItemGroupHidden);
 
                 gridGroupAdmin.Columns["Item Type"].VisibleIndex = 0;
                 gridGroupAdmin.Columns["Wildcard"].VisibleIndex = 1;
@@ -467,12 +467,12 @@ namespace Group_Administrator
                     {
                         gridGroupAdmin.BeginInit();
                         this.gridGroupAdmin.DataRows.AddNew();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).BeginEdit();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Wildcard"].Value = ds.Tables[0].Rows[i]["Wildcard"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Wildcard Hidden"].Value = ds.Tables[0].Rows[i]["Wildcard"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Item Group"].Value = ds.Tables[0].Rows[i]["ItemGroup"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).Cells["Item Group Hidden"].Value = ds.Tables[0].Rows[i]["ItemGroup"].ToString();
-                        ((Xceed.Grid.DataRow)(this.gridGroupAdmin.DataRows[i])).EndEdit();
+                        this.gridGroupAdmin.DataRows[i].BeginEdit();
+                        this.gridGroupAdmin.DataRows[i].Cells["Wildcard"].Value = ds.Tables[0].Rows[i]["Wildcard"].ToString();
+                        this.gridGroupAdmin.DataRows[i].Cells["Wildcard Hidden"].Value = ds.Tables[0].Rows[i]["Wildcard"].ToString();
+                        this.gridGroupAdmin.DataRows[i].Cells["Item Group"].Value = ds.Tables[0].Rows[i]["ItemGroup"].ToString();
+                        this.gridGroupAdmin.DataRows[i].Cells["Item Group Hidden"].Value = ds.Tables[0].Rows[i]["ItemGroup"].ToString();
+                        this.gridGroupAdmin.DataRows[i].EndEdit();
                         gridGroupAdmin.EndInit();
                     }
                     //Start off on the second cell
@@ -492,13 +492,13 @@ namespace Group_Administrator
                 // editor.
                 if (ds.Tables[0].Rows.Count > 0)
                 {
-                    foreach (DataRow ldr in ds.Tables[0].Rows)
+                    foreach (DataRow drRow in ds.Tables[0].Rows)
                     {
-                        templateComboBox.Items.Add(ldr["ServerGroupName"].ToString());
+                        templateComboBox.Items.Add(drRow["ServerGroupName"].ToString());
                     }
                     templateComboBox.AllowFreeText = false;
                     comboEditor = new Xceed.Grid.Editors.ComboBoxEditor(templateComboBox);
-                    dtcColumn4.CellEditorManager = comboEditor;
+                    colItemGroup.CellEditorManager = comboEditor;
                 }
                 else
                 {
