@@ -59,28 +59,28 @@ namespace Group_Administrator
                 
                 // The user grid never fills the Item Type cell, so every row shows the NullText
                 // "User" in this read-only column.
-                Xceed.Grid.Column colItemType1 = new Xceed.Grid.Column("Item Type", typeof(string));
-                colItemType1.Width = 412;
-                colItemType1.NullText = "User";
-                gridGroupAdmin.Columns.Add(colItemType1);
+                Xceed.Grid.Column colItemType = new Xceed.Grid.Column("Item Type", typeof(string));
+                colItemType.Width = 412;
+                colItemType.NullText = "User";
+                gridGroupAdmin.Columns.Add(colItemType);
 
-                Xceed.Grid.Column colWildcard1 = new Xceed.Grid.Column("Wildcard", typeof(string));
-                colWildcard1.Width = 412;
-                gridGroupAdmin.Columns.Add(colWildcard1);
+                Xceed.Grid.Column colWildcard = new Xceed.Grid.Column("Wildcard", typeof(string));
+                colWildcard.Width = 412;
+                gridGroupAdmin.Columns.Add(colWildcard);
 
                 // Grid Column to hold the Wildcard for Updates
-                Xceed.Grid.Column colWildcardHidden1 = new Xceed.Grid.Column("Wildcard Hidden", typeof(string));
-                colWildcardHidden1.Width = 1;
-                gridGroupAdmin.Columns.Add(colWildcardHidden1);
+                Xceed.Grid.Column colWildcardHidden = new Xceed.Grid.Column("Wildcard Hidden", typeof(string));
+                colWildcardHidden.Width = 1;
+                gridGroupAdmin.Columns.Add(colWildcardHidden);
 
-                Xceed.Grid.Column colFeatureGroup1 = new Xceed.Grid.Column("Item Group", typeof(string));
-                colFeatureGroup1.Width = 412;
-                gridGroupAdmin.Columns.Add(colFeatureGroup1);
+                Xceed.Grid.Column colItemGroup = new Xceed.Grid.Column("Item Group", typeof(string));
+                colItemGroup.Width = 412;
+                gridGroupAdmin.Columns.Add(colItemGroup);
 
                 // Grid Column to hold the Group for Updates
-                Xceed.Grid.Column colFeatureGroupHidden1 = new Xceed.Grid.Column("Item Group Hidden", typeof(string));
-                colFeatureGroupHidden1.Width = 1;
-                gridGroupAdmin.Columns.Add(colFeatureGroupHidden1);
+                Xceed.Grid.Column colItemGroupHidden = new Xceed.Grid.Column("Item Group Hidden", typeof(string));
+                colItemGroupHidden.Width = 1;
+                gridGroupAdmin.Columns.Add(colItemGroupHidden);
 
                 // Order the Columns
                 gridGroupAdmin.Columns["Item Type"].VisibleIndex = 0;
@@ -171,7 +171,7 @@ namespace Group_Administrator
                     }
                     templateComboBox.AllowFreeText = false;
                     comboEditor = new Xceed.Grid.Editors.ComboBoxEditor(templateComboBox);
-                    colFeatureGroup1.CellEditorManager = comboEditor;
+                    colItemGroup.CellEditorManager = comboEditor;
                 }
                 else
                 {
@@ -249,40 +249,40 @@ namespace Group_Administrator
 
                 // Unlike the user grid, Item Type here is editable. It is limited to Host,
                 // HostIPv4 and HostIPv6, and it shows "Host" when empty.
-                Xceed.Grid.Column colItemType2 = new Xceed.Grid.Column("Item Type", typeof(string));
-                colItemType2.Width = 412;
-                gridGroupAdmin.Columns.Add(colItemType2);
+                Xceed.Grid.Column colItemType = new Xceed.Grid.Column("Item Type", typeof(string));
+                colItemType.Width = 412;
+                gridGroupAdmin.Columns.Add(colItemType);
                 templateComboBoxItemType = new Xceed.Editors.WinComboBox();
                 templateComboBoxItemType.Items.Add(new object[] { "Host" });
                 templateComboBoxItemType.Items.Add(new object[] { "HostIPv4" });
                 templateComboBoxItemType.Items.Add(new object[] { "HostIPv6" });
                 templateComboBoxItemType.AllowFreeText = false;
                 comboEditorItemType = new Xceed.Grid.Editors.ComboBoxEditor(templateComboBoxItemType);
-                colItemType2.CellEditorManager = comboEditorItemType;                
-                colItemType2.NullText = "Host";
+                colItemType.CellEditorManager = comboEditorItemType;                
+                colItemType.NullText = "Host";
 
-                Xceed.Grid.Column colWildcard2 = new Xceed.Grid.Column("Wildcard", typeof(string));
-                colWildcard2.Width = 412;
-                gridGroupAdmin.Columns.Add(colWildcard2);
+                Xceed.Grid.Column colWildcard = new Xceed.Grid.Column("Wildcard", typeof(string));
+                colWildcard.Width = 412;
+                gridGroupAdmin.Columns.Add(colWildcard);
 
                 // Grid Column to hold the Item Type for Updates
-                Xceed.Grid.Column colItemTypeHidden2 = new Xceed.Grid.Column("Item Type Hidden", typeof(string));
-                colItemTypeHidden2.Width = 1;
-                gridGroupAdmin.Columns.Add(colItemTypeHidden2);
+                Xceed.Grid.Column colItemTypeHidden = new Xceed.Grid.Column("Item Type Hidden", typeof(string));
+                colItemTypeHidden.Width = 1;
+                gridGroupAdmin.Columns.Add(colItemTypeHidden);
 
                 // Grid Column to hold the Wildcard for Updates
-                Xceed.Grid.Column colWildcardHidden2 = new Xceed.Grid.Column("Wildcard Hidden", typeof(string));
-                colWildcardHidden2.Width = 1;
-                gridGroupAdmin.Columns.Add(colWildcardHidden2);
+                Xceed.Grid.Column colWildcardHidden = new Xceed.Grid.Column("Wildcard Hidden", typeof(string));
+                colWildcardHidden.Width = 1;
+                gridGroupAdmin.Columns.Add(colWildcardHidden);
 
-                Xceed.Grid.Column colItemGroup2 = new Xceed.Grid.Column("Item Group", typeof(string));
-                colItemGroup2.Width = 412;
-                gridGroupAdmin.Columns.Add(colItemGroup2);
+                Xceed.Grid.Column colItemGroup = new Xceed.Grid.Column("Item Group", typeof(string));
+                colItemGroup.Width = 412;
+                gridGroupAdmin.Columns.Add(colItemGroup);
 
                 // Grid Column to hold the Group for Updates
-                Xceed.Grid.Column colFeatureGroupHidden2 = new Xceed.Grid.Column("Item Group Hidden", typeof(string));
-                colFeatureGroupHidden2.Width = 1;
-                gridGroupAdmin.Columns.Add(colFeatureGroupHidden2);
+                Xceed.Grid.Column colItemGroupHidden = new Xceed.Grid.Column("Item Group Hidden", typeof(string));
+                colItemGroupHidden.Width = 1;
+                gridGroupAdmin.Columns.Add(colItemGroupHidden);
 
                 // Order the Columns
                 gridGroupAdmin.Columns["Item Type"].VisibleIndex = 0;
@@ -367,7 +367,7 @@ namespace Group_Administrator
                     }
                     templateComboBox.AllowFreeText = false;
                     comboEditor = new Xceed.Grid.Editors.ComboBoxEditor(templateComboBox);
-                    colItemGroup2.CellEditorManager = comboEditor;
+                    colItemGroup.CellEditorManager = comboEditor;
                 }
                 else
                 {
@@ -499,15 +499,15 @@ namespace Group_Administrator
 
         private void DeleteGridRows()
         {
-            Xceed.Grid.Collections.SelectedRowList Rows = gridGroupAdmin.SelectedRows;
-            if (Rows != null)
+            Xceed.Grid.Collections.SelectedRowList selectedRows = gridGroupAdmin.SelectedRows;
+            if (selectedRows != null)
             {
                 // The index moves only when a row is kept. The loop expects Remove to take the row
                 // out of SelectedRows, so the same index then points to the next row.
-                for (int index = 0; index < Rows.Count;)
+                for (int index = 0; index < selectedRows.Count;)
                 {
-                    if (Rows[index].IsSelected)
-                        Rows[index].Remove();
+                    if (selectedRows[index].IsSelected)
+                        selectedRows[index].Remove();
                     else
                         index++;
                 }
