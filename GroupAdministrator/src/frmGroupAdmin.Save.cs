@@ -48,8 +48,8 @@ namespace Group_Administrator
 							this.gridGroupAdmin.CanSelect = true;
 							// The grid may be empty here, and a row may have no cells, so both
 							// counts are checked before the first cell is selected.
-							if (this.gridGroupAdmin.DataRows.Count > 0 && ((CellRow)this.gridGroupAdmin.DataRows[0]).Cells.Count > 0)
-								this.gridGroupAdmin.CurrentCell = ((CellRow)this.gridGroupAdmin.DataRows[0]).Cells[0];
+							if (this.gridGroupAdmin.DataRows.Count > 0 && this.gridGroupAdmin.DataRows[0].Cells.Count > 0)
+								this.gridGroupAdmin.CurrentCell = this.gridGroupAdmin.DataRows[0].Cells[0];
 							return;
 						}
 
@@ -84,12 +84,12 @@ namespace Group_Administrator
 									DbTransaction xTransFeature = conn.BeginTransaction();
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
 											// Rows whose name is null or only whitespace are
 											// skipped; every text value is trimmed before it is
 											// sent.
-											if ((result.Cells["Feature Name"].Value != null) && (result.Cells["Feature Name"].Value.ToString().Trim() != string.Empty))
+											if ((row.Cells["Feature Name"].Value != null) && (row.Cells["Feature Name"].Value.ToString().Trim() != string.Empty))
 											{
 												// The hidden column holds the name as it was last
 												// loaded or saved, so the data call gets both the
@@ -100,19 +100,19 @@ namespace Group_Administrator
 												string strHiddenValue = string.Empty;
 												string strDescription = string.Empty;
 
-												if (result.Cells["Feature Name Hidden"].Value != null)
-													strHiddenValue = result.Cells["Feature Name Hidden"].Value.ToString().Trim();
+												if (row.Cells["Feature Name Hidden"].Value != null)
+													strHiddenValue = row.Cells["Feature Name Hidden"].Value.ToString().Trim();
 
-												if (result.Cells["Feature Description"].Value != null)
-													strDescription = result.Cells["Feature Description"].Value.ToString().Trim();
+												if (row.Cells["Feature Description"].Value != null)
+													strDescription = row.Cells["Feature Description"].Value.ToString().Trim();
 
 												// Convert.ToInt32 turns a null cell into 0. Text
 												// that is not a number throws, which rolls back the
 												// whole batch.
-												objclsGroupAdminData.AddUpdateAppName(db, xTransFeature, result.Cells["Feature Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strHiddenValue);
+												objclsGroupAdminData.AddUpdateAppName(db, xTransFeature, row.Cells["Feature Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(row.Cells["Override Available Licenses"].Value), strHiddenValue);
 												// The hidden cell is set to the trimmed name so it
 												// matches what was written to the database.
-												result.Cells["Feature Name Hidden"].Value = result.Cells["Feature Name"].Value.ToString().Trim();
+												row.Cells["Feature Name Hidden"].Value = row.Cells["Feature Name"].Value.ToString().Trim();
 											}
 										}
 										xTransFeature.Commit();
@@ -148,21 +148,21 @@ namespace Group_Administrator
 									DbTransaction xTransFeatureGroup = conn.BeginTransaction();
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if ((result.Cells["Feature Group Name"].Value != null) && (result.Cells["Feature Group Name"].Value.ToString().Trim() != string.Empty))
+											if ((row.Cells["Feature Group Name"].Value != null) && (row.Cells["Feature Group Name"].Value.ToString().Trim() != string.Empty))
 											{
 												string strGpNameHiddenVal = string.Empty;
 												string strDescription = string.Empty;
 
-												if (result.Cells["Feature Group Name Hidden"].Value != null)
-													strGpNameHiddenVal = result.Cells["Feature Group Name Hidden"].Value.ToString().Trim();
+												if (row.Cells["Feature Group Name Hidden"].Value != null)
+													strGpNameHiddenVal = row.Cells["Feature Group Name Hidden"].Value.ToString().Trim();
 
-												if (result.Cells["Feature Group Description"].Value != null)
-													strDescription = result.Cells["Feature Group Description"].Value.ToString().Trim();
+												if (row.Cells["Feature Group Description"].Value != null)
+													strDescription = row.Cells["Feature Group Description"].Value.ToString().Trim();
 
-												objclsGroupAdminData.AddUpdateAppGroupName(db, xTransFeatureGroup, result.Cells["Feature Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strGpNameHiddenVal);
-												result.Cells["Feature Group Name Hidden"].Value = result.Cells["Feature Group Name"].Value.ToString().Trim();
+												objclsGroupAdminData.AddUpdateAppGroupName(db, xTransFeatureGroup, row.Cells["Feature Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(row.Cells["Override Available Licenses"].Value), strGpNameHiddenVal);
+												row.Cells["Feature Group Name Hidden"].Value = row.Cells["Feature Group Name"].Value.ToString().Trim();
 											}
 										}
 										xTransFeatureGroup.Commit();
@@ -187,34 +187,34 @@ namespace Group_Administrator
 									// These are declared once and reassigned for every row, so a
 									// null cell never carries over the previous row's value.
 									string strFeatureGroupName = string.Empty;
-									string strHiddenValue1 = string.Empty;
+									string strFeatureGroupHidden = string.Empty;
 
 									DbTransaction xTransAppAndGroup = conn.BeginTransaction();
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
 											// Membership rows need only a non-null name; a blank
 											// name still reaches the data call. A missing group is
 											// sent as an empty string.
-											if (result.Cells["Feature Name"].Value != null)
+											if (row.Cells["Feature Name"].Value != null)
 											{
-												if (result.Cells["Feature Group Name"].Value == null) strFeatureGroupName = string.Empty;
-												else strFeatureGroupName = result.Cells["Feature Group Name"].Value.ToString().Trim();
+												if (row.Cells["Feature Group Name"].Value == null) strFeatureGroupName = string.Empty;
+												else strFeatureGroupName = row.Cells["Feature Group Name"].Value.ToString().Trim();
 
-												if (result.Cells["Feature Group Name Hidden"].Value == null) strHiddenValue1 = string.Empty;
-												else strHiddenValue1 = result.Cells["Feature Group Name Hidden"].Value.ToString().Trim();
+												if (row.Cells["Feature Group Name Hidden"].Value == null) strFeatureGroupHidden = string.Empty;
+												else strFeatureGroupHidden = row.Cells["Feature Group Name Hidden"].Value.ToString().Trim();
 
-												objclsGroupAdminData.AddUpdateAppGroupsJunction(db, xTransAppAndGroup, result.Cells["Feature Name"].Value.ToString().Trim(), strFeatureGroupName, strHiddenValue1);
+												objclsGroupAdminData.AddUpdateAppGroupsJunction(db, xTransAppAndGroup, row.Cells["Feature Name"].Value.ToString().Trim(), strFeatureGroupName, strFeatureGroupHidden);
 
 												// "None" counts as no group. For example, a change
 												// from "G1" to "None" is sent as group "None",
 												// hidden "G1", and the hidden cell is then cleared
 												// to empty so the next save sends hidden "".
-												if ((result.Cells["Feature Group Name"].Value == null) || (result.Cells["Feature Group Name"].Value.ToString().Trim() == "None"))
-													result.Cells["Feature Group Name Hidden"].Value = string.Empty;
+												if ((row.Cells["Feature Group Name"].Value == null) || (row.Cells["Feature Group Name"].Value.ToString().Trim() == "None"))
+													row.Cells["Feature Group Name Hidden"].Value = string.Empty;
 												else
-													result.Cells["Feature Group Name Hidden"].Value = result.Cells["Feature Group Name"].Value.ToString().Trim();
+													row.Cells["Feature Group Name Hidden"].Value = row.Cells["Feature Group Name"].Value.ToString().Trim();
 											}
 										}
 
@@ -245,26 +245,26 @@ namespace Group_Administrator
 									DbTransaction xTransAppWildCard = conn.BeginTransaction();
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
 											// A wildcard row is saved only when both the pattern
 											// and the item group are non-blank; half-filled rows
 											// are skipped.
-											if ((result.Cells["Wildcard"].Value != null) && (result.Cells["Wildcard"].Value.ToString().Trim() != string.Empty) && (result.Cells["Item Group"].Value != null) && (result.Cells["Item Group"].Value.ToString().Trim() != string.Empty))
+											if ((row.Cells["Wildcard"].Value != null) && (row.Cells["Wildcard"].Value.ToString().Trim() != string.Empty) && (row.Cells["Item Group"].Value != null) && (row.Cells["Item Group"].Value.ToString().Trim() != string.Empty))
 											{
-												string strWildcardHiddenVal = string.Empty;
-												string strWildCardItemGroupName = string.Empty;
+												string strWildcardHidden = string.Empty;
+												string strItemGroupHidden = string.Empty;
 
-												if (result.Cells["Wildcard Hidden"].Value != null)
-													strWildcardHiddenVal = result.Cells["Wildcard Hidden"].Value.ToString().Trim();
-												if (result.Cells["Item Group Hidden"].Value != null)
-													strWildCardItemGroupName = result.Cells["Item Group Hidden"].Value.ToString().Trim();
+												if (row.Cells["Wildcard Hidden"].Value != null)
+													strWildcardHidden = row.Cells["Wildcard Hidden"].Value.ToString().Trim();
+												if (row.Cells["Item Group Hidden"].Value != null)
+													strItemGroupHidden = row.Cells["Item Group Hidden"].Value.ToString().Trim();
 
 												// The argument order is item group hidden before
 												// wildcard hidden. The last argument is the previous
 												// item type, which stays empty for feature, server
 												// and user wildcards.
-												objclsGroupAdminData.AddWildcardFeatureList(db, xTransAppWildCard, "Feature", result.Cells["Wildcard"].Value.ToString().Trim(), result.Cells["Item Group"].Value.ToString().Trim(), strWildCardItemGroupName, strWildcardHiddenVal, string.Empty);
+												objclsGroupAdminData.AddWildcardFeatureList(db, xTransAppWildCard, "Feature", row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim(), strItemGroupHidden, strWildcardHidden, string.Empty);
 											}
 										}
 										xTransAppWildCard.Commit();
@@ -317,21 +317,21 @@ namespace Group_Administrator
 									DbTransaction xTransServer = conn.BeginTransaction();
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if ((result.Cells["Server Name"].Value != null) && (result.Cells["Server Name"].Value.ToString().Trim() != string.Empty))
+											if ((row.Cells["Server Name"].Value != null) && (row.Cells["Server Name"].Value.ToString().Trim() != string.Empty))
 											{
 												string strHiddenValue = string.Empty;
 												string strDescription = string.Empty;
 
-												if (result.Cells["Server Name Hidden"].Value != null)
-													strHiddenValue = result.Cells["Server Name Hidden"].Value.ToString().Trim();
+												if (row.Cells["Server Name Hidden"].Value != null)
+													strHiddenValue = row.Cells["Server Name Hidden"].Value.ToString().Trim();
 
-												if (result.Cells["Server Description"].Value != null)
-													strDescription = result.Cells["Server Description"].Value.ToString().Trim();
+												if (row.Cells["Server Description"].Value != null)
+													strDescription = row.Cells["Server Description"].Value.ToString().Trim();
 
-												objclsGroupAdminData.AddUpdateServerName(db, xTransServer, result.Cells["Server Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strHiddenValue);
-												result.Cells["Server Name Hidden"].Value = result.Cells["Server Name"].Value.ToString().Trim();
+												objclsGroupAdminData.AddUpdateServerName(db, xTransServer, row.Cells["Server Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(row.Cells["Override Available Licenses"].Value), strHiddenValue);
+												row.Cells["Server Name Hidden"].Value = row.Cells["Server Name"].Value.ToString().Trim();
 											}
 										}
 										xTransServer.Commit();
@@ -356,21 +356,21 @@ namespace Group_Administrator
 
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if ((result.Cells["Server Group Name"].Value != null) && (result.Cells["Server Group Name"].Value.ToString().Trim() != string.Empty))
+											if ((row.Cells["Server Group Name"].Value != null) && (row.Cells["Server Group Name"].Value.ToString().Trim() != string.Empty))
 											{
 												string strGpNameHiddenVal = string.Empty;
 												string strDescription = string.Empty;
 
-												if (result.Cells["Server Group Name Hidden"].Value != null)
-													strGpNameHiddenVal = result.Cells["Server Group Name Hidden"].Value.ToString().Trim();
+												if (row.Cells["Server Group Name Hidden"].Value != null)
+													strGpNameHiddenVal = row.Cells["Server Group Name Hidden"].Value.ToString().Trim();
 
-												if (result.Cells["Server Group Description"].Value != null)
-													strDescription = result.Cells["Server Group Description"].Value.ToString().Trim();
+												if (row.Cells["Server Group Description"].Value != null)
+													strDescription = row.Cells["Server Group Description"].Value.ToString().Trim();
 
-												objclsGroupAdminData.AddUpdateServerGroupName(db, xTransSrvGp, result.Cells["Server Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strGpNameHiddenVal);
-												result.Cells["Server Group Name Hidden"].Value = result.Cells["Server Group Name"].Value.ToString().Trim();
+												objclsGroupAdminData.AddUpdateServerGroupName(db, xTransSrvGp, row.Cells["Server Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(row.Cells["Override Available Licenses"].Value), strGpNameHiddenVal);
+												row.Cells["Server Group Name Hidden"].Value = row.Cells["Server Group Name"].Value.ToString().Trim();
 											}
 										}
 										xTransSrvGp.Commit();
@@ -397,22 +397,22 @@ namespace Group_Administrator
 									DbTransaction xTransSrvAndGp = conn.BeginTransaction();
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if (result.Cells["Server Name"].Value != null)
+											if (row.Cells["Server Name"].Value != null)
 											{
-												if (result.Cells["Server Group Name"].Value == null) strSrvGpName = string.Empty;
-												else strSrvGpName = result.Cells["Server Group Name"].Value.ToString().Trim();
+												if (row.Cells["Server Group Name"].Value == null) strSrvGpName = string.Empty;
+												else strSrvGpName = row.Cells["Server Group Name"].Value.ToString().Trim();
 
-												if (result.Cells["Server Group Name Hidden"].Value == null) strHidden = string.Empty;
-												else strHidden = result.Cells["Server Group Name Hidden"].Value.ToString().Trim();
+												if (row.Cells["Server Group Name Hidden"].Value == null) strHidden = string.Empty;
+												else strHidden = row.Cells["Server Group Name Hidden"].Value.ToString().Trim();
 
-												objclsGroupAdminData.AddUpdateServerGroupsJunction(db, xTransSrvAndGp, result.Cells["Server Name"].Value.ToString().Trim(), strSrvGpName, strHidden);
+												objclsGroupAdminData.AddUpdateServerGroupsJunction(db, xTransSrvAndGp, row.Cells["Server Name"].Value.ToString().Trim(), strSrvGpName, strHidden);
 
-												if ((result.Cells["Server Group Name"].Value == null) || (result.Cells["Server Group Name"].Value.ToString().Trim() == "None"))
-													result.Cells["Server Group Name Hidden"].Value = string.Empty;
+												if ((row.Cells["Server Group Name"].Value == null) || (row.Cells["Server Group Name"].Value.ToString().Trim() == "None"))
+													row.Cells["Server Group Name Hidden"].Value = string.Empty;
 												else
-													result.Cells["Server Group Name Hidden"].Value = result.Cells["Server Group Name"].Value.ToString().Trim();
+													row.Cells["Server Group Name Hidden"].Value = row.Cells["Server Group Name"].Value.ToString().Trim();
 											}
 										}
 
@@ -442,19 +442,19 @@ namespace Group_Administrator
 
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if ((result.Cells["Wildcard"].Value != null) && (result.Cells["Wildcard"].Value.ToString().Trim() != string.Empty) && (result.Cells["Item Group"].Value != null) && (result.Cells["Item Group"].Value.ToString().Trim() != string.Empty))
+											if ((row.Cells["Wildcard"].Value != null) && (row.Cells["Wildcard"].Value.ToString().Trim() != string.Empty) && (row.Cells["Item Group"].Value != null) && (row.Cells["Item Group"].Value.ToString().Trim() != string.Empty))
 											{
-												string strWctHiddenVal1 = string.Empty;
-												string strWctGroupName = string.Empty;
+												string strWildcardHidden = string.Empty;
+												string strItemGroupHidden = string.Empty;
 
-												if (result.Cells["Wildcard Hidden"].Value != null)
-													strWctHiddenVal1 = result.Cells["Wildcard Hidden"].Value.ToString().Trim();
+												if (row.Cells["Wildcard Hidden"].Value != null)
+													strWildcardHidden = row.Cells["Wildcard Hidden"].Value.ToString().Trim();
 
-												if (result.Cells["Item Group Hidden"].Value != null)
-													strWctGroupName = result.Cells["Item Group Hidden"].Value.ToString().Trim();
-												objclsGroupAdminData.AddWildcardFeatureList(db, xTransSrvWildCard, "Server", result.Cells["Wildcard"].Value.ToString().Trim(), result.Cells["Item Group"].Value.ToString().Trim(), strWctGroupName, strWctHiddenVal1, string.Empty);
+												if (row.Cells["Item Group Hidden"].Value != null)
+													strItemGroupHidden = row.Cells["Item Group Hidden"].Value.ToString().Trim();
+												objclsGroupAdminData.AddWildcardFeatureList(db, xTransSrvWildCard, "Server", row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim(), strItemGroupHidden, strWildcardHidden, string.Empty);
 
 											}
 										}
@@ -504,9 +504,9 @@ namespace Group_Administrator
 									DbTransaction xTransUsrName = conn.BeginTransaction();
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if ((result.Cells["User Name"].Value != null) && (result.Cells["User Name"].Value.ToString().Trim() != string.Empty))
+											if ((row.Cells["User Name"].Value != null) && (row.Cells["User Name"].Value.ToString().Trim() != string.Empty))
 											{
 												string strDescriptionOne = string.Empty;
 												string strDescriptionTwo = string.Empty;
@@ -516,24 +516,24 @@ namespace Group_Administrator
 												// null test below always succeeds.
 												string strUserName = string.Empty;
 
-												if (result.Cells["User Name"].Value != null)
-													strUserName = result.Cells["User Name"].Value.ToString().Trim();
+												if (row.Cells["User Name"].Value != null)
+													strUserName = row.Cells["User Name"].Value.ToString().Trim();
 
-												if (result.Cells["User Name Hidden"].Value != null)
-													strHiddenValue = result.Cells["User Name Hidden"].Value.ToString().Trim();
+												if (row.Cells["User Name Hidden"].Value != null)
+													strHiddenValue = row.Cells["User Name Hidden"].Value.ToString().Trim();
 
-												if (result.Cells["User Description1"].Value != null)
-													strDescriptionOne = result.Cells["User Description1"].Value.ToString().Trim();
+												if (row.Cells["User Description1"].Value != null)
+													strDescriptionOne = row.Cells["User Description1"].Value.ToString().Trim();
 
-												if (result.Cells["User Description2"].Value != null)
-													strDescriptionTwo = result.Cells["User Description2"].Value.ToString().Trim();
+												if (row.Cells["User Description2"].Value != null)
+													strDescriptionTwo = row.Cells["User Description2"].Value.ToString().Trim();
 
-												if (result.Cells["User Description3"].Value != null)
-													strDescriptionThree = result.Cells["User Description3"].Value.ToString().Trim();
+												if (row.Cells["User Description3"].Value != null)
+													strDescriptionThree = row.Cells["User Description3"].Value.ToString().Trim();
 
 
 												objclsGroupAdminData.AddUpdateUserName(db, xTransUsrName, strUserName, strDescriptionOne, strDescriptionTwo, strDescriptionThree, strHiddenValue);
-												result.Cells["User Name Hidden"].Value = result.Cells["User Name"].Value.ToString().Trim();
+												row.Cells["User Name Hidden"].Value = row.Cells["User Name"].Value.ToString().Trim();
 											}
 										}
 										xTransUsrName.Commit();
@@ -557,21 +557,21 @@ namespace Group_Administrator
 									DbTransaction xTransUserGp = conn.BeginTransaction();
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if ((result.Cells["User Group Name"].Value != null) && (result.Cells["User Group Name"].Value.ToString().Trim() != string.Empty))
+											if ((row.Cells["User Group Name"].Value != null) && (row.Cells["User Group Name"].Value.ToString().Trim() != string.Empty))
 											{
 												string strDescription = string.Empty;
 												string strHiddenValue = string.Empty;
 
-												if (result.Cells["User Group Name Hidden"].Value != null)
-													strHiddenValue = result.Cells["User Group Name Hidden"].Value.ToString().Trim();
+												if (row.Cells["User Group Name Hidden"].Value != null)
+													strHiddenValue = row.Cells["User Group Name Hidden"].Value.ToString().Trim();
 
-												if (result.Cells["User Group Description"].Value != null)
-													strDescription = result.Cells["User Group Description"].Value.ToString().Trim();
+												if (row.Cells["User Group Description"].Value != null)
+													strDescription = row.Cells["User Group Description"].Value.ToString().Trim();
 
-												objclsGroupAdminData.AddUpdateUserGroupName(db, xTransUserGp, result.Cells["User Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strHiddenValue);
-												result.Cells["User Group Name Hidden"].Value = result.Cells["User Group Name"].Value.ToString().Trim();
+												objclsGroupAdminData.AddUpdateUserGroupName(db, xTransUserGp, row.Cells["User Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(row.Cells["Override Available Licenses"].Value), strHiddenValue);
+												row.Cells["User Group Name Hidden"].Value = row.Cells["User Group Name"].Value.ToString().Trim();
 											}
 										}
 										xTransUserGp.Commit();
@@ -598,22 +598,22 @@ namespace Group_Administrator
 									DbTransaction xTransUsrAndGp = conn.BeginTransaction();
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if (result.Cells["User Name"].Value != null)
+											if (row.Cells["User Name"].Value != null)
 											{
-												if (result.Cells["User Group Name"].Value == null) strUsrGpName = string.Empty;
-												else strUsrGpName = result.Cells["User Group Name"].Value.ToString().Trim();
+												if (row.Cells["User Group Name"].Value == null) strUsrGpName = string.Empty;
+												else strUsrGpName = row.Cells["User Group Name"].Value.ToString().Trim();
 
-												if (result.Cells["User Group Name Hidden"].Value == null) strHiddenGroupName = string.Empty;
-												else strHiddenGroupName = result.Cells["User Group Name Hidden"].Value.ToString().Trim();
+												if (row.Cells["User Group Name Hidden"].Value == null) strHiddenGroupName = string.Empty;
+												else strHiddenGroupName = row.Cells["User Group Name Hidden"].Value.ToString().Trim();
 
-												objclsGroupAdminData.AddUpdateUserNameGroupJunction(db, xTransUsrAndGp, result.Cells["User Name"].Value.ToString().Trim(), strUsrGpName, strHiddenGroupName);
+												objclsGroupAdminData.AddUpdateUserNameGroupJunction(db, xTransUsrAndGp, row.Cells["User Name"].Value.ToString().Trim(), strUsrGpName, strHiddenGroupName);
 
-												if ((result.Cells["User Group Name"].Value == null) || (result.Cells["User Group Name"].Value.ToString().Trim() == "None"))
-													result.Cells["User Group Name Hidden"].Value = string.Empty;
+												if ((row.Cells["User Group Name"].Value == null) || (row.Cells["User Group Name"].Value.ToString().Trim() == "None"))
+													row.Cells["User Group Name Hidden"].Value = string.Empty;
 												else
-													result.Cells["User Group Name Hidden"].Value = result.Cells["User Group Name"].Value.ToString().Trim();
+													row.Cells["User Group Name Hidden"].Value = row.Cells["User Group Name"].Value.ToString().Trim();
 											}
 										}
 
@@ -643,23 +643,23 @@ namespace Group_Administrator
 
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if ((result.Cells["Wildcard"].Value != null) && (result.Cells["Wildcard"].Value.ToString().Trim() != string.Empty) && (result.Cells["Item Group"].Value != null) && (result.Cells["Item Group"].Value.ToString().Trim() != string.Empty))
+											if ((row.Cells["Wildcard"].Value != null) && (row.Cells["Wildcard"].Value.ToString().Trim() != string.Empty) && (row.Cells["Item Group"].Value != null) && (row.Cells["Item Group"].Value.ToString().Trim() != string.Empty))
 											{
-												string strWildCardHiddenValue = string.Empty;
-												string strWildCardHiddenValue1 = string.Empty;
+												string strWildcardHidden = string.Empty;
+												string strItemGroupHidden = string.Empty;
 
-												if (result.Cells["Wildcard Hidden"].Value != null)
-													strWildCardHiddenValue = result.Cells["Wildcard Hidden"].Value.ToString().Trim();
+												if (row.Cells["Wildcard Hidden"].Value != null)
+													strWildcardHidden = row.Cells["Wildcard Hidden"].Value.ToString().Trim();
 
-												if (result.Cells["Item Group Hidden"].Value != null)
-													strWildCardHiddenValue1 = result.Cells["Item Group Hidden"].Value.ToString().Trim();
+												if (row.Cells["Item Group Hidden"].Value != null)
+													strItemGroupHidden = row.Cells["Item Group Hidden"].Value.ToString().Trim();
 
 												// Same argument order as the other wildcard saves:
 												// the hidden item group comes before the hidden
 												// wildcard.
-												objclsGroupAdminData.AddWildcardFeatureList(db, xTransUserWildCard, "User", result.Cells["Wildcard"].Value.ToString().Trim(), result.Cells["Item Group"].Value.ToString().Trim(), strWildCardHiddenValue1, strWildCardHiddenValue, string.Empty);
+												objclsGroupAdminData.AddWildcardFeatureList(db, xTransUserWildCard, "User", row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim(), strItemGroupHidden, strWildcardHidden, string.Empty);
 
 											}
 										}
@@ -706,14 +706,14 @@ namespace Group_Administrator
 											// null group is reset to empty rather than kept from
 											// the previous row.
 											string strSelectedUserGrp = string.Empty;
-											foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+											foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 											{
-												if (result.Cells["User Name"].Value != null)
+												if (row.Cells["User Name"].Value != null)
 												{
-													if (result.Cells["User Group Name"].Value == null) strSelectedUserGrp = string.Empty;
-													else strSelectedUserGrp = result.Cells["User Group Name"].Value.ToString().Trim();
+													if (row.Cells["User Group Name"].Value == null) strSelectedUserGrp = string.Empty;
+													else strSelectedUserGrp = row.Cells["User Group Name"].Value.ToString().Trim();
 
-													objclsGroupAdminData.AddUpdateUserOptionFileData(db, xTransUserListBox, result.Cells["User Name"].Value.ToString().Trim(), strSelectedUserGrp);
+													objclsGroupAdminData.AddUpdateUserOptionFileData(db, xTransUserListBox, row.Cells["User Name"].Value.ToString().Trim(), strSelectedUserGrp);
 												}
 											}
 											// Delete is offered only after grid rows have been
@@ -741,9 +741,9 @@ namespace Group_Administrator
 									DbTransaction xTransHostName = conn.BeginTransaction();
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if ((result.Cells["Host Name"].Value != null) && (result.Cells["Host Name"].Value.ToString().Trim() != string.Empty))
+											if ((row.Cells["Host Name"].Value != null) && (row.Cells["Host Name"].Value.ToString().Trim() != string.Empty))
 											{
 												string strDescriptionOne = string.Empty;
 												string strDescriptionTwo = string.Empty;
@@ -758,45 +758,45 @@ namespace Group_Administrator
 												// strHostName is always set. The previous IPv4 and
 												// IPv6 values are read from their hidden cells
 												// alongside the current ones.
-												if (result.Cells["Host Name"].Value != null)
+												if (row.Cells["Host Name"].Value != null)
 												{
-													strHostName = result.Cells["Host Name"].Value.ToString().Trim();
+													strHostName = row.Cells["Host Name"].Value.ToString().Trim();
 												}
-												if (result.Cells["Host Name Hidden"].Value != null)
+												if (row.Cells["Host Name Hidden"].Value != null)
 												{
-													strHiddenValue = result.Cells["Host Name Hidden"].Value.ToString().Trim();
+													strHiddenValue = row.Cells["Host Name Hidden"].Value.ToString().Trim();
 												}
-												if (result.Cells["Host Description1"].Value != null)
+												if (row.Cells["Host Description1"].Value != null)
 												{
-													strDescriptionOne = result.Cells["Host Description1"].Value.ToString().Trim();
+													strDescriptionOne = row.Cells["Host Description1"].Value.ToString().Trim();
 												}
-												if (result.Cells["Host Description2"].Value != null)
+												if (row.Cells["Host Description2"].Value != null)
 												{
-													strDescriptionTwo = result.Cells["Host Description2"].Value.ToString().Trim();
+													strDescriptionTwo = row.Cells["Host Description2"].Value.ToString().Trim();
 												}
-												if (result.Cells["Host IPv4 Hidden"].Value != null)
+												if (row.Cells["Host IPv4 Hidden"].Value != null)
 												{
-													strHostIPv4Hidden = result.Cells["Host IPv4 Hidden"].Value.ToString().Trim();
-												}
-
-												if (result.Cells["Host IPv4"].Value != null)
-												{
-													strHostIPv4 = result.Cells["Host IPv4"].Value.ToString().Trim();
-												}
-												if (result.Cells["Host IPv6 Hidden"].Value != null)
-												{
-													strHostIPv6Hidden = result.Cells["Host IPv6 Hidden"].Value.ToString().Trim();
+													strHostIPv4Hidden = row.Cells["Host IPv4 Hidden"].Value.ToString().Trim();
 												}
 
-												if (result.Cells["Host IPv6"].Value != null)
+												if (row.Cells["Host IPv4"].Value != null)
 												{
-													strHostIPv6 = result.Cells["Host IPv6"].Value.ToString().Trim();
+													strHostIPv4 = row.Cells["Host IPv4"].Value.ToString().Trim();
+												}
+												if (row.Cells["Host IPv6 Hidden"].Value != null)
+												{
+													strHostIPv6Hidden = row.Cells["Host IPv6 Hidden"].Value.ToString().Trim();
+												}
+
+												if (row.Cells["Host IPv6"].Value != null)
+												{
+													strHostIPv6 = row.Cells["Host IPv6"].Value.ToString().Trim();
 												}
 
 												// The data call gets current and previous values for
 												// the name and both addresses.
 												objclsGroupAdminData.AddUpdateHostName(db, xTransHostName, strHostName, strDescriptionOne, strDescriptionTwo, strHostIPv4, strHostIPv6, strHiddenValue, strHostIPv4Hidden, strHostIPv6Hidden);
-												result.Cells["Host Name Hidden"].Value = result.Cells["Host Name"].Value.ToString().Trim();
+												row.Cells["Host Name Hidden"].Value = row.Cells["Host Name"].Value.ToString().Trim();
 											}
 										}
 										xTransHostName.Commit();
@@ -821,21 +821,21 @@ namespace Group_Administrator
 
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if ((result.Cells["Host Group Name"].Value != null) && (result.Cells["Host Group Name"].Value.ToString().Trim() != string.Empty))
+											if ((row.Cells["Host Group Name"].Value != null) && (row.Cells["Host Group Name"].Value.ToString().Trim() != string.Empty))
 											{
 												string strDescription = string.Empty;
 												string strHiddenHostGroupName = string.Empty;
 
-												if (result.Cells["Host Group Name Hidden"].Value != null)
-													strHiddenHostGroupName = result.Cells["Host Group Name Hidden"].Value.ToString().Trim();
+												if (row.Cells["Host Group Name Hidden"].Value != null)
+													strHiddenHostGroupName = row.Cells["Host Group Name Hidden"].Value.ToString().Trim();
 
-												if (result.Cells["Host Group Description"].Value != null)
-													strDescription = result.Cells["Host Group Description"].Value.ToString().Trim();
+												if (row.Cells["Host Group Description"].Value != null)
+													strDescription = row.Cells["Host Group Description"].Value.ToString().Trim();
 
-												objclsGroupAdminData.AddUpdateUserHostGroupName(db, xTransHostGp, result.Cells["Host Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(result.Cells["Override Available Licenses"].Value), strHiddenHostGroupName);
-												result.Cells["Host Group Name Hidden"].Value = result.Cells["Host Group Name"].Value.ToString().Trim();
+												objclsGroupAdminData.AddUpdateUserHostGroupName(db, xTransHostGp, row.Cells["Host Group Name"].Value.ToString().Trim(), strDescription, Convert.ToInt32(row.Cells["Override Available Licenses"].Value), strHiddenHostGroupName);
+												row.Cells["Host Group Name Hidden"].Value = row.Cells["Host Group Name"].Value.ToString().Trim();
 											}
 										}
 										xTransHostGp.Commit();
@@ -857,28 +857,28 @@ namespace Group_Administrator
 								#region "Save Host and Group"
 								case "Host and Group":
 									string strHostGp = string.Empty;
-									string strHiddenHostGroupName1 = string.Empty;
+									string strHostGroupHidden = string.Empty;
 
 									DbTransaction xTransHostAndGp = conn.BeginTransaction();
 
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if (result.Cells["Host Name"].Value != null)
+											if (row.Cells["Host Name"].Value != null)
 											{
-												if (result.Cells["Host Group Name"].Value == null) strHostGp = string.Empty;
-												else strHostGp = result.Cells["Host Group Name"].Value.ToString().Trim();
+												if (row.Cells["Host Group Name"].Value == null) strHostGp = string.Empty;
+												else strHostGp = row.Cells["Host Group Name"].Value.ToString().Trim();
 
-												if (result.Cells["Host Group Name Hidden"].Value == null) strHiddenHostGroupName1 = string.Empty;
-												else strHiddenHostGroupName1 = result.Cells["Host Group Name Hidden"].Value.ToString().Trim();
+												if (row.Cells["Host Group Name Hidden"].Value == null) strHostGroupHidden = string.Empty;
+												else strHostGroupHidden = row.Cells["Host Group Name Hidden"].Value.ToString().Trim();
 
-												objclsGroupAdminData.AddUpdateUserNameHostGroupJunction(db, xTransHostAndGp, result.Cells["Host Name"].Value.ToString().Trim(), strHostGp, strHiddenHostGroupName1);
+												objclsGroupAdminData.AddUpdateUserNameHostGroupJunction(db, xTransHostAndGp, row.Cells["Host Name"].Value.ToString().Trim(), strHostGp, strHostGroupHidden);
 
-												if ((result.Cells["Host Group Name"].Value == null) || (result.Cells["Host Group Name"].Value.ToString().Trim() == "None"))
-													result.Cells["Host Group Name Hidden"].Value = string.Empty;
+												if ((row.Cells["Host Group Name"].Value == null) || (row.Cells["Host Group Name"].Value.ToString().Trim() == "None"))
+													row.Cells["Host Group Name Hidden"].Value = string.Empty;
 												else
-													result.Cells["Host Group Name Hidden"].Value = result.Cells["Host Group Name"].Value.ToString().Trim();
+													row.Cells["Host Group Name Hidden"].Value = row.Cells["Host Group Name"].Value.ToString().Trim();
 											}
 										}
 
@@ -907,30 +907,30 @@ namespace Group_Administrator
 									DbTransaction xTransWctHost = conn.BeginTransaction();
 									try
 									{
-										foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+										foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 										{
-											if ((result.Cells["Wildcard"].Value != null) && (result.Cells["Wildcard"].Value.ToString().Trim() != string.Empty) && (result.Cells["Item Group"].Value != null) && (result.Cells["Item Group"].Value.ToString().Trim() != string.Empty))
+											if ((row.Cells["Wildcard"].Value != null) && (row.Cells["Wildcard"].Value.ToString().Trim() != string.Empty) && (row.Cells["Item Group"].Value != null) && (row.Cells["Item Group"].Value.ToString().Trim() != string.Empty))
 											{
-												string strWildCardHiddenValue = string.Empty;
-												string strWildCardHiddenValue1 = string.Empty;
+												string strWildcardHidden = string.Empty;
+												string strItemGroupHidden = string.Empty;
 												string strItemType = string.Empty;
 												string strItemTypeHidden = string.Empty;
 
-												if (result.Cells["Wildcard Hidden"].Value != null)
-													strWildCardHiddenValue = result.Cells["Wildcard Hidden"].Value.ToString().Trim();
+												if (row.Cells["Wildcard Hidden"].Value != null)
+													strWildcardHidden = row.Cells["Wildcard Hidden"].Value.ToString().Trim();
 
-												if (result.Cells["Item Group Hidden"].Value != null)
-													strWildCardHiddenValue1 = result.Cells["Item Group Hidden"].Value.ToString().Trim();
+												if (row.Cells["Item Group Hidden"].Value != null)
+													strItemGroupHidden = row.Cells["Item Group Hidden"].Value.ToString().Trim();
 
 												// The direct (string) cast throws if the cell holds
 												// a non-string value. A null type defaults to
 												// "Host", and a null hidden type falls back to the
 												// current type, so an untouched row reports no type
 												// change.
-												strItemType = (string)result.Cells["Item Type"].Value ?? "Host";
-												strItemTypeHidden = (string)result.Cells["Item Type Hidden"].Value ?? strItemType;
+												strItemType = (string)row.Cells["Item Type"].Value ?? "Host";
+												strItemTypeHidden = (string)row.Cells["Item Type Hidden"].Value ?? strItemType;
 
-												objclsGroupAdminData.AddWildcardFeatureList(db, xTransWctHost, strItemType, result.Cells["Wildcard"].Value.ToString().Trim(), result.Cells["Item Group"].Value.ToString().Trim(), strWildCardHiddenValue1, strWildCardHiddenValue, strItemTypeHidden);
+												objclsGroupAdminData.AddWildcardFeatureList(db, xTransWctHost, strItemType, row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim(), strItemGroupHidden, strWildcardHidden, strItemTypeHidden);
 
 											}
 										}
@@ -971,16 +971,16 @@ namespace Group_Administrator
 											&& gridGroupAdmin.DataRows.Count > 0)
 										{
 											string strSelectedHostGrp = string.Empty;
-											foreach (Xceed.Grid.DataRow result in gridGroupAdmin.DataRows)
+											foreach (Xceed.Grid.DataRow row in gridGroupAdmin.DataRows)
 											{
-												if (result.Cells["Host Name"].Value != null)
+												if (row.Cells["Host Name"].Value != null)
 												{
-													if (result.Cells["Host Group Name"].Value == null) strSelectedHostGrp = string.Empty;
-													else strSelectedHostGrp = result.Cells["Host Group Name"].Value.ToString().Trim();
+													if (row.Cells["Host Group Name"].Value == null) strSelectedHostGrp = string.Empty;
+													else strSelectedHostGrp = row.Cells["Host Group Name"].Value.ToString().Trim();
 
 													// A row with no group is sent with an empty group
 													// name.
-													objclsGroupAdminData.AddUpdateHostOptionFileData(db, xTransHostListBox, result.Cells["Host Name"].Value.ToString().Trim(), strSelectedHostGrp);
+													objclsGroupAdminData.AddUpdateHostOptionFileData(db, xTransHostListBox, row.Cells["Host Name"].Value.ToString().Trim(), strSelectedHostGrp);
 												}
 											}
 											btnDelete.Enabled = true;
