@@ -46,12 +46,12 @@ namespace Group_Administrator
                         Cursor.Current = Cursors.WaitCursor;
 
                         //create database object
-                        Database m_cnnString = DatabaseFactory.CreateDatabase();
-                        m_cnnString.CreateConnection();
+                        Database db = DatabaseFactory.CreateDatabase();
+                        db.CreateConnection();
 
                         // One connection serves the whole batch. It is closed when the using block
                         // ends, whichever case ran.
-                        using (DbConnection connection = m_cnnString.CreateConnection())
+                        using (DbConnection connection = db.CreateConnection())
                         {
                             //open connecction
                             connection.Open();
@@ -70,7 +70,7 @@ namespace Group_Administrator
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
                                             //Delete the AppName in SQL Server database
-                                            objclsGroupAdminData.DeleteAppName(m_cnnString, transactionApp, row.Cells["Feature Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteAppName(db, transactionApp, row.Cells["Feature Name"].Value.ToString().Trim());
                                         }
                                         // Commit comes before DeleteGridRows, so grid rows are
                                         // removed only once the database delete has been
@@ -94,7 +94,7 @@ namespace Group_Administrator
                                     {
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
-                                            objclsGroupAdminData.DeleteAppGroup(m_cnnString, transactionGrp, row.Cells["Feature Group Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteAppGroup(db, transactionGrp, row.Cells["Feature Group Name"].Value.ToString().Trim());
                                         }
                                         transactionGrp.Commit();
                                         DeleteGridRows();
@@ -114,7 +114,7 @@ namespace Group_Administrator
                                             // All wildcard views delete through
                                             // DeleteWildcardFeatureList, keyed by the Item Type,
                                             // Wildcard and Item Group cells.
-                                            objclsGroupAdminData.DeleteWildcardFeatureList(m_cnnString, transactionWildCardFeature, row.Cells["Item Type"].NullText.Trim(), row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteWildcardFeatureList(db, transactionWildCardFeature, row.Cells["Item Type"].NullText.Trim(), row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim());
                                         }
                                         transactionWildCardFeature.Commit();
                                         DeleteGridRows();
@@ -133,7 +133,7 @@ namespace Group_Administrator
                                         {
                                             // A link row is identified by both its feature name
                                             // and its group name, so the pair is passed together.
-                                            objclsGroupAdminData.DeleteAppGroupsJunction(m_cnnString, transactionAppGrpJp, row.Cells["Feature Name"].Value.ToString().Trim(), row.Cells["Feature Group Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteAppGroupsJunction(db, transactionAppGrpJp, row.Cells["Feature Name"].Value.ToString().Trim(), row.Cells["Feature Group Name"].Value.ToString().Trim());
                                         }
                                         transactionAppGrpJp.Commit();
                                         DeleteGridRows();
@@ -151,7 +151,7 @@ namespace Group_Administrator
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
                                             //Delete the ServerName in SQL Server database
-                                            objclsGroupAdminData.DeleteServerName(m_cnnString, transactionServer, row.Cells["Server Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteServerName(db, transactionServer, row.Cells["Server Name"].Value.ToString().Trim());
                                         }
                                         transactionServer.Commit();
                                         //Delete row from grid
@@ -170,7 +170,7 @@ namespace Group_Administrator
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
                                             //Delete the ServerName group in SQL Server database
-                                            objclsGroupAdminData.DeleteServerGroup(m_cnnString, transactionServerGrp, row.Cells["Server Group Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteServerGroup(db, transactionServerGrp, row.Cells["Server Group Name"].Value.ToString().Trim());
                                         }
                                         transactionServerGrp.Commit();
                                         //Delete row from grid
@@ -190,7 +190,7 @@ namespace Group_Administrator
                                         {
                                             // Same wildcard delete as for features. The key is
                                             // read from the same three cells.
-                                            objclsGroupAdminData.DeleteWildcardFeatureList(m_cnnString, transactionServerWildCard, row.Cells["Item Type"].NullText.Trim(), row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteWildcardFeatureList(db, transactionServerWildCard, row.Cells["Item Type"].NullText.Trim(), row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim());
                                         }
                                         transactionServerWildCard.Commit();
                                         DeleteGridRows();
@@ -209,7 +209,7 @@ namespace Group_Administrator
                                         {
                                             // A server link is identified by both its server name
                                             // and its group name.
-                                            objclsGroupAdminData.DeleteServerGroupsJunction(m_cnnString, transactionSrvrGrpJp, row.Cells["Server Name"].Value.ToString().Trim(), row.Cells["Server Group Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteServerGroupsJunction(db, transactionSrvrGrpJp, row.Cells["Server Name"].Value.ToString().Trim(), row.Cells["Server Group Name"].Value.ToString().Trim());
                                         }
                                         transactionSrvrGrpJp.Commit();
                                         DeleteGridRows();
@@ -227,7 +227,7 @@ namespace Group_Administrator
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
                                             //Delete the UserName in SQL Server database
-                                            objclsGroupAdminData.DeleteUserName(m_cnnString, transactionUser, row.Cells["User Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteUserName(db, transactionUser, row.Cells["User Name"].Value.ToString().Trim());
                                         }
                                         transactionUser.Commit();
                                         //Delete row from grid
@@ -246,7 +246,7 @@ namespace Group_Administrator
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
                                             //Delete the User name group in SQL Server database
-                                            objclsGroupAdminData.DeleteUserGroupName(m_cnnString, transactionUserGrp, row.Cells["User Group Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteUserGroupName(db, transactionUserGrp, row.Cells["User Group Name"].Value.ToString().Trim());
                                         }
                                         transactionUserGrp.Commit();
                                         //Delete row from grid
@@ -266,7 +266,7 @@ namespace Group_Administrator
                                         {
                                             // Same wildcard delete as for features. The key is
                                             // read from the same three cells.
-                                            objclsGroupAdminData.DeleteWildcardFeatureList(m_cnnString, transactionUserWildCard, row.Cells["Item Type"].NullText.Trim(), row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteWildcardFeatureList(db, transactionUserWildCard, row.Cells["Item Type"].NullText.Trim(), row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim());
                                         }
                                         transactionUserWildCard.Commit();
                                         DeleteGridRows();
@@ -285,7 +285,7 @@ namespace Group_Administrator
                                         {
                                             // A user link is identified by both its user name and
                                             // its group name.
-                                            objclsGroupAdminData.DeleteUserNameGroupList(m_cnnString, transactionUserGrpJp, row.Cells["User Name"].Value.ToString().Trim(), row.Cells["User Group Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteUserNameGroupList(db, transactionUserGrpJp, row.Cells["User Name"].Value.ToString().Trim(), row.Cells["User Group Name"].Value.ToString().Trim());
                                         }
                                         transactionUserGrpJp.Commit();
                                         DeleteGridRows();
@@ -303,7 +303,7 @@ namespace Group_Administrator
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
                                             //Delete the HostName in SQL Server database
-                                            objclsGroupAdminData.DeleteHostName(m_cnnString, transactionHost, row.Cells["Host Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteHostName(db, transactionHost, row.Cells["Host Name"].Value.ToString().Trim());
                                         }
                                         transactionHost.Commit();
                                         //Delete row from grid
@@ -322,7 +322,7 @@ namespace Group_Administrator
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
                                             //Delete the Host name group in SQL Server database
-                                            objclsGroupAdminData.DeleteHostGroupName(m_cnnString, transactionHostGrp, row.Cells["Host Group Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteHostGroupName(db, transactionHostGrp, row.Cells["Host Group Name"].Value.ToString().Trim());
                                         }
                                         transactionHostGrp.Commit();
                                         //Delete row from grid
@@ -343,7 +343,7 @@ namespace Group_Administrator
                                             // Same three-part key as the other wildcard cases. A row
                                             // typed in without a type shows, and was saved as, the
                                             // NullText "Host".
-                                            objclsGroupAdminData.DeleteWildcardFeatureList(m_cnnString, transactionHostWildCard, (row.Cells["Item Type"].Value ?? row.Cells["Item Type"].NullText).ToString().Trim(), row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteWildcardFeatureList(db, transactionHostWildCard, (row.Cells["Item Type"].Value ?? row.Cells["Item Type"].NullText).ToString().Trim(), row.Cells["Wildcard"].Value.ToString().Trim(), row.Cells["Item Group"].Value.ToString().Trim());
                                         }
                                         transactionHostWildCard.Commit();
                                         DeleteGridRows();
@@ -362,7 +362,7 @@ namespace Group_Administrator
                                         {
                                             // A host link is identified by both its host name and
                                             // its group name.
-                                            objclsGroupAdminData.DeleteHostNameGroupList(m_cnnString, transactionHostGrpJp, row.Cells["Host Name"].Value.ToString().Trim(), row.Cells["Host Group Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteHostNameGroupList(db, transactionHostGrpJp, row.Cells["Host Name"].Value.ToString().Trim(), row.Cells["Host Group Name"].Value.ToString().Trim());
                                         }
                                         transactionHostGrpJp.Commit();
                                         DeleteGridRows();
@@ -406,15 +406,15 @@ namespace Group_Administrator
                     // If sender is not a ButtonItem, the cast throws and the empty catch swallows
                     // it. strCurrentItem and the checked button then keep their previous values,
                     // and the grid is still rebuilt below.
-                    ButtonItem b = (ButtonItem)sender;
+                    ButtonItem btnClicked = (ButtonItem)sender;
                     // The button text becomes strCurrentItem, and btnDelete_Click switches on it.
                     // Button captions must keep matching the case labels there, such as "Feature"
                     // and "Feature Group", or Delete silently does nothing.
-                    strCurrentItem = b.Text;
+                    strCurrentItem = btnClicked.Text;
                     //Uncheck all buttons
                     UncheckAllButtons();
                     //Check clicked button
-                    b.Checked =true;
+                    btnClicked.Checked =true;
                 }
                 catch
                 {
@@ -459,16 +459,16 @@ namespace Group_Administrator
 
                 // This replaces the data object that btnDelete_Click later uses for its deletes.
                 objclsGroupAdminData = new clsGroupAdminData();
-                DataSet table = (DataSet)objclsGroupAdminData.GetAppNameList();
+                DataSet dsFeatures = objclsGroupAdminData.GetAppNameList();
                 // An empty result adds no rows and sets no current cell, and the handlers are
                 // never detached.
-                if (table.Tables[0].Rows.Count > 0)
+                if (dsFeatures.Tables[0].Rows.Count > 0)
                 {
                     //unhook events
                     gridGroupAdmin.InitializingNewDataRow -= new Xceed.Grid.InitializingNewDataRowEventHandler(gridGroupAdmin_InitializingNewDataRow);
                     dataRowTemplate1.CellValueChanged -= new EventHandler(dataRowTemplate1_CellValueChanged);
 
-                    for (int i = 0; i < table.Tables[0].Rows.Count; i++)
+                    for (int i = 0; i < dsFeatures.Tables[0].Rows.Count; i++)
                     {
                         // DataRows[i] is the row just added only if the grid holds no data rows
                         // before the loop. Each BeginInit here is matched by the EndInit at the
@@ -478,19 +478,19 @@ namespace Group_Administrator
                         //begin edit
                         gridGroupAdmin.DataRows[i].BeginEdit();
                         //Populate the AppName cell in the grid
-                        gridGroupAdmin.DataRows[i].Cells["Feature Name"].Value = table.Tables[0].Rows[i]["AppName"].ToString(); ;
+                        gridGroupAdmin.DataRows[i].Cells["Feature Name"].Value = dsFeatures.Tables[0].Rows[i]["AppName"].ToString();
                         //Hidden appName value
-                        gridGroupAdmin.DataRows[i].Cells["Feature Name Hidden"].Value = table.Tables[0].Rows[i]["AppName"].ToString(); ;
+                        gridGroupAdmin.DataRows[i].Cells["Feature Name Hidden"].Value = dsFeatures.Tables[0].Rows[i]["AppName"].ToString();
                         //Populate the AppName Description cell in the grid
-                        gridGroupAdmin.DataRows[i].Cells["Feature Description"].Value = table.Tables[0].Rows[i]["Description"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Feature Description"].Value = dsFeatures.Tables[0].Rows[i]["Description"].ToString();
 
                         //Populate the MaxLic cell in the grid
-                        if (table.Tables[0].Rows[i]["MaxLic"] != DBNull.Value)
+                        if (dsFeatures.Tables[0].Rows[i]["MaxLic"] != DBNull.Value)
                         {
                            
                             // A stored MaxLic of 5 shows as 5. A value outside the Int32 range
                             // throws here and ends up in the catch below.
-                            gridGroupAdmin.DataRows[i].Cells["Override Available Licenses"].Value = Convert.ToInt32(table.Tables[0].Rows[i]["MaxLic"]);
+                            gridGroupAdmin.DataRows[i].Cells["Override Available Licenses"].Value = Convert.ToInt32(dsFeatures.Tables[0].Rows[i]["MaxLic"]);
                         }
                         else
                         {
@@ -571,12 +571,12 @@ namespace Group_Administrator
                 Cursor.Current = Cursors.WaitCursor;
                 // Same as btnFeature_Click: a sender that is not a ButtonItem leaves
                 // strCurrentItem and the checked button unchanged.
-                ButtonItem b = (ButtonItem)sender;
-                strCurrentItem = b.Text;
+                ButtonItem btnClicked = (ButtonItem)sender;
+                strCurrentItem = btnClicked.Text;
                 //Uncheck all buttons
                 UncheckAllButtons();
                 //Check clicked button
-                b.Checked = true;
+                btnClicked.Checked = true;
                 }
                 catch
                 {
@@ -616,14 +616,14 @@ namespace Group_Administrator
                 GroupAdminGridStyle();
 
                 objclsGroupAdminData = new clsGroupAdminData();
-                DataSet table = (DataSet)objclsGroupAdminData.GetAppGroupList();
-                if (table.Tables[0].Rows.Count > 0)
+                DataSet dsFeatureGroups = objclsGroupAdminData.GetAppGroupList();
+                if (dsFeatureGroups.Tables[0].Rows.Count > 0)
                 {
                     //unhook events
                     gridGroupAdmin.InitializingNewDataRow -= new Xceed.Grid.InitializingNewDataRowEventHandler(gridGroupAdmin_InitializingNewDataRow);
                     dataRowTemplate1.CellValueChanged -= new EventHandler(dataRowTemplate1_CellValueChanged);
 
-                    for (int i = 0; i < table.Tables[0].Rows.Count; i++)
+                    for (int i = 0; i < dsFeatureGroups.Tables[0].Rows.Count; i++)
                     {
                         // Assumes the grid has no data rows before the loop, so DataRows[i] is the
                         // row AddNew just created.
@@ -632,17 +632,17 @@ namespace Group_Administrator
                         //begin edit
                         gridGroupAdmin.DataRows[i].BeginEdit();
                         //Populate the AppNameGroup cell in the grid
-                        gridGroupAdmin.DataRows[i].Cells["Feature Group Name"].Value = table.Tables[0].Rows[i]["AppGroupName"].ToString(); ;
+                        gridGroupAdmin.DataRows[i].Cells["Feature Group Name"].Value = dsFeatureGroups.Tables[0].Rows[i]["AppGroupName"].ToString();
                         //Hidden appName value
-                        gridGroupAdmin.DataRows[i].Cells["Feature Group Name Hidden"].Value = table.Tables[0].Rows[i]["AppGroupName"].ToString(); ;
+                        gridGroupAdmin.DataRows[i].Cells["Feature Group Name Hidden"].Value = dsFeatureGroups.Tables[0].Rows[i]["AppGroupName"].ToString();
                         //Populate the AppNameGroup Description cell in the grid
-                        gridGroupAdmin.DataRows[i].Cells["Feature Group Description"].Value = table.Tables[0].Rows[i]["Description"].ToString();
+                        gridGroupAdmin.DataRows[i].Cells["Feature Group Description"].Value = dsFeatureGroups.Tables[0].Rows[i]["Description"].ToString();
 
                         //Populate the MaxLic cell in the grid
-                        if (table.Tables[0].Rows[i]["MaxLic"] != DBNull.Value)
+                        if (dsFeatureGroups.Tables[0].Rows[i]["MaxLic"] != DBNull.Value)
                         {
 
-                            gridGroupAdmin.DataRows[i].Cells["Override Available Licenses"].Value = Convert.ToInt32(table.Tables[0].Rows[i]["MaxLic"]);
+                            gridGroupAdmin.DataRows[i].Cells["Override Available Licenses"].Value = Convert.ToInt32(dsFeatureGroups.Tables[0].Rows[i]["MaxLic"]);
                         }
                         else
                         {
