@@ -393,7 +393,7 @@ namespace Group_Administrator
 
             foreach (Xceed.Grid.DataRow drCheck in DRCollection)
             {
-                if (((CellRow)drCheck).Cells[strColumnName].Value.ToString() == strCheckValue)
+                if (drCheck.Cells[strColumnName].Value.ToString() == strCheckValue)
                 {
                     bReturn = true;
                     break;
@@ -410,14 +410,14 @@ namespace Group_Administrator
         /// </summary>
         private bool CheckDuplicationRecord(DataRowList DRCollection)
         {
-            bool DRCheck = false;
+            bool bChanged = false;
 
             foreach (Xceed.Grid.DataRow drCheck in DRCollection)
             {
                 // Each row is compared only with the rows after it, so every pair is checked once.
                 for (int i = DRCollection.IndexOf(drCheck) + 1; i < DRCollection.Count; i++)
                 {
-                    Xceed.Grid.DataRow dr1 = DRCollection[i];
+                    Xceed.Grid.DataRow drNext = DRCollection[i];
 
                     // In wildcard modes a row is a duplicate when column 1 and a second key column
                     // both match exactly, with case counted.
@@ -425,49 +425,49 @@ namespace Group_Administrator
                     {
                         if (strCurrentItem == "Wildcard Feature")
                         {
-                            if (dr1.Cells[1].Value != null && drCheck.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == dr1.Cells[1].Value.ToString())
+                            if (drNext.Cells[1].Value != null && drCheck.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == drNext.Cells[1].Value.ToString())
                             {
-                                if (dr1.Cells[3].Value != null && drCheck.Cells[3].Value != null && drCheck.Cells[3].Value.ToString() == dr1.Cells[3].Value.ToString())
+                                if (drNext.Cells[3].Value != null && drCheck.Cells[3].Value != null && drCheck.Cells[3].Value.ToString() == drNext.Cells[3].Value.ToString())
                                 {
                                     // The loop stops right after this removal, so the enumeration
                                     // over the changed collection never continues.
-                                    dr1.Remove();
-                                    DRCheck = true;
+                                    drNext.Remove();
+                                    bChanged = true;
                                 }
                             }
                         }
                         else if (strCurrentItem == "Wildcard Host")
                         {
-                            if (dr1.Cells[1].Value != null && drCheck.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == dr1.Cells[1].Value.ToString())
+                            if (drNext.Cells[1].Value != null && drCheck.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == drNext.Cells[1].Value.ToString())
                             {
                                 // Host wildcard rows use column 4 as the second key; the other
                                 // wildcard modes use column 3.
-                                if (dr1.Cells[4].Value != null && drCheck.Cells[4].Value != null && drCheck.Cells[4].Value.ToString() == dr1.Cells[4].Value.ToString())
+                                if (drNext.Cells[4].Value != null && drCheck.Cells[4].Value != null && drCheck.Cells[4].Value.ToString() == drNext.Cells[4].Value.ToString())
                                 {
-                                    dr1.Remove();
-                                    DRCheck = true;
+                                    drNext.Remove();
+                                    bChanged = true;
                                 }
                             }
                         }
                         else if (strCurrentItem == "Wildcard Server")
                         {
-                            if (dr1.Cells[1].Value != null && drCheck.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == dr1.Cells[1].Value.ToString())
+                            if (drNext.Cells[1].Value != null && drCheck.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == drNext.Cells[1].Value.ToString())
                             {
-                                if (dr1.Cells[3].Value != null && drCheck.Cells[3].Value != null && drCheck.Cells[3].Value.ToString() == dr1.Cells[3].Value.ToString())
+                                if (drNext.Cells[3].Value != null && drCheck.Cells[3].Value != null && drCheck.Cells[3].Value.ToString() == drNext.Cells[3].Value.ToString())
                                 {
-                                    dr1.Remove();
-                                    DRCheck = true;
+                                    drNext.Remove();
+                                    bChanged = true;
                                 }
                             }
                         }
                         else
                         {
-                            if (dr1.Cells[1].Value != null && drCheck.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == dr1.Cells[1].Value.ToString())
+                            if (drNext.Cells[1].Value != null && drCheck.Cells[1].Value != null && drCheck.Cells[1].Value.ToString() == drNext.Cells[1].Value.ToString())
                             {
-                                if (dr1.Cells[3].Value != null && drCheck.Cells[3].Value != null && drCheck.Cells[3].Value.ToString() == dr1.Cells[3].Value.ToString())
+                                if (drNext.Cells[3].Value != null && drCheck.Cells[3].Value != null && drCheck.Cells[3].Value.ToString() == drNext.Cells[3].Value.ToString())
                                 {
-                                    dr1.Remove();
-                                    DRCheck = true;
+                                    drNext.Remove();
+                                    bChanged = true;
                                 }
                             }
                         }
@@ -478,43 +478,43 @@ namespace Group_Administrator
                         // compared without case. Convert.ToString turns null into an empty string,
                         // so two rows with no name count as equal. Example: (A, G1) then (a, G2)
                         // removes the second row.
-                        if (Convert.ToString(dr1.Cells[0].Value).ToLower() == Convert.ToString(drCheck.Cells[0].Value).ToLower())
+                        if (Convert.ToString(drNext.Cells[0].Value).ToLower() == Convert.ToString(drCheck.Cells[0].Value).ToLower())
                         {
-                            dr1.Remove();
-                            DRCheck = true;
+                            drNext.Remove();
+                            bChanged = true;
                         }
-                        else if (Convert.ToString(drCheck.Cells[1].Value).ToLower() == Convert.ToString(dr1.Cells[0].Value).ToLower())
+                        else if (Convert.ToString(drCheck.Cells[1].Value).ToLower() == Convert.ToString(drNext.Cells[0].Value).ToLower())
                         {
                             drCheck.Cells[1].Value = string.Empty;
-                            DRCheck = true;
+                            bChanged = true;
                         }
-                        else if (Convert.ToString(drCheck.Cells[0].Value).ToLower() == Convert.ToString(dr1.Cells[1].Value).ToLower())
+                        else if (Convert.ToString(drCheck.Cells[0].Value).ToLower() == Convert.ToString(drNext.Cells[1].Value).ToLower())
                         {
-                            dr1.Cells[1].Value = string.Empty;
-                            DRCheck = true;
+                            drNext.Cells[1].Value = string.Empty;
+                            bChanged = true;
                         }
-                        else if (!string.IsNullOrEmpty(Convert.ToString(drCheck.Cells[1].Value)) && !string.IsNullOrEmpty(Convert.ToString(dr1.Cells[1].Value)) && Convert.ToString(dr1.Cells[1].Value).ToLower() == Convert.ToString(drCheck.Cells[1].Value).ToLower())
+                        else if (!string.IsNullOrEmpty(Convert.ToString(drCheck.Cells[1].Value)) && !string.IsNullOrEmpty(Convert.ToString(drNext.Cells[1].Value)) && Convert.ToString(drNext.Cells[1].Value).ToLower() == Convert.ToString(drCheck.Cells[1].Value).ToLower())
                         {
-                            dr1.Cells[1].Value = string.Empty;
-                            DRCheck = true;
+                            drNext.Cells[1].Value = string.Empty;
+                            bChanged = true;
                         }
                     }
 
                     // Stop after the first change; rows may have moved, so the next call starts
                     // over.
-                    if (DRCheck)
+                    if (bChanged)
                     {
                         break;
                     }
                 }
 
-                if (DRCheck)
+                if (bChanged)
                 {
                     break;
                 }
             }
 
-            return DRCheck;
+            return bChanged;
         }
 
         /// <summary>
