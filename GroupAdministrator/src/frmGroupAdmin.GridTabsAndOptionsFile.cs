@@ -183,7 +183,7 @@ namespace Group_Administrator
         {
             try
             {
-                Xceed.Grid.Column Column = (Xceed.Grid.Column)sender;
+                Xceed.Grid.Column resizedColumn = (Xceed.Grid.Column)sender;
 
                 if (this.gridGroupAdmin.Columns != null && this.gridGroupAdmin.Columns.Count > 0)
                 {
@@ -200,7 +200,7 @@ namespace Group_Administrator
                     // others. The divisors are one lower than in gridGroupAdmin_Resize so that
                     // column is left out. For example, (634 - 34 - 200) / 3 = 133 for a 200 pixel
                     // column among 4 visible ones.
-                    width -= Column.Width;
+                    width -= resizedColumn.Width;
 
                     int splitColumnWidth = 0;
 
@@ -224,7 +224,7 @@ namespace Group_Administrator
                     foreach (Xceed.Grid.Column column in this.gridGroupAdmin.Columns)
                     {
                         // The resized column is skipped, so the user's width is not overwritten.
-                        if(column.Index != Column.Index && column.Visible == true)
+                        if(column.Index != resizedColumn.Index && column.Visible == true)
                         {
                             column.Width = splitColumnWidth;
                         }
@@ -378,29 +378,29 @@ namespace Group_Administrator
 
             try
             {
-                OpenFileDialog FileDialog = new OpenFileDialog();
+                OpenFileDialog fileDialog = new OpenFileDialog();
 
                 string filepath = string.Empty;
 
                 string line = string.Empty;
 
-                System.Collections.ArrayList values = new System.Collections.ArrayList();
+                System.Collections.ArrayList fileLines = new System.Collections.ArrayList();
 
-                string[] SplitsCommaValue;
+                string[] tokens;
 
-                int value = 0; 
+                int lineIndex = 0; 
 
                 #region Open OPT File
 
                 try
                 {
-                    FileDialog.DereferenceLinks = true;
+                    fileDialog.DereferenceLinks = true;
 
-                    FileDialog.Filter = @"OPT files|*.OPT";
+                    fileDialog.Filter = @"OPT files|*.OPT";
 
-                    FileDialog.FileName = filepath;
+                    fileDialog.FileName = filepath;
 
-                    if (FileDialog.ShowDialog().Equals(DialogResult.OK))
+                    if (fileDialog.ShowDialog().Equals(DialogResult.OK))
                     {
                         Cursor.Current = Cursors.WaitCursor;
 
@@ -411,9 +411,9 @@ namespace Group_Administrator
 
                         #region Read OPT File
 
-                        if (FileDialog.FileName != string.Empty)
+                        if (fileDialog.FileName != string.Empty)
                         {
-                            filepath = FileDialog.FileName;
+                            filepath = fileDialog.FileName;
 
                             // The whole file is read into memory first, because the continuation
                             // handling below looks ahead across lines.
@@ -427,13 +427,13 @@ namespace Group_Administrator
 
                                 if (line != null)
                                 {
-                                    values.Add(line);
+                                    fileLines.Add(line);
                                 }
                             }
 
                             reader.Close();
 
-                            if (values.Count > 0)
+                            if (fileLines.Count > 0)
                             {
                                 // The branch is chosen by the panel caption that the tab-change
                                 // handler sets. These literals must stay identical to the ones
@@ -462,15 +462,15 @@ namespace Group_Administrator
                                     this.gridGroupAdmin.DataRows.Clear();
                                 }
 
-                                value = 0;
+                                lineIndex = 0;
 
                                 if (this.grpPanelAdministrator.Text == "User" || this.grpPanelAdministrator.Text == "User and Group List")
                                 {
-                                    while (value < values.Count)
+                                    while (lineIndex < fileLines.Count)
                                     {
                                         line = string.Empty;
 
-                                        line = values[value].ToString();
+                                        line = fileLines[lineIndex].ToString();
 
                                         if (line.Trim() != string.Empty)
                                         {
@@ -487,7 +487,7 @@ namespace Group_Administrator
 
                                                     lineAppend = lineAppend.Replace("\\", "");
 
-                                                    value++;
+                                                    lineIndex++;
 
                                                     // A group continues while each following line
                                                     // contains a backslash, and the first line without
@@ -496,23 +496,23 @@ namespace Group_Administrator
                                                     // becomes "GROUP dev alice    bob". That splits into
                                                     // "GROUP", "dev", "alice", three empty tokens and
                                                     // "bob", and the empty tokens are skipped below.
-                                                    while (value < values.Count && values[value].ToString().Contains("\\"))
+                                                    while (lineIndex < fileLines.Count && fileLines[lineIndex].ToString().Contains("\\"))
                                                     {
-                                                        lineAppend = lineAppend + " " + values[value].ToString();
+                                                        lineAppend = lineAppend + " " + fileLines[lineIndex].ToString();
 
                                                         lineAppend = lineAppend.Replace("\\", "");
 
-                                                        value++;
+                                                        lineIndex++;
                                                     }
 
-                                                    // After this, value points at the last joined line,
+                                                    // After this, lineIndex points at the last joined line,
                                                     // or past the end when the file ends in a
-                                                    // continuation. The value++ at the end of the outer
+                                                    // continuation. The lineIndex++ at the end of the outer
                                                     // loop then moves past the whole group, so its
                                                     // member lines are not read again as lines of their
                                                     // own.
-                                                    if (value < values.Count)
-                                                        lineAppend = lineAppend + " " + values[value].ToString();
+                                                    if (lineIndex < fileLines.Count)
+                                                        lineAppend = lineAppend + " " + fileLines[lineIndex].ToString();
 
                                                     // Quotes are stripped only from joined continuation
                                                     // lines. A single-line group keeps its quotes in the
@@ -529,19 +529,19 @@ namespace Group_Administrator
                                                 // onward are members. If the keyword is followed by
                                                 // two spaces, token 1 is empty and the line adds
                                                 // nothing.
-                                                SplitsCommaValue = line.Split(Convert.ToChar(" "));
+                                                tokens = line.Split(Convert.ToChar(" "));
 
                                                 if (this.grpPanelAdministrator.Text == "User")
                                                 {
                                                     if (this.gridGroupAdmin.Columns[0].Title == "User Group Name")
                                                     {
-                                                        if (SplitsCommaValue[1].Trim() != string.Empty)
+                                                        if (tokens[1].Trim() != string.Empty)
                                                         {
                                                             // This branch adds each group name once. CheckValue
                                                             // skips names already in the grid, and new groups
                                                             // start with an empty description and an override of
                                                             // 0.
-                                                            if (!CheckValue(this.gridGroupAdmin.DataRows, "User Group Name", SplitsCommaValue[1]))
+                                                            if (!CheckValue(this.gridGroupAdmin.DataRows, "User Group Name", tokens[1]))
                                                             {
                                                                 // Each row is added inside its own BeginInit/EndInit
                                                                 // pair and committed with EndEdit before the next
@@ -552,7 +552,7 @@ namespace Group_Administrator
 
                                                                 this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].BeginEdit();
 
-                                                                this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["User Group Name"].Value = SplitsCommaValue[1];
+                                                                this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["User Group Name"].Value = tokens[1];
 
                                                                 this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["User Group Description"].Value = String.Empty;
 
@@ -570,11 +570,11 @@ namespace Group_Administrator
                                                         // non-empty token after the group name becomes one
                                                         // row, and CheckValue skips names already in the
                                                         // grid.
-                                                        for (int LineValues = 2; LineValues < SplitsCommaValue.Length; LineValues++)
+                                                        for (int tokenIndex = 2; tokenIndex < tokens.Length; tokenIndex++)
                                                         {
-                                                            if (SplitsCommaValue[LineValues].Trim() != string.Empty)
+                                                            if (tokens[tokenIndex].Trim() != string.Empty)
                                                             {
-                                                                if (!CheckValue(this.gridGroupAdmin.DataRows, "User Name", SplitsCommaValue[LineValues]))
+                                                                if (!CheckValue(this.gridGroupAdmin.DataRows, "User Name", tokens[tokenIndex]))
                                                                 {
                                                                     this.gridGroupAdmin.BeginInit();
 
@@ -582,7 +582,7 @@ namespace Group_Administrator
 
                                                                     this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].BeginEdit();
 
-                                                                    this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["User Name"].Value = SplitsCommaValue[LineValues];
+                                                                    this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["User Name"].Value = tokens[tokenIndex];
 
                                                                     this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["User Description1"].Value = String.Empty;
 
@@ -604,11 +604,11 @@ namespace Group_Administrator
                                                     // pairing it with the group. There is no duplicate
                                                     // check here, and both cells are made read-only so
                                                     // imported pairs cannot be edited in the grid.
-                                                    if (SplitsCommaValue[1].Trim() != string.Empty)
+                                                    if (tokens[1].Trim() != string.Empty)
                                                     {
-                                                        for (int LineValues = 2; LineValues < SplitsCommaValue.Length; LineValues++)
+                                                        for (int tokenIndex = 2; tokenIndex < tokens.Length; tokenIndex++)
                                                         {
-                                                            if (SplitsCommaValue[LineValues].Trim() != string.Empty)
+                                                            if (tokens[tokenIndex].Trim() != string.Empty)
                                                             {
                                                                 this.gridGroupAdmin.BeginInit();
 
@@ -618,11 +618,11 @@ namespace Group_Administrator
 
                                                                 this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["User Name"].ReadOnly = true;
 
-                                                                this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["User Name"].Value = SplitsCommaValue[LineValues];
+                                                                this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["User Name"].Value = tokens[tokenIndex];
 
                                                                 this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["User Group Name"].ReadOnly = true;
 
-                                                                this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["User Group Name"].Value = SplitsCommaValue[1];
+                                                                this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["User Group Name"].Value = tokens[1];
 
                                                                 this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].EndEdit();
 
@@ -634,16 +634,16 @@ namespace Group_Administrator
                                             }
                                         }
 
-                                        value++;
+                                        lineIndex++;
                                     }
                                 }
                                 else if (this.grpPanelAdministrator.Text == "Host" || this.grpPanelAdministrator.Text == "Host and Group List")
                                 {
-                                    while (value < values.Count)
+                                    while (lineIndex < fileLines.Count)
                                     {
                                         line = string.Empty;
 
-                                        line = values[value].ToString();
+                                        line = fileLines[lineIndex].ToString();
 
                                         if (line.Trim() != string.Empty)
                                         {
@@ -658,19 +658,19 @@ namespace Group_Administrator
 
                                                     lineAppend = lineAppend.Replace("\\", "");
 
-                                                    value++;
+                                                    lineIndex++;
 
-                                                    while (value < values.Count && values[value].ToString().Contains("\\"))
+                                                    while (lineIndex < fileLines.Count && fileLines[lineIndex].ToString().Contains("\\"))
                                                     {
-                                                        lineAppend = lineAppend + " " + values[value].ToString();
+                                                        lineAppend = lineAppend + " " + fileLines[lineIndex].ToString();
 
                                                         lineAppend = lineAppend.Replace("\\", "");
 
-                                                        value++;
+                                                        lineIndex++;
                                                     }
 
-                                                    if (value < values.Count)
-                                                        lineAppend = lineAppend + " " + values[value].ToString();
+                                                    if (lineIndex < fileLines.Count)
+                                                        lineAppend = lineAppend + " " + fileLines[lineIndex].ToString();
 
                                                     lineAppend = lineAppend.Replace("\"","");
 
@@ -679,15 +679,15 @@ namespace Group_Administrator
 
                                                 line = line.Trim();
 
-                                                SplitsCommaValue = line.Split(Convert.ToChar(" "));
+                                                tokens = line.Split(Convert.ToChar(" "));
 
                                                 if (this.grpPanelAdministrator.Text == "Host")
                                                 {
                                                     if (this.gridGroupAdmin.Columns[0].Title == "Host Group Name")
                                                     {
-                                                        if (SplitsCommaValue[1].Trim() != string.Empty)
+                                                        if (tokens[1].Trim() != string.Empty)
                                                         {
-                                                            if (!CheckValue(this.gridGroupAdmin.DataRows, "Host Group Name", SplitsCommaValue[1]))
+                                                            if (!CheckValue(this.gridGroupAdmin.DataRows, "Host Group Name", tokens[1]))
                                                             {
                                                                 this.gridGroupAdmin.BeginInit();
 
@@ -695,7 +695,7 @@ namespace Group_Administrator
 
                                                                 this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].BeginEdit();
 
-                                                                this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["Host Group Name"].Value = SplitsCommaValue[1];
+                                                                this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["Host Group Name"].Value = tokens[1];
 
                                                                 this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["Host Group Description"].Value = String.Empty;
 
@@ -709,11 +709,11 @@ namespace Group_Administrator
                                                     }
                                                     else if (this.gridGroupAdmin.Columns[0].Title == "Host Name")
                                                     {
-                                                        for (int LineValues = 2; LineValues < SplitsCommaValue.Length; LineValues++)
+                                                        for (int tokenIndex = 2; tokenIndex < tokens.Length; tokenIndex++)
                                                         {
-                                                            if (SplitsCommaValue[LineValues].Trim() != string.Empty)
+                                                            if (tokens[tokenIndex].Trim() != string.Empty)
                                                             {
-                                                                if (!CheckValue(this.gridGroupAdmin.DataRows, "Host Name", SplitsCommaValue[LineValues]))
+                                                                if (!CheckValue(this.gridGroupAdmin.DataRows, "Host Name", tokens[tokenIndex]))
                                                                 {
                                                                     this.gridGroupAdmin.BeginInit();
 
@@ -721,7 +721,7 @@ namespace Group_Administrator
 
                                                                     this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].BeginEdit();
 
-                                                                    this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["Host Name"].Value = SplitsCommaValue[LineValues];
+                                                                    this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["Host Name"].Value = tokens[tokenIndex];
 
                                                                     this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["Host Description1"].Value = String.Empty;
 
@@ -737,11 +737,11 @@ namespace Group_Administrator
                                                 }
                                                 else if (this.grpPanelAdministrator.Text == "Host and Group List")
                                                 {
-                                                    if (SplitsCommaValue[1].Trim() != string.Empty)
+                                                    if (tokens[1].Trim() != string.Empty)
                                                     {
-                                                        for (int LineValues = 2; LineValues < SplitsCommaValue.Length; LineValues++)
+                                                        for (int tokenIndex = 2; tokenIndex < tokens.Length; tokenIndex++)
                                                         {
-                                                            if (SplitsCommaValue[LineValues].Trim() != string.Empty)
+                                                            if (tokens[tokenIndex].Trim() != string.Empty)
                                                             {
                                                                 this.gridGroupAdmin.BeginInit();
 
@@ -751,11 +751,11 @@ namespace Group_Administrator
 
                                                                 this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["Host Name"].ReadOnly = true;
 
-                                                                this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["Host Name"].Value = SplitsCommaValue[LineValues];
+                                                                this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["Host Name"].Value = tokens[tokenIndex];
 
                                                                 this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["Host Group Name"].ReadOnly = true;
 
-                                                                this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["Host Group Name"].Value = SplitsCommaValue[1];
+                                                                this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].Cells["Host Group Name"].Value = tokens[1];
 
                                                                 this.gridGroupAdmin.DataRows[this.gridGroupAdmin.DataRows.Count - 1].EndEdit();
 
@@ -767,7 +767,7 @@ namespace Group_Administrator
                                             }
                                         }
 
-                                        value++;
+                                        lineIndex++;
                                     }
                                 }
                             }
