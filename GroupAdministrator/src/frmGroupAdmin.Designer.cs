@@ -1729,7 +1729,7 @@ namespace Group_Administrator
             this.IntInputFeatureName.Size = new System.Drawing.Size(59, 20);
             this.IntInputFeatureName.TabIndex = 11;
             this.IntInputFeatureName.Value = 115;
-            this.IntInputFeatureName.ValueChanged += new System.EventHandler(this.IntInputFeatureName_ValueChanged_1);
+            this.IntInputFeatureName.ValueChanged += new System.EventHandler(this.IntInputFeatureName_ValueChanged);
             // 
             // lBoxFeatureName
             // 

@@ -143,19 +143,19 @@ namespace Group_Administrator
                     if (this.gridGroupAdmin.Columns[this.gridGroupAdmin.Columns.Count - 1].Visible == true)
                     {
                         // Integer division truncates, so the leftover pixels stay unassigned.
-                        splitColumnWidth = Convert.ToInt32(width / this.gridGroupAdmin.Columns.Count);
+                        splitColumnWidth = width / this.gridGroupAdmin.Columns.Count;
                     }
                     else if (this.gridGroupAdmin.Columns.Count == 5)
                     {
-                        splitColumnWidth = Convert.ToInt32(width / (this.gridGroupAdmin.Columns.Count - 2));
+                        splitColumnWidth = width / (this.gridGroupAdmin.Columns.Count - 2);
                     }
                     else if(this.gridGroupAdmin.Columns.Count == 6 || this.gridGroupAdmin.Columns.Count == 8)
                     {
-                        splitColumnWidth = Convert.ToInt32(width / (this.gridGroupAdmin.Columns.Count - 3));
+                        splitColumnWidth = width / (this.gridGroupAdmin.Columns.Count - 3);
                     }
                     else
                     {
-                        splitColumnWidth = Convert.ToInt32(width / (this.gridGroupAdmin.Columns.Count - 1));
+                        splitColumnWidth = width / (this.gridGroupAdmin.Columns.Count - 1);
                     }
 
                     foreach (Xceed.Grid.Column column in this.gridGroupAdmin.Columns)
@@ -206,19 +206,19 @@ namespace Group_Administrator
 
                     if (this.gridGroupAdmin.Columns[this.gridGroupAdmin.Columns.Count - 1].Visible == true)
                     {
-                        splitColumnWidth = Convert.ToInt32(width / (this.gridGroupAdmin.Columns.Count - 1));
+                        splitColumnWidth = width / (this.gridGroupAdmin.Columns.Count - 1);
                     }
                     else if (this.gridGroupAdmin.Columns.Count == 5)
                     {
-                        splitColumnWidth = Convert.ToInt32(width / (this.gridGroupAdmin.Columns.Count - 3));
+                        splitColumnWidth = width / (this.gridGroupAdmin.Columns.Count - 3);
                     }
                     else if (this.gridGroupAdmin.Columns.Count == 6 || this.gridGroupAdmin.Columns.Count == 8)
                     {
-                        splitColumnWidth = Convert.ToInt32(width / (this.gridGroupAdmin.Columns.Count - 4));
+                        splitColumnWidth = width / (this.gridGroupAdmin.Columns.Count - 4);
                     }
                     else
                     {
-                        splitColumnWidth = Convert.ToInt32(width / (this.gridGroupAdmin.Columns.Count - 2));
+                        splitColumnWidth = width / (this.gridGroupAdmin.Columns.Count - 2);
                     }
 
                     foreach (Xceed.Grid.Column column in this.gridGroupAdmin.Columns)

@@ -22,7 +22,7 @@ namespace Group_Administrator
         /// Sizes the feature name list from its input and widens its bar to match. Each handler
         /// below follows the same rule for its own list and bar.
         /// </summary>
-        private void IntInputFeatureName_ValueChanged_1(object sender, EventArgs e)
+        private void IntInputFeatureName_ValueChanged(object sender, EventArgs e)
         {
             try
             {
