@@ -126,21 +126,21 @@ namespace Group_Administrator
                                     }
                                     break;
                                 case "tabFeatureAndGroup":
-                                    DbTransaction transactionAppGrpJp = connection.BeginTransaction();
+                                    DbTransaction transactionAppAndGroup = connection.BeginTransaction();
                                     try
                                     {
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
                                             // A link row is identified by both its feature name
                                             // and its group name, so the pair is passed together.
-                                            objclsGroupAdminData.DeleteAppGroupsJunction(db, transactionAppGrpJp, row.Cells["Feature Name"].Value.ToString().Trim(), row.Cells["Feature Group Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteAppGroupsJunction(db, transactionAppAndGroup, row.Cells["Feature Name"].Value.ToString().Trim(), row.Cells["Feature Group Name"].Value.ToString().Trim());
                                         }
-                                        transactionAppGrpJp.Commit();
+                                        transactionAppAndGroup.Commit();
                                         DeleteGridRows();
                                     }
                                     catch
                                     {
-                                        transactionAppGrpJp.Rollback();
+                                        transactionAppAndGroup.Rollback();
                                         throw;
                                     }
                                     break;
@@ -202,21 +202,21 @@ namespace Group_Administrator
                                     }
                                     break;
                                 case "tabServerAndGroupList":
-                                    DbTransaction transactionSrvrGrpJp = connection.BeginTransaction();
+                                    DbTransaction transactionServerAndGroup = connection.BeginTransaction();
                                     try
                                     {
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
                                             // A server link is identified by both its server name
                                             // and its group name.
-                                            objclsGroupAdminData.DeleteServerGroupsJunction(db, transactionSrvrGrpJp, row.Cells["Server Name"].Value.ToString().Trim(), row.Cells["Server Group Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteServerGroupsJunction(db, transactionServerAndGroup, row.Cells["Server Name"].Value.ToString().Trim(), row.Cells["Server Group Name"].Value.ToString().Trim());
                                         }
-                                        transactionSrvrGrpJp.Commit();
+                                        transactionServerAndGroup.Commit();
                                         DeleteGridRows();
                                     }
                                     catch
                                     {
-                                        transactionSrvrGrpJp.Rollback();
+                                        transactionServerAndGroup.Rollback();
                                         throw;
                                     }
                                     break;
@@ -278,21 +278,21 @@ namespace Group_Administrator
                                     }
                                     break;
                                 case "tabUserAndGroupList":
-                                    DbTransaction transactionUserGrpJp = connection.BeginTransaction();
+                                    DbTransaction transactionUserAndGroup = connection.BeginTransaction();
                                     try
                                     {
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
                                             // A user link is identified by both its user name and
                                             // its group name.
-                                            objclsGroupAdminData.DeleteUserNameGroupList(db, transactionUserGrpJp, row.Cells["User Name"].Value.ToString().Trim(), row.Cells["User Group Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteUserNameGroupList(db, transactionUserAndGroup, row.Cells["User Name"].Value.ToString().Trim(), row.Cells["User Group Name"].Value.ToString().Trim());
                                         }
-                                        transactionUserGrpJp.Commit();
+                                        transactionUserAndGroup.Commit();
                                         DeleteGridRows();
                                     }
                                     catch
                                     {
-                                        transactionUserGrpJp.Rollback();
+                                        transactionUserAndGroup.Rollback();
                                         throw;
                                     }
                                     break;
@@ -355,21 +355,21 @@ namespace Group_Administrator
                                     }
                                     break;
                                 case "tabHostAndGroupList":
-                                    DbTransaction transactionHostGrpJp = connection.BeginTransaction();
+                                    DbTransaction transactionHostAndGroup = connection.BeginTransaction();
                                     try
                                     {
                                         foreach (Xceed.Grid.DataRow row in gridGroupAdmin.SelectedRows)
                                         {
                                             // A host link is identified by both its host name and
                                             // its group name.
-                                            objclsGroupAdminData.DeleteHostNameGroupList(db, transactionHostGrpJp, row.Cells["Host Name"].Value.ToString().Trim(), row.Cells["Host Group Name"].Value.ToString().Trim());
+                                            objclsGroupAdminData.DeleteHostNameGroupList(db, transactionHostAndGroup, row.Cells["Host Name"].Value.ToString().Trim(), row.Cells["Host Group Name"].Value.ToString().Trim());
                                         }
-                                        transactionHostGrpJp.Commit();
+                                        transactionHostAndGroup.Commit();
                                         DeleteGridRows();
                                     }
                                     catch
                                     {
-                                        transactionHostGrpJp.Rollback();
+                                        transactionHostAndGroup.Rollback();
                                         throw;
                                     }
                                     break;
