@@ -26,7 +26,7 @@ Public Class DSLSForm
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub DSLSForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ' A VB True stored in the registry reads as -1. Any other value, or a failed read,
             ' leaves debug logging at its previous setting.
