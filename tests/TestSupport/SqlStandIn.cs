@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
 using System.Data.SqlClient;
 using System.Diagnostics;
@@ -21,6 +22,27 @@ namespace FlexReport.TestSupport
         private readonly Process process;
         private readonly string dataDir;
         private readonly int port;
+
+        static SqlStandIn()
+        {
+            AppDomain.CurrentDomain.DomainUnload += (sender, e) => EmptyTimerSchedule();
+        }
+
+        /// <summary>
+        /// Mono's AppDomain.Unload aborts the test domain's threads after this event. SqlClient leaves timers in the
+        /// domain's Timer-Scheduler; when the abort finds that thread sorting them, List.Sort wraps the abort in an
+        /// InvalidOperationException, the runner's unhandled-exception handler calls Environment.Exit, and that and
+        /// the unload wait on each other for ever. With the schedule emptied under its lock, nothing is left to
+        /// sort (Sort leaves lists of one or none alone), and a dying domain's timers need not fire.
+        /// </summary>
+        private static void EmptyTimerSchedule()
+        {
+            const BindingFlags Private = BindingFlags.NonPublic | BindingFlags.Instance;
+            Type type = typeof(Timer).GetNestedType("Scheduler", BindingFlags.NonPublic);
+            object scheduler = type?.GetField("instance", BindingFlags.NonPublic | BindingFlags.Static)?.GetValue(null);
+            if (!(type?.GetField("list", Private)?.GetValue(scheduler) is IList timers)) return;
+            lock (scheduler) timers.Clear();
+        }
 
         private SqlStandIn(Process process, string dataDir, int port)
         {
